@@ -1,0 +1,16 @@
+namespace ELDENIA.ADK.UI.Commands
+{
+	#region CommandPriority
+
+	/// <summary>
+	/// Values start at 1, so default(CommandPriority) is 0 and matches no member.
+	/// </summary>
+	public enum CommandPriority
+	{
+		Low = 1,
+		Normal = 2,
+		High = 3
+	}
+
+	#endregion // CommandPriority
+}

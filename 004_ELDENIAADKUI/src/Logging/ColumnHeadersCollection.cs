@@ -1,0 +1,9 @@
+namespace ELDENIA.ADK.UI.Logging
+{
+  public class ColumnHeadersCollection
+   {
+        public ColumnHeadersCollection()
+        {
+        }
+    }
+}

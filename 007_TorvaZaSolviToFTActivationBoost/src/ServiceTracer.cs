@@ -1,0 +1,12 @@
+namespace TorvaZa.SolviTo.FTActivationBoost
+{
+    internal class ServiceTracer : TraceBase
+    {
+        /// <summary>
+        /// Discards every message.
+        /// </summary>
+        public override void Trace(string message)
+        {
+        }
+    }
+}

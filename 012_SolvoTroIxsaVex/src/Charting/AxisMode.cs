@@ -1,0 +1,13 @@
+namespace SolvoTro.IxsaVex.Charting
+{
+    /// <summary>
+    /// How an axis interprets its values.
+    /// </summary>
+    public enum AxisMode
+    {
+        Category = 0,
+        Date = 1,
+        ValueLinear = 2,
+        ValueLog = 3,
+    }
+}

@@ -1,0 +1,1 @@
+using System;using System.Collections.Generic;namespace ELDENIA.Arena.UI.Visualization{}
