@@ -12,7 +12,7 @@ namespace Arena
 	/// Name the default member for late-bound and indexer-style access.
 	/// </summary>
 	[ComImport, Guid("8D07D941-CC9C-11CF-ABE1-F1615BB39860"), DefaultMember("Name"), TypeLibType((short)2), ClassInterface((short)0)]
-	public class ModelClass : IModel, Model
+	public partial class ModelClass : IModel, Model
 	{
 		#region IModel
 		/// <summary>
@@ -120,7 +120,7 @@ namespace Arena
 	/// Wrapper for the collection of open models.
 	/// </summary>
 	[ComImport, Guid("D2235D83-E4C7-11CF-96E7-0020AF6D0CAD"), TypeLibType((short)2), ClassInterface((short)0)]
-	public class ModelsClass : IModels, Models, System.Collections.IEnumerable
+	public partial class ModelsClass : IModels, Models, System.Collections.IEnumerable
 	{
 		#region IEnumerable
 		[DispId(-4), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), TypeLibFunc((short)0x1)]

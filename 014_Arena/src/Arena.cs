@@ -130,7 +130,7 @@ namespace Arena
     /// method.
     /// </summary>
     [Guid("F9FC9A7E-7887-4C25-A02C-7808998476D7"), ClassInterface(ClassInterfaceType.None), ComImport, ComSourceInterfaces("Arena.IArenaEvents\0\0"), DefaultMember("Name"), TypeLibType(TypeLibTypeFlags.FAppObject | TypeLibTypeFlags.FCanCreate | TypeLibTypeFlags.FPreDeclId)]
-    public class ApplicationClass : IArenaApp, Application, IArenaEvents_Event
+    public partial class ApplicationClass : IArenaApp, Application, IArenaEvents_Event
     {
         [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60070009)]
         public virtual extern void Quit();

@@ -11,7 +11,7 @@ namespace Arena
     /// members only through ISIMAN and SIMAN.
     /// </summary>
     [ComImport, ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate), Guid("038FE2F7-21E7-11D0-BE8D-0020AF0F614B")]
-    public class SIMANClass : ISIMAN, SIMAN
+    public partial class SIMANClass : ISIMAN, SIMAN
     {
         /// <summary>
         /// This getter and set_RunMaximumReplications share one DispId, so together they form one

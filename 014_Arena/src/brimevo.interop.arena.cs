@@ -136,7 +136,7 @@ namespace Arena
 		/// </summary>
 		[DispId(35)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void OnFileRead([In] int filesElementNumber,[In, MarshalAs(UnmanagedType.BStr)] string fileName,[In] int numberOfItems, out double[] readBuffer);
+		void OnFileRead([In] int filesElementNumber,[In, MarshalAs(UnmanagedType.BStr)] string fileName,[In] int numberOfItems, ref double[] readBuffer);
 		/// <summary>
 		/// Although the array is passed by ref, [In] limits marshalling to the inbound direction.
 		/// Changes a handler makes to writeBuffer are not guaranteed to reach the host.
@@ -159,30 +159,30 @@ namespace Arena
 		/// </summary>
 		[DispId(40)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void UserFunction(int entityID, int functionID, out double pRetVal);
+		void UserFunction(int entityID, int functionID, ref double pRetVal);
 		[DispId(41)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void UserRule(int entityID, int ruleID, out double pRetVal);
+		void UserRule(int entityID, int ruleID, ref double pRetVal);
 		/// <summary>
 		/// All RealTime members report status through an out int rather than a return value,
 		/// because dispatch events here are declared void.
 		/// </summary>
 		[DispId(50)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void RealTimeInitialize([In, MarshalAs(UnmanagedType.BStr)] string processName,[In, MarshalAs(UnmanagedType.BStr)] string remoteProcessName, out int retval);
+		void RealTimeInitialize([In, MarshalAs(UnmanagedType.BStr)] string processName,[In, MarshalAs(UnmanagedType.BStr)] string remoteProcessName, ref int retval);
 		[DispId(51)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void RealTimeSend([In, MarshalAs(UnmanagedType.BStr)] string message, out int retval);
+		void RealTimeSend([In, MarshalAs(UnmanagedType.BStr)] string message, ref int retval);
 		/// <summary>
 		/// The message is an out BSTR; the handler supplies the string and the host takes it from
 		/// the marshalled copy.
 		/// </summary>
 		[DispId(52)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void RealTimeReceive([MarshalAs(UnmanagedType.BStr)] out string message, out int retval);
+		void RealTimeReceive([MarshalAs(UnmanagedType.BStr)] ref string message, ref int retval);
 		[DispId(53)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void RealTimeTerminate(out int retval);
+		void RealTimeTerminate(ref int retval);
 		/// <summary>
 		/// This DispId is lower than its neighbours. That is harmless here because dispatch ignores
 		/// member order, so don't renumber it to make the sequence look tidy.
@@ -195,14 +195,14 @@ namespace Arena
 		void RealTimeInitializeMaxTimeAdvance();
 		[DispId(55)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void RealTimeGetMaxTimeAdvance(out int time);
+		void RealTimeGetMaxTimeAdvance(ref int time);
 		/// <summary>
 		/// This is the variant-typed form of OnFileRead. Elements cross as VARIANTs, so a handler
 		/// may return mixed types where the double form cannot.
 		/// </summary>
 		[DispId(56)]
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void OnFileReadAsVariant([In] int filesElementNumber,[In, MarshalAs(UnmanagedType.BStr)] string fileName,[In] int numberOfItems, out object[] readBuffer);
+		void OnFileReadAsVariant([In] int filesElementNumber,[In, MarshalAs(UnmanagedType.BStr)] string fileName,[In] int numberOfItems, ref object[] readBuffer);
 		/// <summary>
 		/// As in OnFileWrite, [In] on the ref array means edits by the handler are not guaranteed
 		/// to be copied back.
