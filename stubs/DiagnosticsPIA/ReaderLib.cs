@@ -17,7 +17,7 @@ namespace WelraRix.SolviTo.Diagnostics.ReaderLib
 		public int LCID;
 		public string LogName;
 		public string Filter;
-		/// <summary>Index of the last record returned; -1 for a new session.</summary>
+		/// <summary>Number of records before the session's cursor; -1 for a new session (the end of the log).</summary>
 		public int Cursor = -1;
 
 		public SessionID(int lcid, string strLogName, string strFilter)
