@@ -719,7 +719,7 @@ namespace TorvaZa.SolviTo.FTActivationBoost
 			catch (Exception e)
 			{
 				// We need these in order of specific to general.
-				if (doNotCreate && Equivalent(e.Message, "noreturn"))
+				if (doNotCreate && Equivalent(e.Message, "nullreturn"))
 					return ErrorCodePacket("error_not_found");
 
 				return ErrorCodePacket("error_unknown", e.Message);
@@ -916,7 +916,8 @@ namespace TorvaZa.SolviTo.FTActivationBoost
 						selected = false; // no point in making this one selected
 					}
 
-					string alias = request[string.Format("alias_{0}", iAsString)];
+					// readsearchpath leaves out an empty alias, so a missing one is empty, not null
+					string alias = request[string.Format("alias_{0}", iAsString)] ?? string.Empty;
 					PathElement newPath;
 					if ("local" == kind)
 						newPath = new PathElementLocal(text, alias, selected);
