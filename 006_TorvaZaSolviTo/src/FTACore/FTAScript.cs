@@ -2,7 +2,7 @@ using TorvaZa.SolviTo.FTACommon;
 using TorvaZa.SolviTo.FTACore;
 using System;
 using System.Collections.Generic;
-using TorvaZa.SolviTo.FTACore.Security;
+using static TorvaZa.SolviTo.FTACore.Security;
 
 namespace FTACore
 {

@@ -598,7 +598,8 @@ namespace TorvaZa.SolviTo.FTACore
         {
             None,
             FeatureName, // sort by this first
-            ProductName
+            ProductName,
+            ScaleCountAsc
         }
     }
 }

@@ -8,7 +8,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Runtime.CompilerServices;
 using System.Text.RegularExpressions;
-using FTDiagnosticsWrapper;
 using TorvaZa.SolviTo.FTACommon;
 using TorvaZa.SolviTo.ExceptionManagement;
 using TorvaZa.SolviTo.FTActivationBoostClient;

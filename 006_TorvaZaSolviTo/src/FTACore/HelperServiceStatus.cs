@@ -1,0 +1,11 @@
+namespace TorvaZa.SolviTo.FTACore
+{
+    public enum HelperServiceStatus
+    {
+        OK,
+        NotRunning,
+        MaybeNotRunning,
+        Unreachable,
+        WrongVersion
+    }
+}

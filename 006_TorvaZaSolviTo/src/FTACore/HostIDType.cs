@@ -1,0 +1,12 @@
+namespace TorvaZa.SolviTo.FTACore
+{
+    public enum HostIDType
+    {
+        Unknown,
+        Ethernet,
+        DiskVSN,
+        USBDongle,
+        AllNodes,
+        AllBackplanes
+    }
+}

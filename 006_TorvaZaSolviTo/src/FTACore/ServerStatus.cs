@@ -1,0 +1,9 @@
+namespace TorvaZa.SolviTo.FTACore
+{
+    public enum ServerStatus
+    {
+        Unknown,
+        Running,
+        Stopped
+    }
+}

@@ -1,0 +1,23 @@
+namespace TorvaZa.SolviTo.FTACore.com.fenlevio.software.licensingws {
+    
+    
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "2.0.50727.42")]
+    [System.ComponentModel.DesignerCategoryAttribute("code")]
+    [System.Diagnostics.DebuggerStepThroughAttribute()]
+    public class ActQueryCompletedEventArgs : System.ComponentModel.AsyncCompletedEventArgs {
+        
+        private object[] results;
+        
+        internal ActQueryCompletedEventArgs(object[] results, System.Exception exception, bool cancelled, object userState) : 
+                base(exception, cancelled, userState) {
+            this.results = results;
+        }
+        
+        public strActQueryResponse Result {
+            get {
+                this.RaiseExceptionIfNecessary();
+                return ((strActQueryResponse)(this.results[0]));
+            }
+        }
+    }
+}
