@@ -1,0 +1,84 @@
+using System;
+using System.Collections.Generic;
+using System.Net;
+using System.Net.Sockets;
+using Xunit;
+
+namespace FTActivationBoost.Tests
+{
+    /// <summary>
+    /// Jobs 3.1, 3.2 and 3.4: the helper's start in console and service mode, its port and its background work.
+    /// </summary>
+    public class StartTests
+    {
+        [Fact]
+        public void Console_TakesTheFirstFreePort_StartsTheWatchers_StopsOnAKey()
+        {
+            // hold the first free port of the helper's list, so that it has to take a later one
+            TcpListener taken = null;
+            int takenIndex = -1;
+            for (int i = 0; i < HelperProcess.Ports.Length - 1 && taken == null; i++)
+            {
+                try
+                {
+                    taken = new TcpListener(IPAddress.Loopback, HelperProcess.Ports[i]);
+                    taken.Start();
+                    takenIndex = i;
+                }
+                catch (SocketException)
+                {
+                    taken = null;
+                }
+            }
+            try
+            {
+                using (HelperProcess helper = new HelperProcess())
+                {
+                    int index = Array.IndexOf(HelperProcess.Ports, helper.Port);
+                    Assert.True(index > takenIndex, "port " + helper.Port + " is not after the taken " + HelperProcess.Ports[takenIndex]);
+                    Assert.NotNull(helper.Send("command", "getinfo")["version"]);
+
+                    string output = helper.Output;
+                    foreach (string started in new[] { "AutoServerRefresher started", "Dongle watcher started", "DongleStarter.Start called",
+                                                       "BorrowSync started", "PathSync.Start", "LogonDetector started", "service started" })
+                    {
+                        Assert.Contains(started, output);
+                    }
+
+                    helper.PressKey();
+                    HelperProcess.WaitFor(() => helper.Output.Contains("tranceiver thread exiting") ? 1 : 0, 15);
+                    Assert.Contains("service stopped", helper.Output);
+                    helper.PressKey();
+                    Assert.True(helper.WaitForExit(10000));
+                }
+            }
+            finally
+            {
+                taken.Stop();
+            }
+        }
+
+        [Fact]
+        public void StopCommand_EndsTheListener()
+        {
+            using (HelperProcess helper = new HelperProcess())
+            {
+                Assert.Null(helper.Send("command", "stop"));
+                HelperProcess.WaitFor(() => helper.Output.Contains("tranceiver thread exiting") ? 1 : 0, 15);
+                Assert.Throws<SocketException>(() => helper.Send("command", "getinfo"));
+            }
+        }
+
+        [Fact]
+        public void ServiceMode_RunsUnderMonoService()
+        {
+            using (HelperProcess helper = new HelperProcess(true))
+            {
+                Assert.NotNull(helper.Send("command", "getinfo")["version"]);
+                helper.StopService();
+                Assert.True(helper.WaitForExit(20000), "the service did not stop");
+                Assert.Throws<SocketException>(() => helper.Send("command", "getinfo"));
+            }
+        }
+    }
+}
