@@ -407,5 +407,54 @@ namespace ComCtrlsNet
         /// </summary>
         [DllImport(_USER32FILE, EntryPoint = "MapWindowPoints", ExactSpelling = true, CharSet = CharSet.Auto)]
 		public static extern int MapWindowPoints(nint hWndFrom, nint hWndTo, ref POINT pt, int cPoints);
+
+		[DllImport(_USER32FILE, EntryPoint = "SendMessage", CharSet = CharSet.Auto)]
+		public static extern int SendMessage(IntPtr hWnd, uint msg, int wParam, int lParam);
+
+		[DllImport(_USER32FILE, EntryPoint = "SendMessage", CharSet = CharSet.Auto)]
+		public static extern int SendMessage(IntPtr hWnd, uint msg, int wParam, ref RECT lParam);
+
+		[DllImport(_USER32FILE, EntryPoint = "SendMessage", CharSet = CharSet.Auto)]
+		public static extern int SendMessage(IntPtr hWnd, int msg, ref int wParam, ref int lParam);
+
+		/// <summary>
+		/// Message numbers sent to common controls.
+		/// </summary>
+		public enum SendMessages : uint
+		{
+			TV_FIRST = 0x1100,
+			TVM_GETITEMRECT = TV_FIRST + 4,
+			LVM_FIRST = 0x1000,
+			LVM_GETHEADER = LVM_FIRST + 31
+		}
+
+		public enum WindowsMessages : uint
+		{
+			WM_NOTIFY = 0x004E,
+			WM_HSCROLL = 0x0114,
+			WM_VSCROLL = 0x0115
+		}
+
+		/// <summary>
+		/// The wParam of WM_HSCROLL and WM_VSCROLL.
+		/// </summary>
+		public enum ScrollBarCommands
+		{
+			SB_LINEUP = 0,
+			SB_LINELEFT = 0,
+			SB_LINEDOWN = 1,
+			SB_LINERIGHT = 1,
+			SB_PAGEUP = 2,
+			SB_PAGELEFT = 2,
+			SB_PAGEDOWN = 3,
+			SB_PAGERIGHT = 3,
+			SB_THUMBPOSITION = 4,
+			SB_THUMBTRACK = 5,
+			SB_TOP = 6,
+			SB_LEFT = 6,
+			SB_BOTTOM = 7,
+			SB_RIGHT = 7,
+			SB_ENDSCROLL = 8
+		}
 	}
 }

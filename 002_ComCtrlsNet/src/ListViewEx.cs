@@ -1,0 +1,179 @@
+using System;
+using System.Drawing;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+
+namespace ComCtrlsNet
+{
+	/// <summary>
+	/// A details list view that lets a subclass paint each cell (DoListCustomDrawing with the
+	/// row in nmcd.dwItemSpec and the column in iSubItem), hooks the messages of its column header
+	/// (HeaderHook) and reports its scrolling.
+	/// </summary>
+	public class ListViewEx : ListView
+	{
+		/// <summary>
+		/// Custom draw return value: the cell was painted, skip the default drawing.
+		/// </summary>
+		public const int CDRF_SKIPDEFAULT = 4;
+		public const int CDRF_DODEFAULT = 0;
+
+		private HeaderHook _headerHook;
+
+		/// <summary>
+		/// Subclasses the window of a list view's column header, so a subclass can filter the
+		/// header's messages in WndProc.
+		/// </summary>
+		public class HeaderHook : NativeWindow
+		{
+			protected ListViewEx _listView;
+
+			public HeaderHook(ListViewEx listView)
+			{
+				_listView = listView;
+			}
+
+			public ListViewEx ListView
+			{
+				get { return _listView; }
+			}
+		}
+
+		public ListViewEx()
+		{
+			View = View.Details;
+			FullRowSelect = true;
+			OwnerDraw = true;
+		}
+
+		/// <summary>
+		/// The hook of the column header, once the header window exists.
+		/// </summary>
+		public HeaderHook Header
+		{
+			get { return _headerHook; }
+		}
+
+		/// <summary>
+		/// Paints one cell; returns CDRF_SKIPDEFAULT when it did, CDRF_DODEFAULT to leave the cell
+		/// to the default drawing.
+		/// </summary>
+		protected virtual IntPtr DoListCustomDrawing(ref NMLVCUSTOMDRAW lvcd)
+		{
+			return new IntPtr(CDRF_DODEFAULT);
+		}
+
+		protected virtual HeaderHook CreateHeaderHookInstance()
+		{
+			return new HeaderHook(this);
+		}
+
+		protected virtual void OnHorizontalScroll(EventArgs e)
+		{
+		}
+
+		protected virtual void OnVerticalScroll(EventArgs e)
+		{
+		}
+
+		/// <summary>
+		/// The bounds of a cell in client coordinates.
+		/// </summary>
+		public Rectangle GetSubItemRect(int row, int column)
+		{
+			ListViewItem item = Items[row];
+			if (column > 0 && column < item.SubItems.Count)
+				return item.SubItems[column].Bounds;
+			Rectangle bounds = item.GetBounds(ItemBoundsPortion.Entire);
+			if (Columns.Count > 0)
+				bounds.Width = Columns[0].Width;
+			return bounds;
+		}
+
+		public bool IsRowSelected(int row)
+		{
+			return Items[row].Selected;
+		}
+
+		protected override void OnDrawColumnHeader(DrawListViewColumnHeaderEventArgs e)
+		{
+			e.DrawDefault = true;
+			base.OnDrawColumnHeader(e);
+		}
+
+		protected override void OnDrawItem(DrawListViewItemEventArgs e)
+		{
+			// The cells are painted one by one in OnDrawSubItem.
+			base.OnDrawItem(e);
+		}
+
+		/// <summary>
+		/// Hands each cell to DoListCustomDrawing with a device context of the paint graphics.
+		/// </summary>
+		protected override void OnDrawSubItem(DrawListViewSubItemEventArgs e)
+		{
+			NMLVCUSTOMDRAW lvcd = new NMLVCUSTOMDRAW();
+			lvcd.nmcd.dwItemSpec = e.ItemIndex;
+			lvcd.nmcd.rc = new RECT(e.Bounds);
+			lvcd.iSubItem = e.ColumnIndex;
+			IntPtr result;
+			IntPtr hdc = e.Graphics.GetHdc();
+			try
+			{
+				lvcd.nmcd.hdc = hdc;
+				result = DoListCustomDrawing(ref lvcd);
+			}
+			finally
+			{
+				e.Graphics.ReleaseHdc(hdc);
+			}
+			if (result.ToInt32() != CDRF_SKIPDEFAULT)
+				e.DrawDefault = true;
+			base.OnDrawSubItem(e);
+		}
+
+		protected override void OnHandleCreated(EventArgs e)
+		{
+			base.OnHandleCreated(e);
+			IntPtr header = new IntPtr((long)User32.SendMessage(Handle, (int)User32.SendMessages.LVM_GETHEADER, IntPtr.Zero, IntPtr.Zero));
+			if (header == IntPtr.Zero)
+				header = FindHeaderWindow();
+			if (header != IntPtr.Zero)
+			{
+				_headerHook = CreateHeaderHookInstance();
+				_headerHook.AssignHandle(header);
+			}
+		}
+
+		protected override void OnHandleDestroyed(EventArgs e)
+		{
+			if (_headerHook != null)
+			{
+				_headerHook.ReleaseHandle();
+				_headerHook = null;
+			}
+			base.OnHandleDestroyed(e);
+		}
+
+		/// <summary>
+		/// Where the header is a child control of the list view rather than a native window, its
+		/// handle.
+		/// </summary>
+		private IntPtr FindHeaderWindow()
+		{
+			foreach (Control c in Controls)
+				if (c.GetType().Name.IndexOf("Header", StringComparison.OrdinalIgnoreCase) >= 0)
+					return c.Handle;
+			return IntPtr.Zero;
+		}
+
+		protected override void WndProc(ref Message m)
+		{
+			base.WndProc(ref m);
+			if (m.Msg == (int)User32.WindowsMessages.WM_HSCROLL)
+				OnHorizontalScroll(EventArgs.Empty);
+			else if (m.Msg == (int)User32.WindowsMessages.WM_VSCROLL)
+				OnVerticalScroll(EventArgs.Empty);
+		}
+	}
+}
