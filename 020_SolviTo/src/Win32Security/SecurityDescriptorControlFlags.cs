@@ -1,0 +1,6 @@
+namespace Win32Security
+{
+	public enum SecurityDescriptorControlFlags : ushort
+	{
+	}
+}
