@@ -207,11 +207,13 @@ namespace ComCtrlsNet.GridControlInternals
 		}
 
 		/// <summary>
-		/// Sorts count rows from lowIndex by the given columns and directions.
+		/// Sorts count rows from lowIndex by the given columns and directions, and marks those
+		/// columns as the sort keys.
 		/// </summary>
 		public void Sort(int lowIndex, int count, int[] colIndexes, bool[] ascending)
 		{
 			Sort(lowIndex, count, new RowInfoComparer(Cells, colIndexes, ascending));
+			Cells.Columns.MarkSortedColumns(colIndexes, ascending);
 		}
 
 		/// <summary>
