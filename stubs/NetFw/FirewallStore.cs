@@ -122,16 +122,16 @@ namespace NetFwPublicTypeLib
 
 		bool Set(ref bool field, bool value) { field = value; Root.Save(); return value; }
 
-		public bool AllowInboundEchoRequest { get { return InboundEchoRequest; } set { Set(ref InboundEchoRequest, value); } }
-		public bool AllowInboundMaskRequest { get { return InboundMaskRequest; } set { Set(ref InboundMaskRequest, value); } }
-		public bool AllowInboundRouterRequest { get { return InboundRouterRequest; } set { Set(ref InboundRouterRequest, value); } }
-		public bool AllowInboundTimestampRequest { get { return InboundTimestampRequest; } set { Set(ref InboundTimestampRequest, value); } }
-		public bool AllowOutboundDestinationUnreachable { get { return OutboundDestinationUnreachable; } set { Set(ref OutboundDestinationUnreachable, value); } }
-		public bool AllowOutboundPacketTooBig { get { return OutboundPacketTooBig; } set { Set(ref OutboundPacketTooBig, value); } }
-		public bool AllowOutboundParameterProblem { get { return OutboundParameterProblem; } set { Set(ref OutboundParameterProblem, value); } }
-		public bool AllowOutboundSourceQuench { get { return OutboundSourceQuench; } set { Set(ref OutboundSourceQuench, value); } }
-		public bool AllowOutboundTimeExceeded { get { return OutboundTimeExceeded; } set { Set(ref OutboundTimeExceeded, value); } }
-		public bool AllowRedirect { get { return Redirect; } set { Set(ref Redirect, value); } }
+		[XmlIgnore] public bool AllowInboundEchoRequest { get { return InboundEchoRequest; } set { Set(ref InboundEchoRequest, value); } }
+		[XmlIgnore] public bool AllowInboundMaskRequest { get { return InboundMaskRequest; } set { Set(ref InboundMaskRequest, value); } }
+		[XmlIgnore] public bool AllowInboundRouterRequest { get { return InboundRouterRequest; } set { Set(ref InboundRouterRequest, value); } }
+		[XmlIgnore] public bool AllowInboundTimestampRequest { get { return InboundTimestampRequest; } set { Set(ref InboundTimestampRequest, value); } }
+		[XmlIgnore] public bool AllowOutboundDestinationUnreachable { get { return OutboundDestinationUnreachable; } set { Set(ref OutboundDestinationUnreachable, value); } }
+		[XmlIgnore] public bool AllowOutboundPacketTooBig { get { return OutboundPacketTooBig; } set { Set(ref OutboundPacketTooBig, value); } }
+		[XmlIgnore] public bool AllowOutboundParameterProblem { get { return OutboundParameterProblem; } set { Set(ref OutboundParameterProblem, value); } }
+		[XmlIgnore] public bool AllowOutboundSourceQuench { get { return OutboundSourceQuench; } set { Set(ref OutboundSourceQuench, value); } }
+		[XmlIgnore] public bool AllowOutboundTimeExceeded { get { return OutboundTimeExceeded; } set { Set(ref OutboundTimeExceeded, value); } }
+		[XmlIgnore] public bool AllowRedirect { get { return Redirect; } set { Set(ref Redirect, value); } }
 	}
 
 	public class PortState : NetFwOpenPort
@@ -143,11 +143,11 @@ namespace NetFwPublicTypeLib
 		[XmlAttribute("enabled")] public bool IsEnabled;
 		internal FirewallStore Root;
 
-		public string Name { get { return PortName; } set { PortName = value; Root.Save(); } }
-		public int Port { get { return Number; } set { Number = value; Root.Save(); } }
-		public NET_FW_IP_PROTOCOL_ Protocol { get { return IpProtocol; } set { IpProtocol = value; Root.Save(); } }
-		public NET_FW_SCOPE_ Scope { get { return PortScope; } set { PortScope = value; Root.Save(); } }
-		public bool Enabled { get { return IsEnabled; } set { IsEnabled = value; Root.Save(); } }
+		[XmlIgnore] public string Name { get { return PortName; } set { PortName = value; Root.Save(); } }
+		[XmlIgnore] public int Port { get { return Number; } set { Number = value; Root.Save(); } }
+		[XmlIgnore] public NET_FW_IP_PROTOCOL_ Protocol { get { return IpProtocol; } set { IpProtocol = value; Root.Save(); } }
+		[XmlIgnore] public NET_FW_SCOPE_ Scope { get { return PortScope; } set { PortScope = value; Root.Save(); } }
+		[XmlIgnore] public bool Enabled { get { return IsEnabled; } set { IsEnabled = value; Root.Save(); } }
 	}
 
 	public class AppState : NetFwAuthorizedApplication
@@ -158,10 +158,10 @@ namespace NetFwPublicTypeLib
 		[XmlAttribute("enabled")] public bool IsEnabled;
 		internal FirewallStore Root;
 
-		public string Name { get { return AppName; } set { AppName = value; Root.Save(); } }
-		public string ProcessImageFileName { get { return Image; } set { Image = value; Root.Save(); } }
-		public NET_FW_SCOPE_ Scope { get { return AppScope; } set { AppScope = value; Root.Save(); } }
-		public bool Enabled { get { return IsEnabled; } set { IsEnabled = value; Root.Save(); } }
+		[XmlIgnore] public string Name { get { return AppName; } set { AppName = value; Root.Save(); } }
+		[XmlIgnore] public string ProcessImageFileName { get { return Image; } set { Image = value; Root.Save(); } }
+		[XmlIgnore] public NET_FW_SCOPE_ Scope { get { return AppScope; } set { AppScope = value; Root.Save(); } }
+		[XmlIgnore] public bool Enabled { get { return IsEnabled; } set { IsEnabled = value; Root.Save(); } }
 	}
 
 	public class ServiceState : INetFwService
@@ -170,7 +170,7 @@ namespace NetFwPublicTypeLib
 		[XmlElement("Port")] public List<PortState> Ports = new List<PortState>();
 		internal FirewallStore Root;
 
-		public string Name { get { return ServiceName; } }
+		[XmlIgnore] public string Name { get { return ServiceName; } }
 		public INetFwOpenPorts GloballyOpenPorts { get { return new OpenPorts(Ports, Root); } }
 	}
 

@@ -79,7 +79,7 @@ namespace SolviTo.WFCU
             // The "w" prefix is bound to the WFCU schema namespace below. The XPath then matches
             // PortExceptionList at any depth, whatever prefix the document itself uses.
             string xpath = string.Format( "//{0}:{1}", "w", "PortExceptionList" );
-            nsmgr.AddNamespace( "w", "urn://www.plantfloor.example/schema/2004/WFCU" );
+            nsmgr.AddNamespace( "w", "urn://www.solvito.net/schema/2004/WFCU" );
          
             // With no recorded ports, nothing is logged and the document is not changed.
             if ( HaveWarnings() == true )
@@ -139,14 +139,14 @@ namespace SolviTo.WFCU
                 questionNode = doc.SelectSingleNode(xpath, nsmgr); 
                 if (questionNode != null)
                 {
-                    answerNode = doc.CreateElement("faq", "Question", "urn://www.plantfloor.example/schema/2004/WFCU/Results");
+                    answerNode = doc.CreateElement("faq", "Question", "urn://www.solvito.net/schema/2004/WFCU/Results");
                     answerNode.InnerText = string.Format("{0}: Questionable Input", Identifier);
                     questionNode.PrependChild(answerNode);
                     XmlDocumentFragment answerFragment = doc.CreateDocumentFragment() ;   
                     // Parsing the built markup throws XmlException if any text inserted unescaped
                     // is not well-formed.
                     answerFragment.InnerXml = notificationMessage.ToString();
-                    XmlNode answern = doc.CreateElement("faq", "Answer", "urn://www.plantfloor.example/schema/2004/WFCU/Results") ;
+                    XmlNode answern = doc.CreateElement("faq", "Answer", "urn://www.solvito.net/schema/2004/WFCU/Results") ;
                     answern.AppendChild(answerFragment);
                     answerNode.AppendChild(answern);
                 }
