@@ -122,7 +122,6 @@ namespace ComCtrlsNet
 			m_CurrentPage = page;
 			foreach (WizardPage p in WizardPages)
 				p.Visible = (p == page);
-			page.BringToFront();
 			page.ShowPageData();
 		}
 
