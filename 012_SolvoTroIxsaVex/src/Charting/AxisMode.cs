@@ -9,5 +9,9 @@ namespace SolvoTro.IxsaVex.Charting
         Date = 1,
         ValueLinear = 2,
         ValueLog = 3,
+        Index = Category,
+        Scalar = Category,
+        Position = Category,
+        None = -1,
     }
 }

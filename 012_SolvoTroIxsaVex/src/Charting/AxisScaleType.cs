@@ -7,6 +7,7 @@ namespace SolvoTro.IxsaVex.Charting
     {
         ZeroOrigin = 0,
         BestFit = 1,
-        UserDefined = 2
+        UserDefined = 2,
+        None = ZeroOrigin
     }
 }

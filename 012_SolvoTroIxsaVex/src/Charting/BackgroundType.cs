@@ -12,6 +12,8 @@ namespace SolvoTro.IxsaVex.Charting
         Gradient,
         Image,
         Texture,
-        Pattern
+        Pattern,
+        Solid = Simple,
+        SolidFill = Simple
     }
 }

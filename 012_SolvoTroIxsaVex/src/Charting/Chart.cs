@@ -363,6 +363,37 @@ namespace SolvoTro.IxsaVex.Charting
 
         #region Constructors/Destructors/Cloning
 
+		/// <summary>
+		/// A 2D bar chart with no series, a title, a legend and a grid. The size stays -1 by -1
+		/// until the chart is first sized (see GalriRexChart.InitDefaultSeries).
+		/// </summary>
+		public Chart()
+		{
+			propTemplate = new Template();
+			propChartType = ChartType.Bar2D;
+			CreateBackground();
+			CreateBorder();
+			CreateTitle();
+			CreateLegend();
+			CreateGrid();
+			propOleDBConnect = new OleDBConnect();
+			propOleDBConnect.PropertyChangedEvent += new PropertyObject.PropertyChangedEventHandler(PropertyChangedHandler);
+			propAnnotationList = new AnnotationCollection();
+			propChartEventsToEnable = new ChartEventWrapper();
+			propSeriesDrawingList = new SeriesDrawingCollection();
+			propRunTimeProperties = new PropertyPageEnabler();
+			propImageMapUrl = "";
+			propTooltipText = "Chart";
+			propImageMapExtraString = "";
+			propAutoInvalidate = true;
+			propSize = new Size(-1, -1);
+			propSmoothingMode = SmoothingMode.AntiAlias;
+
+			chartTypeHelper = ChartTypeBase.CreateChartType(propChartType);
+			chartTypeHelper.SetSupportData(SeriesDrawingList, Grid);
+			chartTypeHelper.ActivateAxis(SeriesDrawingList, Grid);
+		}
+
 		~Chart()
 		{
 			UnregisterForEvents();

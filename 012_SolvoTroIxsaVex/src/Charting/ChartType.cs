@@ -12,6 +12,7 @@ namespace SolvoTro.IxsaVex.Charting
 		/// Values step by 10, leaving gaps for new types between existing ones; persisted values
 		/// must not be renumbered.
 		/// </summary>
+		Unset = 0,
 		Area2D = 10,
 		Area3D = 20,
 		AreaStacked2D = 30,

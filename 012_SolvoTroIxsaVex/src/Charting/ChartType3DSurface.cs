@@ -238,7 +238,7 @@ namespace SolvoTro.IxsaVex.Charting
 					val01 - baseY,
 					val11 - baseY,
 					val10 - baseY);
-				marker3DSeriesSurfaceParent.Add (marker3DStackedStratumSurface as Rect3D);
+				marker3DSeriesSurfaceParent.Add ((Rect3D) marker3DStackedStratumSurface);
 			}
 
 			return (marker3DSeriesSurfaceParent);

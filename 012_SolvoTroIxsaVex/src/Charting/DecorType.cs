@@ -9,5 +9,6 @@ namespace SolvoTro.IxsaVex.Charting
         MinorTick = 1,
         GridLine = 2,
         Label = 3,
+        Tick = MajorTick,
     }
 }

@@ -15,6 +15,7 @@ namespace SolvoTro.IxsaVex.Charting
 		CenterBottom,
 		RightTop,
 		RightCenter,
-		RightBottom
+		RightBottom,
+		Left = LeftCenter
     }
 }

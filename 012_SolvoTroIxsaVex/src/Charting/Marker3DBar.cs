@@ -167,7 +167,7 @@ namespace SolvoTro.IxsaVex.Charting
         /// <summary>
         /// Hands out the inner Rect3D itself; changes made through it change this bar.
         /// </summary>
-        static public explicit operator Rect3D(Marker3DBar marker3DBar)
+        static public implicit operator Rect3D(Marker3DBar marker3DBar)
         {
             return marker3DBar.rect3D;
         }

@@ -61,7 +61,7 @@ namespace SolvoTro.IxsaVex.Charting
 		/// </summary>
 		/// <param name="marker3DLabelHost">the object</param>
 		/// <returns>rect 3d</returns>
-		public static explicit operator Rect3D (Marker3DLabelHost marker3DLabelHost) {
+		public static implicit operator Rect3D (Marker3DLabelHost marker3DLabelHost) {
 			// Hands out the stepper itself as a Rect3D, not a copy.
 			return marker3DLabelHost.rect3D;
 		}
@@ -280,7 +280,7 @@ namespace SolvoTro.IxsaVex.Charting
 			// On a normal-mode X axis the step value is truncated to an int and treated as a
 			// sorted data point position, so the label comes from the data point. Other axes
 			// format the value itself.
-			if ((AxisTypes.X3D == axis.GetAxisType()) &&(axis.AxisMode ==Axis3DNumberHandling.Normal)) {
+			if ((AxisTypes.X3D == axis.GetAxisType()) &&(axis.AxisMode ==AxisMode.Category)) {
 				int dataPtIndex = ((Axis3DX) axis).GetSortedDataPoint( (int) val );
 				lbl = axis.GetLabel( dataPtIndex );
 			}

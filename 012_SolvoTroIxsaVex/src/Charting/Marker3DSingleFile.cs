@@ -54,6 +54,18 @@ namespace SolvoTro.IxsaVex.Charting
         }
 
         // **************************************************************
+        // Set Hugger (the outer cage whose thick edges the hugged inner cage draws)
+        // **************************************************************
+        public void SetHugger(Rect3DHugger rectHugger)
+        {
+            Rect3DHugged hugged = rect3D as Rect3DHugged;
+            if (hugged != null)
+            {
+                hugged.SetHugger(rectHugger);
+            }
+        }
+
+        // **************************************************************
         // Create a Subordinate Section
         // **************************************************************
         public Marker3DSingleFile CreateSubordindateSection(int nthSection, int totalSections, 

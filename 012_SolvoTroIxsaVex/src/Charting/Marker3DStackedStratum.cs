@@ -91,7 +91,7 @@ namespace SolvoTro.IxsaVex.Charting
 		/// </summary>
 		/// <param name="marker3DStratumStack">the stratum stack</param>
 		/// <returns>the rect3d reference</returns>
-		public static explicit operator Rect3D (Marker3DStackedStratum marker3DStratumStack) {
+		public static implicit operator Rect3D (Marker3DStackedStratum marker3DStratumStack) {
 			// Hands out the stack itself as a Rect3D.
 			return marker3DStratumStack.stack3D;
 		}

@@ -90,7 +90,7 @@ namespace SolvoTro.IxsaVex.Charting
 		/// </summary>
 		/// <param name="marker3DStratumStackCoop">the stratum stack</param>
 		/// <returns>the rect3d reference</returns>
-		public static explicit operator Rect3D (Marker3DStratumStackCoop marker3DStratumStackCoop) {
+		public static implicit operator Rect3D (Marker3DStratumStackCoop marker3DStratumStackCoop) {
 			// Hands out the coop stack itself as a Rect3D.
 			return marker3DStratumStackCoop.stack3D;
 		}

@@ -19,6 +19,8 @@ namespace SolvoTro.IxsaVex.Charting
         HighLow,
         CandleStick,
         Bubble,
-        Polar
+        Polar,
+        Automatic = CurChartType,
+        None = CurChartType
     }
 }

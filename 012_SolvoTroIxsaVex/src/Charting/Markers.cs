@@ -52,6 +52,58 @@ namespace SolvoTro.IxsaVex.Charting {
         int                         pieLayer;
 
     /// <summary>
+    /// One slice of a tilted pie: the circle of the radius about center is squashed to ratio of
+    /// its height and raised thickness pixels; startAngle and angleSpan are degrees on the
+    /// circle. Layer 0 until SetPieLayer says otherwise. A data point without a fill of its own
+    /// gets the next default colour by its index.
+    /// </summary>
+    public Marker3DPie(Grid grid, SeriesDrawing wrapper, int dataPointIndex, System.Drawing.PointF center, float radius,
+        float startAngle, float angleSpan, float value, float explodeDistance, int thickness, float ratio,
+        System.Collections.ArrayList markerLabelData)
+        : base(grid, wrapper, dataPointIndex, center, TextPainter.LabelPosition.Center, markerLabelData)
+    {
+        this.pieCenter = center;
+        this.pieRadius = radius;
+        this.startAngle = startAngle;
+        this.angleSpan = angleSpan;
+        this.markerValue = value;
+        this.explodeDistance = explodeDistance;
+        this.pieThickness = System.Math.Max(1, thickness);
+        this.pieRatio = ratio;
+        this.pieRect = new System.Drawing.RectangleF(center.X - radius, center.Y - radius * ratio, 2 * radius, 2 * radius * ratio);
+        this.centerAngle = (startAngle + angleSpan / 2.0f) * (float)(System.Math.PI / 180.0);
+        this.centerAngleRotated = startAngle + angleSpan / 2.0f;
+        this.startEndAngle = startAngle + angleSpan;
+        this.isClockwise = true;
+
+        // The drawn (screen) angles of the squashed circle: atan2(ratio * sin, cos).
+        float screenStart = ScreenAngle(startAngle);
+        float screenEnd = ScreenAngle(startAngle + angleSpan);
+        float span = screenEnd - screenStart;
+        while (span < 0) span += 360.0f;
+        if (angleSpan >= 360.0f) span = 360.0f;
+        this.startAngleRotated = screenStart;
+        this.angleSpanRotated = span;
+
+        double a1 = startAngle * System.Math.PI / 180.0, a2 = this.startEndAngle * System.Math.PI / 180.0;
+        this.spanStartPoint = new System.Drawing.PointF((float)(System.Math.Cos(a1) * radius), (float)(System.Math.Sin(a1) * radius * ratio));
+        this.spanEndPoint = new System.Drawing.PointF((float)(System.Math.Cos(a2) * radius), (float)(System.Math.Sin(a2) * radius * ratio));
+        this.piePath = new System.Drawing.Drawing2D.GraphicsPath();
+        if (wrapper.GetDataPointMarkerFillSpecified(dataPointIndex))
+            this.sliceFill = wrapper.GetDataPointMarkerFill(dataPointIndex);
+        else
+            this.sliceFill = new Background(0, DefaultColors.GetNextColor(dataPointIndex));
+    }
+
+    private float ScreenAngle(float circleAngle)
+    {
+        double a = circleAngle * System.Math.PI / 180.0;
+        double screen = System.Math.Atan2(pieRatio * System.Math.Sin(a), System.Math.Cos(a)) * 180.0 / System.Math.PI;
+        if (screen < 0) screen += 360.0;
+        return (float)screen;
+    }
+
+    /// <summary>
     /// this method is invoked by the framework; do not call it directly
     /// </summary>
     public override System.Drawing.PointF GetSymbolPoint()
@@ -913,6 +965,66 @@ public class SeriesMarker2DAreaStacked : SeriesMarker2DArea {
     }
 
     /// <summary>
+    /// Stacks this series' Y values onto fBase (value units, one entry per plotted point) and
+    /// raises fBase by them; the area runs along the new tops and back along the old base.
+    /// </summary>
+    public void GenerateStackedDrawingObjects(float[] fBase, int startDataPoint, int endDataPoint)
+    {
+        int startAt, endAt, totalPoints;
+        CalcDataPointRange(startDataPoint, endDataPoint, out startAt, out endAt, out totalPoints);
+        double[] values = new double[System.Math.Max(totalPoints, 0)];
+        for (int row = 0; row < values.Length; row++){
+            values[row] = this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, this.axisX.GetSortedDataPoint(row+startAt));
+        }
+        GenerateStackedArea(values, fBase, startAt);
+    }
+
+    /// <summary>
+    /// Builds the area and one label marker per point from the values stacked on fBase; a
+    /// floating chart's first series only raises the base.
+    /// </summary>
+    protected void GenerateStackedArea(double[] values, float[] fBase, int startAt)
+    {
+        try{
+            int count = System.Math.Min(values.Length, fBase.Length);
+            System.Drawing.PointF[] top = new System.Drawing.PointF[count];
+            System.Drawing.PointF[] bottom = new System.Drawing.PointF[count];
+            for (int row = 0; row < count; row++){
+                float x;
+                if (AxisMode.Scalar == axisX.AxisMode){
+                    x = (float)this.axisX.TransformPoint((float)(row+startAt));
+                }else{
+                    x = (float)this.axisX.TransformPoint(this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.X, row+startAt));
+                }
+                double lower = fBase[row];
+                double upper = lower + values[row];
+                fBase[row] = (float)upper;
+                top[row] = new System.Drawing.PointF(x, (float)this.axisY.TransformPoint(upper));
+                bottom[row] = new System.Drawing.PointF(x, (float)this.axisY.TransformPoint(lower));
+            }
+            if (IsFloating() && 1 == this.seriesNumber){
+                return;
+            }
+            this.seriesArea.Reset();
+            if (count > 0){
+                System.Drawing.PointF[] outline = new System.Drawing.PointF[2 * count];
+                for (int row = 0; row < count; row++){
+                    outline[row] = top[row];
+                    outline[2 * count - 1 - row] = bottom[row];
+                }
+                this.seriesArea.AddPolygon(outline);
+            }
+            for (int row = 0; row < count; row++){
+                System.Collections.ArrayList markerLabelData = new System.Collections.ArrayList();
+                CreateMarkerLabel(values[row], this.seriesDrawing, this.axisY, markerLabelData);
+                Marker2DArea marker = new Marker2DArea(this.grid, this.seriesDrawing, this.axisX.GetSortedDataPoint(row+startAt), top[row], TextPainter.LabelPosition.Center, markerLabelData, (top[row].Y + bottom[row].Y) / 2);
+                this.markerList.Add(marker);
+            }
+        }catch(System.Exception){
+        }
+    }
+
+    /// <summary>
     /// this method is invoked by the framework; do not call it directly
     /// </summary>
     public override void GenerateDrawingObjects(int startDataPoint, int endDataPoint)
@@ -999,6 +1111,16 @@ public class SeriesMarker2DAreaStackedPercent : SeriesMarker2DAreaStacked {
     /// </summary>
     public SeriesMarker2DAreaStackedPercent(Grid grid, SeriesDrawing wrapper, System.Collections.Hashtable axisMap, int nthSeries, int totalSeries) : base(grid, wrapper, axisMap, nthSeries, totalSeries)
     {
+    }
+
+    /// <summary>
+    /// Stacks this series' percentages (one per plotted point) onto fBase.
+    /// </summary>
+    public void GeneratePercentAreaMarker(double[] percentVal, float[] fBase, int startDataPoint, int endDataPoint)
+    {
+        int startAt, endAt, totalPoints;
+        CalcDataPointRange(startDataPoint, endDataPoint, out startAt, out endAt, out totalPoints);
+        GenerateStackedArea(percentVal, fBase, startAt);
     }
 
     /// <summary>
@@ -1334,6 +1456,61 @@ public class SeriesMarker2DBarStacked : SeriesMarker2DBar {
     /// </summary>
     public SeriesMarker2DBarStacked(Grid grid, SeriesDrawing wrapper, System.Collections.Hashtable axisMap, int nthSeries, int totalSeries) : base(grid, wrapper, axisMap, nthSeries, totalSeries)
     {
+    }
+
+    /// <summary>
+    /// Stacks one bar segment per point onto fBase (value units) and raises fBase by it; the
+    /// segments take the whole usable width of the category. A floating chart's first series
+    /// only raises the base. On a vertical X axis the bars run across.
+    /// </summary>
+    public void GenerateStackedDrawingObjects(float[] fBase, int startDataPoint, int endDataPoint)
+    {
+        try{
+            int startAt, endAt, totalPoints;
+            CalcDataPointRange(startDataPoint, endDataPoint, out startAt, out endAt, out totalPoints);
+            bool horizontal = !this.axisX.IsAxisHorizontal();
+            float units = CalculateUsableGapWidth();
+            int count = System.Math.Min(totalPoints, fBase.Length);
+            for (int row = 0; row < count; row++){
+                int dataPoint = this.axisX.GetSortedDataPoint(row+startAt);
+                double yVal = this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, dataPoint);
+                double lower = fBase[row];
+                double upper = lower + yVal;
+                fBase[row] = (float)upper;
+                if (IsFloating() && 1 == this.seriesNumber){
+                    continue;
+                }
+
+                System.Collections.ArrayList markerLabelData = new System.Collections.ArrayList();
+                float pos;
+                if (AxisMode.Scalar == axisX.AxisMode){
+                    pos = (float)this.axisX.TransformPoint((float)(row+startAt));
+                }else{
+                    double xVal = this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.X, row+startAt);
+                    pos = (float)this.axisX.TransformPoint(xVal);
+                    CreateMarkerLabel(xVal, this.seriesDrawing, this.axisX, markerLabelData);
+                }
+                CreateMarkerLabel(yVal, this.seriesDrawing, this.axisY, markerLabelData);
+                float pLower = (float)this.axisY.TransformPoint(lower);
+                float pUpper = (float)this.axisY.TransformPoint(upper);
+                if (float.IsNaN(pos) || float.IsInfinity(pos) || float.IsNaN(pUpper) || float.IsInfinity(pUpper)){
+                    continue;
+                }
+
+                System.Drawing.PointF barPt;
+                System.Drawing.RectangleF barRect;
+                if (horizontal){
+                    barPt = new System.Drawing.PointF(pUpper, pos);
+                    barRect = new System.Drawing.RectangleF(System.Math.Min(pLower, pUpper), pos - units/2, System.Math.Abs(pUpper - pLower), units);
+                }else{
+                    barPt = new System.Drawing.PointF(pos, pUpper);
+                    barRect = new System.Drawing.RectangleF(pos - units/2, System.Math.Min(pLower, pUpper), units, System.Math.Abs(pUpper - pLower));
+                }
+                Marker2DBar bar = new Marker2DBar(this.grid, this.seriesDrawing, dataPoint, barPt, barRect, TextPainter.LabelPosition.Center, markerLabelData);
+                this.markerList.Add(bar);
+            }
+        }catch(System.Exception){
+        }
     }
 
     /// <summary>

@@ -7,6 +7,8 @@ namespace SolvoTro.IxsaVex.Charting
         /// </summary>
         ThroughAxis = 0,
         InsideAxis,
-        OutsideAxis
+        OutsideAxis,
+        Both = ThroughAxis,
+        OnAxis = ThroughAxis
     }
 }

@@ -7,6 +7,7 @@ namespace SolvoTro.IxsaVex.Charting
         /// </summary>
         Off = 0,
         OnStartAtZero,
-        OnStartAtMinValue
+        OnStartAtMinValue,
+        OnNearestInterval = OnStartAtZero
     }
 }

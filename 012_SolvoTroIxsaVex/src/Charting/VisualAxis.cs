@@ -651,7 +651,7 @@ namespace SolvoTro.IxsaVex.Charting
 					// On a position-mode X axis the value is truncated to an int and mapped
 					// through the sorted data points, so the label comes from the record at that
 					// place and not from the raw value.
-					if( (axis.GetAxisType() == AxisType.XAxis) && ((Axis2DLinear)axis).AxisMode == AxisMode.Position )
+					if( (axis.GetAxisType() == AxisTypes.X) && ((Axis2DLinear)axis).AxisMode == AxisMode.Position )
 					{
 						int recIndex;
 						recIndex = ((AxisX)axis).GetSortedDataPoint((int)curValue);// returns the index into the sorter

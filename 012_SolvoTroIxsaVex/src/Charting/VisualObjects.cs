@@ -856,6 +856,16 @@ namespace SolvoTro.IxsaVex.Charting
 		internal Point centerPoint;
 
 		/// <summary>
+		/// The ring drawn in axisRect, hit-tested within hitTestRegion.
+		/// </summary>
+		public AxisVisual2DAngular(AxisBase axis, Rectangle axisRect, System.Drawing.Region hitTestRegion) : base(axis)
+		{
+			this.axisRect = axisRect;
+			this.hitTestRegion = hitTestRegion;
+			this.centerPoint = new Point(axisRect.X + axisRect.Width / 2, axisRect.Y + axisRect.Height / 2);
+		}
+
+		/// <summary>
 		/// Draws the circular axis and, unless ticks are turned off, its tick marks.
 		/// </summary>
 		/// <param name="e">The paint event args.</param>

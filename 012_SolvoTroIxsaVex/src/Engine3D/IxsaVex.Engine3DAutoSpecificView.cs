@@ -15,6 +15,45 @@ namespace SolvoTro.IxsaVex.Engine3D
 		private RectangleF rectViewport;
 		private RectangleF boundingProjection;
 
+		/// <summary>
+		/// A view from the angles (degrees) that centres the cage on the origin, scales it by
+		/// ptScale and fits the projection of its eight corners into the viewport. The eye of a
+		/// perspective view stands three cage diagonals away.
+		/// </summary>
+		public Transform3DAutoSpecificView(float theta, float phi, float gamma, Projection projection,
+			Rect3D cage, RectangleF rectViewport, Pt3D ptScale)
+			: base(theta, phi, gamma, 0.0f, EyeDistance(cage, ptScale), projection)
+		{
+			this.rectViewport = rectViewport;
+			Pt3D origin = cage.GetOrigin();
+			preTransMatrix = new Pt3D(-(origin.X + cage.GetWidth() / 2), -(origin.Y + cage.GetHeight() / 2),
+				-(origin.Z + cage.GetDepth() / 2));
+			scalePoint = ptScale;
+
+			float minX = float.MaxValue, minY = float.MaxValue, maxX = float.MinValue, maxY = float.MinValue;
+			for (int i = 0; i < 8; i++)
+			{
+				Pt3D corner = new Pt3D(origin.X + ((i & 1) != 0 ? cage.GetWidth() : 0),
+					origin.Y + ((i & 2) != 0 ? cage.GetHeight() : 0),
+					origin.Z + ((i & 4) != 0 ? cage.GetDepth() : 0));
+				PointF p;
+				TransformWC3DToVRC3D(ref corner);
+				if (projectionType == Projection.Perspective)
+					TransformToVRC2dPerspective(ref corner, out p);
+				else
+					TransformToVRC2dAxonometric(ref corner, out p);
+				minX = Math.Min(minX, p.X); maxX = Math.Max(maxX, p.X);
+				minY = Math.Min(minY, p.Y); maxY = Math.Max(maxY, p.Y);
+			}
+			boundingProjection = new RectangleF(minX, minY, Math.Max(maxX - minX, 1e-6f), Math.Max(maxY - minY, 1e-6f));
+		}
+
+		private static float EyeDistance(Rect3D cage, Pt3D ptScale)
+		{
+			float w = cage.GetWidth() * ptScale.X, h = cage.GetHeight() * ptScale.Y, d = cage.GetDepth() * ptScale.Z;
+			return 3.0f * (float)Math.Sqrt(w * w + h * h + d * d) + 1.0f;
+		}
+
 		public override void TransformVRC3DToVRC2d(ref Pt3D ptSrc, out PointF ptDest)
 		{
 			PointF[] vrcPt = new PointF[1];

@@ -111,6 +111,47 @@ namespace SolvoTro.IxsaVex.Engine3D
 			Polygons[5].EdgeIds[2] = 10; Polygons[5].EdgeIds[3] = 11;
 		}
 		
+		// Set the origin and size and rebuild the logical vertices: 0-3 the bottom ring at
+		// the origin's Y (0 left-back, 1 right-back, 2 right-front, 3 left-front, the back at the
+		// origin's Z), 4-7 the top ring above them.
+		public void EstablishExtents(ref Pt3D originPoint, float width, float height, float depth)
+		{
+			this.originPoint = originPoint;
+			this.width = width;
+			this.height = height;
+			this.depth = depth;
+
+			float x0 = originPoint.X, y0 = originPoint.Y, z0 = originPoint.Z;
+			float x1 = x0 + width, y1 = y0 + height, z1 = z0 + depth;
+
+			VerticesLog[0] = new Pt3D(x0, y0, z0);
+			VerticesLog[1] = new Pt3D(x1, y0, z0);
+			VerticesLog[2] = new Pt3D(x1, y0, z1);
+			VerticesLog[3] = new Pt3D(x0, y0, z1);
+			for (int i = 0; i < 4; i++)
+			{
+				VerticesLog[i + 4] = new Pt3D(VerticesLog[i].X, y1, VerticesLog[i].Z);
+			}
+		}
+
+		// Outward unit normal of each face, in the current order of the Polygons array (which
+		// the depth sort changes), so index i is the normal of Polygons[i].
+		protected void SetSurfaceNormals(Pt3D[] ptSurfaceNormals)
+		{
+			for (int i = 0; i < Polygons.Length; i++)
+			{
+				switch (Polygons[i].Surface)
+				{
+					case Surface.Bottom: ptSurfaceNormals[i] = new Pt3D(0.0f, -1.0f, 0.0f); break;
+					case Surface.Back:   ptSurfaceNormals[i] = new Pt3D(0.0f, 0.0f, -1.0f); break;
+					case Surface.Right:  ptSurfaceNormals[i] = new Pt3D(1.0f, 0.0f, 0.0f); break;
+					case Surface.Front:  ptSurfaceNormals[i] = new Pt3D(0.0f, 0.0f, 1.0f); break;
+					case Surface.Left:   ptSurfaceNormals[i] = new Pt3D(-1.0f, 0.0f, 0.0f); break;
+					default:             ptSurfaceNormals[i] = new Pt3D(0.0f, 1.0f, 0.0f); break;
+				}
+			}
+		}
+
 		// Return the width of the figure.
 		public override float GetWidth()
 		{

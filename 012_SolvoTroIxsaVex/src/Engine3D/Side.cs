@@ -6,6 +6,8 @@ namespace SolvoTro.IxsaVex.Engine3D
         /// Interior is 0, the default.
         /// </summary>
         Interior = 0,
-        Exterior = 1
+        Exterior = 1,
+        towards = Exterior,
+        away = Interior
 	}
 }

@@ -10,6 +10,7 @@ namespace SolvoTro.IxsaVex.Engine3D
 		Right = 2,
 		Front = 3,
 		Left = 4,
-		Top = 5
+		Top = 5,
+		Size = 6
 	}
 }

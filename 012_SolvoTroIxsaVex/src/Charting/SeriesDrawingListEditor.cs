@@ -1,0 +1,34 @@
+using System;
+using System.ComponentModel;
+using System.Drawing.Design;
+using System.Windows.Forms;
+using System.Windows.Forms.Design;
+
+namespace SolvoTro.IxsaVex.Charting
+{
+	/// <summary>
+	/// Edits the items of the list in a property grid dialog (all items at once).
+	/// </summary>
+	public class SeriesDrawingListEditor : System.Drawing.Design.UITypeEditor
+	{
+		public override UITypeEditorEditStyle GetEditStyle(ITypeDescriptorContext pContext)
+		{
+			return UITypeEditorEditStyle.Modal;
+		}
+
+		public override object EditValue(ITypeDescriptorContext pContext, IServiceProvider pProvider, object pValue)
+		{
+			if (pValue == null || pProvider == null)
+				return pValue;
+			IWindowsFormsEditorService edSvc = (IWindowsFormsEditorService)pProvider.GetService(typeof(IWindowsFormsEditorService));
+			if (edSvc != null)
+			{
+				PropertyGridForm wdlg = new PropertyGridForm();
+				wdlg.context = pContext;
+				wdlg.propertyGrid1.SelectedObjects = ((System.Collections.ICollection)pValue).Count > 0 ? new System.Collections.ArrayList((System.Collections.ICollection)pValue).ToArray() : new object[0];
+				edSvc.ShowDialog(wdlg);
+			}
+			return pValue;
+		}
+	}
+}
