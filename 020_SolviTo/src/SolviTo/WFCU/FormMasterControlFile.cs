@@ -134,7 +134,7 @@ namespace SolviTo.WFCU
                         bOKICMP = CompareICMPSettings(xdCompare, nsmgrCompare);
   
                         //build list of only DCOM related items if any file indicates DCOM configuration was detected
-                        bKeepDcom = bKeepDcom || CheckForDCOM(xdCompare, nsmgrCompare);
+                        bKeepDcom = CheckForDCOM(xdCompare, nsmgrCompare) || bKeepDcom;
 
 
                         //keep track of the iis settings, if any gets set it remains.
