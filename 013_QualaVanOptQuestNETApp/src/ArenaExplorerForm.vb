@@ -55,11 +55,11 @@ Public Class ArenaExplorerForm
         Return New ArenaSolutionForm(Me)
     End Function
 
-    Protected Overrides Function CreateOneSolutionForm(ByVal solution As Integer, ByVal opt As OptQuestNET.Optimization) As DisplayOneSolutionForm
+    Protected Overrides Function CreateOneSolutionForm(ByVal solution As Integer, ByVal opt As Optimization) As DisplayOneSolutionForm
         Return New ArenaDisplayOneSolutionForm(Me, m_ProblemDefn, solution, opt)
     End Function
 
-    Protected Overrides Function CreatePostOptimizationForm(ByVal opt As OptQuestNET.Optimization) As PostOptimizationForm
+    Protected Overrides Function CreatePostOptimizationForm(ByVal opt As Optimization) As PostOptimizationForm
         Return New ArenaPostOptimizationForm(Me, m_ProblemDefn, opt)
     End Function
 

@@ -156,7 +156,7 @@ Partial Public Class ExplorerForm
             m_minChildWidth = 460
 
             ' establish a connection to the simulation engine
-            m_simIF = New QualaVan.OptQuestNET.SimulationIF(m_ProblemDefn)
+            m_simIF = New SimulationIF(m_ProblemDefn)
             ' Must connect before the start-up form is built, because DemoVersion is read from
             ' m_simIF just below.
             m_simIF.Connect()

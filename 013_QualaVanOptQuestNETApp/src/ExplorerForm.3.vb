@@ -14,15 +14,15 @@ Partial Public Class ExplorerForm
     '
     '=======================================================================
 
-    Protected m_SuggestionsNodeIndex As Integer
-    Protected m_OutputsNodeIndex As Integer
-    Protected m_ConstraintsNodeIndex As Integer
-    Protected m_ObjectivesNodeIndex As Integer
-    Protected m_OptionsNodeIndex As Integer
-    Protected m_SolutionsNodeIndex As Integer
-    Protected m_PostOptNodeIndex As Integer
-    Protected m_AdvOptNodeIndex As Integer
-    Protected m_EFNodeIndex As Integer
+    'Protected m_SuggestionsNodeIndex As Integer
+    'Protected m_OutputsNodeIndex As Integer
+    'Protected m_ConstraintsNodeIndex As Integer
+    'Protected m_ObjectivesNodeIndex As Integer
+    'Protected m_OptionsNodeIndex As Integer
+    'Protected m_SolutionsNodeIndex As Integer
+    'Protected m_PostOptNodeIndex As Integer
+    'Protected m_AdvOptNodeIndex As Integer
+    'Protected m_EFNodeIndex As Integer
 
     ' ======================================================================
     '

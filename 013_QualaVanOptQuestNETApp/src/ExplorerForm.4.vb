@@ -494,7 +494,7 @@ Partial Public Class ExplorerForm
 
 
     Public Sub RunOptimization()
-        Dim rm As New ResourceManager(ExplorerForm.MyStrings, Me.GetType().Assembly)
+        Dim rm As New ResourceManager(MyStrings, Me.GetType().Assembly)
         Try
 
             If m_ProblemDefn Is Nothing Then
@@ -566,7 +566,7 @@ Partial Public Class ExplorerForm
         ' Nothing happens unless an optimization is in progress. Answering No leaves the run
         ' untouched.
         If OptInProgress Then
-            rm = New System.Resources.ResourceManager(ExplorerForm.MyStrings, Me.GetType().Assembly)
+            rm = New System.Resources.ResourceManager(MyStrings, Me.GetType().Assembly)
             If MessageBox.Show(rm.GetString("STR_STOPOPT"), "", _
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question) = Windows.Forms.DialogResult.Yes Then
                 m_opt.UserStoppedOpt = True
@@ -582,7 +582,7 @@ Partial Public Class ExplorerForm
         ' exception occurs, the function returns False, the Boolean default.
         Try
             isValid = True
-            rm = New ResourceManager(ExplorerForm.MyStrings, Me.GetType().Assembly)
+            rm = New ResourceManager(MyStrings, Me.GetType().Assembly)
             'Verify a valid problem
             If m_ProblemDefn.VariableCount() = 0 Then
                 MessageBox.Show(rm.GetString("STR_NOVARIABLES"), rm.GetString("STR_ERROR"), MessageBoxButtons.OK, _
@@ -657,7 +657,7 @@ Partial Public Class ExplorerForm
         Dim startTime As DateTime
 
         Try
-            rm = New ResourceManager(ExplorerForm.MyStrings, Me.GetType().Assembly)
+            rm = New ResourceManager(MyStrings, Me.GetType().Assembly)
             If OptInProgress Then
                 MessageBox.Show(rm.GetString("STR_OPTINPROGRESS"), "", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
@@ -806,7 +806,7 @@ Partial Public Class ExplorerForm
                 DisplayProblem()
                 m_LoadFileForm.Close()
                 m_LoadFileForm = Nothing
-                rm = New ResourceManager(ExplorerForm.MyStrings, Me.GetType().Assembly)
+                rm = New ResourceManager(MyStrings, Me.GetType().Assembly)
                 Me.Text = Application.ProductName & "  [" & CurrentFile & "]"
                 TreeView1.Visible = True
                 EnableMenusAndToolbar(ExplorerState.EXP_EDIT)

@@ -249,6 +249,9 @@ Partial Public Class ExplorerForm
         EXP_LOADPROBLEM
         EXP_EDIT
         EXP_OPTIMIZE
+        EXP_BASESIMLOADING = EXP_LOADPROBLEM
+        EXP_BASESIMLOADED = EXP_EDIT
+        EXP_OPTIMIZING = EXP_OPTIMIZE
     End Enum
 End Class
 

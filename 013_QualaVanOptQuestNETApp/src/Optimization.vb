@@ -126,6 +126,7 @@ Public Class Optimization
         End Get
         Set(ByVal value As Boolean)
             _userStoppedOpt = value
+            If value Then StopOptimization()
         End Set
     End Property
 
@@ -329,18 +330,18 @@ Public Class Optimization
             For Each var As DecisionVariable In varList
                 If var.Included Then
                     Select Case (var.Type)
-                        Case DecisionVariable.VariableType.BinaryV
+                        Case DecisionVariable.VariableType.VARBINARY
                             var.OptQuestVar = New COptQuestBinaryVariable(var.BracketedName)
-                        Case DecisionVariable.VariableType.ContinuousV
+                        Case DecisionVariable.VariableType.VARCONTINUOUS
                             var.OptQuestVar = New COptQuestContinuousVariable(var.BracketedName, var.LowerBound, var.UpperBound)
-                        Case DecisionVariable.VariableType.DesignV
+                        Case DecisionVariable.VariableType.VARDESIGN
                             var.OptQuestVar = New COptQuestDesignVariable(var.BracketedName, var.LowerBound, var.UpperBound, var.DiscreteStepSize)
-                        Case DecisionVariable.VariableType.DiscreteV
+                        Case DecisionVariable.VariableType.VARDISCRETE
                             var.OptQuestVar = New COptQuestDiscreteVariable(var.BracketedName, var.LowerBound, var.UpperBound, var.DiscreteStepSize)
-                        Case DecisionVariable.VariableType.IntegerV
+                        Case DecisionVariable.VariableType.VARINTEGER
                             ' CInt rounds to even, so bounds 2.5 and 3.5 become 2 and 4.
                             var.OptQuestVar = New COptQuestIntegerVariable(var.BracketedName, CInt(var.LowerBound), CInt(var.UpperBound))
-                        Case DecisionVariable.VariableType.PermuationV
+                        Case DecisionVariable.VariableType.VARPERMUTATION
                             var.OptQuestVar = New COptQuestPermutationVariable(var.BracketedName)
                     End Select
                     MyBase.AddVariable(var.OptQuestVar)

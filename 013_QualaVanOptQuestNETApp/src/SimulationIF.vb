@@ -370,19 +370,19 @@ Public Class SimulationIF
                 If outputVar.Included Then
                     Dim symbolNum As Integer = outputVar.SimulationOutput.SymbolNumber
                     Select Case outputVar.SimulationOutput.ResponseType
-                        Case SimulationOutput.SimulationOutputType.COUNT
+                        Case SimulationOutput.SimulationOutputType.COUNTER
                             val = model.CounterValue(symbolNum)
                         Case SimulationOutput.SimulationOutputType.CSTAT
                             val = model.CStatAverage(symbolNum)
                         Case SimulationOutput.SimulationOutputType.DSTAT
                             val = model.DStatAverage(symbolNum)
-                        Case SimulationOutput.SimulationOutputType.EXPRESSION
+                        Case SimulationOutput.SimulationOutputType.OUTPUT
                             val = model.OutputStatisticValue(symbolNum)
                         Case SimulationOutput.SimulationOutputType.TALLY
                             val = model.TallyAverage(symbolNum)
-                        Case SimulationOutput.SimulationOutputType.VBAARRAY
+                        Case SimulationOutput.SimulationOutputType.VARIABLE
                             val = model.VariableArrayValue(symbolNum)
-                        Case SimulationOutput.SimulationOutputType.VBAVARIABLE
+                        Case SimulationOutput.SimulationOutputType.UNKNOWN
                             ' VBAVARIABLE outputs are rejected, and the exception is shown,
                             ' flagged as a simulation error and rethrown.
                             Throw New Exception("SimIF.GetOutputVariableValues(): Bad output var type")

@@ -148,7 +148,7 @@ Public Class UndoObject
         End Set
     End Property
 
-    Public Property UndoObject() As Object
+    Public Property Data() As Object
         Get
             Return _undoObject
         End Get
