@@ -156,15 +156,15 @@ namespace ComCtrlsNet
 		}
 
 		/// <summary>
-		/// Where the header is a child control of the list view rather than a native window, its
-		/// handle.
+		/// Where LVM_GETHEADER gets no answer (Mono's managed list view), the header is a child
+		/// control that the list view keeps in a private field; its window handle.
 		/// </summary>
 		private IntPtr FindHeaderWindow()
 		{
-			foreach (Control c in Controls)
-				if (c.GetType().Name.IndexOf("Header", StringComparison.OrdinalIgnoreCase) >= 0)
-					return c.Handle;
-			return IntPtr.Zero;
+			System.Reflection.FieldInfo field = typeof(ListView).GetField("header_control",
+				System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+			Control header = field == null ? null : field.GetValue(this) as Control;
+			return header == null ? IntPtr.Zero : header.Handle;
 		}
 
 		protected override void WndProc(ref Message m)

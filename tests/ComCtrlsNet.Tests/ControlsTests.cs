@@ -256,13 +256,34 @@ namespace ComCtrlsNet.Tests
                 Assert.True(list.IsRowSelected(1));
                 Assert.False(list.IsRowSelected(0));
                 Assert.Equal(list.Items[1].SubItems[1].Bounds, list.GetSubItemRect(1, 1));
-                Assert.NotNull(list.Header);
+                CountingHook hook = Assert.IsType<CountingHook>(list.Header);
+                list.Refresh();
+                Application.DoEvents();
+                Assert.True(hook.Messages > 0);
+            }
+        }
+
+        internal class CountingHook : ListViewEx.HeaderHook
+        {
+            public int Messages;
+
+            public CountingHook(ListViewEx lv) : base(lv) { }
+
+            protected override void WndProc(ref Message m)
+            {
+                Messages++;
+                base.WndProc(ref m);
             }
         }
 
         internal class DrawingListView : ListViewEx
         {
             public HashSet<string> Drawn = new HashSet<string>();
+
+            protected override HeaderHook CreateHeaderHookInstance()
+            {
+                return new CountingHook(this);
+            }
 
             protected override IntPtr DoListCustomDrawing(ref NMLVCUSTOMDRAW lvcd)
             {
