@@ -5,6 +5,8 @@ using System.Threading;
 using System.Collections;
 using System.Collections.Generic;
 using ELDENIA.ADK.UI.Commands;
+using ELDENIA.ADK.UI.Registration;
+using ELDENIA.ADK.UI.Services;
 
 namespace ELDENIA.ADK.UI
 {

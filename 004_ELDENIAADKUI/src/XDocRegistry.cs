@@ -1,6 +1,7 @@
 using System.Collections.Generic;
 using System.Xml;
 
+using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.Registration.Elements;
 
 namespace ELDENIA.ADK.UI

@@ -4,6 +4,7 @@ using System.Xml;
 using System.Xml.XPath;
 using System.Collections;
 using System.Collections.Generic;
+using ELDENIA.ADK.UI.Registration;
 
 namespace ELDENIA.ADK.UI
 {

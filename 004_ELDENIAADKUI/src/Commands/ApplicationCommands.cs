@@ -114,9 +114,10 @@ namespace ELDENIA.ADK.UI.Commands {
 
 
         protected void LoadDefaultCommandTypes() {
-            // Key is the lowercased executable path because args[0] is replaced by that path, so
-            // the first argument always resolves to ApplicationOption.
-            m_list.Add(Application.ExecutablePath.ToLower(), new NamespaceClassName(typeof(ApplicationOption)));
+            // Key is the lowercased executable path, without '/' as a name read from the command
+            // line has none, because args[0] is replaced by that path, so the first argument
+            // always resolves to ApplicationOption.
+            m_list.Add(Application.ExecutablePath.ToLower().Replace("/", ""), new NamespaceClassName(typeof(ApplicationOption)));
             m_list.Add("regfile", new NamespaceClassName(typeof(RegFileOption)));
             m_list.Add("register", new NamespaceClassName(typeof(RegisterCommand)));
             m_list.Add("unregister", new NamespaceClassName(typeof(UnregisterCommand)));

@@ -8,8 +8,10 @@ namespace ELDENIA.ADK.UI.Commands
 	public enum CommandPriority
 	{
 		Low = 1,
+		Last = Low,
 		Normal = 2,
-		High = 3
+		High = 3,
+		First = High
 	}
 
 	#endregion // CommandPriority

@@ -50,7 +50,7 @@ namespace ELDENIA.ADK.UI.Commands
 			Mess += ApplicationCommands.ApplicationOption.CommandDescription + "\r\n\r\n";
 			Mess += "Possible options:\r\n";
 
-			Command[] val = ApplicationCommands.Instance.GetAllPossibleCommands();
+			Command[] val = System.Linq.Enumerable.ToArray(ApplicationCommands.Instance.GetAllPossibleCommands());
 			string pcor;
 			
 			foreach (Command co in val)

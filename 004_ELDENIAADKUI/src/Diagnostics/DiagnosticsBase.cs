@@ -19,7 +19,8 @@ namespace ELDENIA.ADK.UI.Diagnostics
         Error = 0x00000001,
 		Warning = 0x00000002,
 		Info = 0x00000004,
-		Audit = 0x00000008
+		Audit = 0x00000008,
+		Information = Info
 	}
 
 	/// <summary>
@@ -31,7 +32,8 @@ namespace ELDENIA.ADK.UI.Diagnostics
 		Secure = 0x00000001,
 		Developer = 0x00000002,
 		Engineer = 0x00000004,
-		Operator = 0x00000008
+		Operator = 0x00000008,
+		Administrator = 0x00000010
 	}
 
 	#endregion

@@ -17,7 +17,10 @@ namespace ELDENIA.ADK.UI.Navigation
 		DataID ,
 		ControlID ,
 		Index ,
-		Tag 
+		Tag ,
+		ID ,
+		Key ,
+		SCHandle
 	}
 
 	/// <summary>
@@ -38,6 +41,13 @@ namespace ELDENIA.ADK.UI.Navigation
 	public enum NavigationFailureRule
 	{
 		AbortNavigation,
-		NavigateParent
+		NavigateParent,
+		Error,
+		Abort,
+		Cancel,
+		Stop,
+		ShowErrorMessage,
+		TargetObjectNotFound,
+		AnyPossibleObject
 	}
 }

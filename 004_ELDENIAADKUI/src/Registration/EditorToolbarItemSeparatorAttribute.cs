@@ -57,7 +57,7 @@ namespace ELDENIA.ADK.UI.Registration
 		/// </summary>
 		void IRegisterable.Register( Registry registry, string applicationPackageID, string revision, AttributeTargets customAttributeProviderType, ICustomAttributeProvider customAttributeProvider )
 		{						
-			new ToolbarItemElement( registry, ( m_TargetPackageID != null ? m_TargetPackageID : applicationPackageID ), SEPARATOR_ID, m_MergeOrder.ToString(), m_ItemType.ToString(), null, m_ContextEditorID, revision );
+			new ToolbarItemElement( registry, ( m_TargetPackageID != null ? m_TargetPackageID : applicationPackageID ), SEPARATOR_ID, m_MergeOrder.ToString(), m_ItemType.ToString(), (string[])null, m_ContextEditorID, revision );
 		}
 
 		void IRegisterable.Unregister( Registry registry, string applicationPackageID, string revision, AttributeTargets customAttributeProviderType, ICustomAttributeProvider customAttributeProvider )

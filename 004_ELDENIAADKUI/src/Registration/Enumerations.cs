@@ -43,7 +43,12 @@ namespace ELDENIA.ADK.UI.Registration
 		/// <summary>
 		/// Defer service startup control to the control wrapper (useful for dependencies).
 		/// </summary>
-		Manual = 2
+		Manual = 2,
+
+		/// <summary>
+		/// The service is not started; the services overview cannot mark it to stop.
+		/// </summary>
+		Disabled = 3
 	}
 
 	/// <summary>
@@ -58,7 +63,9 @@ namespace ELDENIA.ADK.UI.Registration
 		Project = 1,
 		Library = 2,
 		LibraryProject = 3,
-		Undefined = 4
+		Undefined = 4,
+		Other = 5,
+		Archive = 6
 	}
 
 	/// <summary>

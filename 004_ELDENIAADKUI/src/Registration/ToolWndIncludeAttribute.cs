@@ -145,7 +145,7 @@ namespace ELDENIA.ADK.UI.Registration
 
             if (!string.IsNullOrEmpty(this.m_HelpTopic))
             {
-                ELDENIA.ADK.UI.Registration.Elements.HelpTopicElement oHelpTopic = new ELDENIA.ADK.UI.Registration.Elements.HelpTopicElement(ELDENIA.ADK.UI.HelpTopicContextType.ToolWindow, sToolWindowID, this.m_HelpTopic, registry);
+                ELDENIA.ADK.UI.Registration.Elements.HelpTopicElement oHelpTopic = new ELDENIA.ADK.UI.Registration.Elements.HelpTopicElement(ELDENIA.ADK.UI.Registration.HelpTopicContextType.ToolWindow, sToolWindowID, this.m_HelpTopic, registry);
             }
         }
 

@@ -2,7 +2,6 @@ using System;
 using System.Reflection;
 using System.Windows.Forms;
 
-using ELDENIA.ADK.Application;
 using ELDENIA.ADK.UI.Registration.Elements;
 
 namespace ELDENIA.ADK.UI.Registration

@@ -1,5 +1,5 @@
 using System;
-namespace ELDENIA.RENTANIX.UI.Navigation
+namespace ELDENIA.ADK.UI.Navigation
 {
 	using ELDENIA.RENTANIX;
 	/// <summary>

@@ -1,0 +1,160 @@
+using System;
+using System.Collections.Generic;
+using System.Reflection;
+using System.Windows.Forms;
+using ELDENIA.ADK.UI.Commands;
+using ELDENIA.ADK.UI.Registration;
+
+namespace ELDENIA.ADK.UI.Services
+{
+	/// <summary>
+	/// The menu service: builds the main menu of the shell window from the mainMenu nodes of the
+	/// registered packages (items ordered by mergeOrder), decides each item's enabled, visible and
+	/// checked state from its condition expressions when its menu opens, and runs the item's
+	/// action (a method of a service provider) when it is clicked.
+	/// </summary>
+	[ServiceProvider(ServiceStartup.Auto, new string[] { "CRegistryServiceProvider" })]
+	public class MenuServiceProvider : IDisposable
+	{
+		private static MenuServiceProvider m_instance;
+		private ExpressionChecker m_checker = new MenuExpressionChecker();
+
+		public MenuServiceProvider()
+		{
+			m_instance = this;
+			ShellForm shell = CServiceManager.Instance.Parent as ShellForm;
+			if (shell != null)
+				BuildMainMenu(shell.MainMenu.MenuItems);
+		}
+
+		public static MenuServiceProvider Instance
+		{
+			get { return m_instance; }
+		}
+
+		/// <summary>
+		/// Fills items with the menu items that the packages' mainMenu nodes declare.
+		/// </summary>
+		public void BuildMainMenu(Menu.MenuItemCollection items)
+		{
+			CRegistryServiceProvider rsp = (CRegistryServiceProvider)CServiceManager.Instance.Services[typeof(CRegistryServiceProvider)];
+			foreach (CRegistryNode menu in rsp.SelectNodes("//applicationPackages/package/mainMenu"))
+				AddItems(items, menu);
+		}
+
+		private void AddItems(Menu.MenuItemCollection items, CRegistryNode parent)
+		{
+			List<CRegistryNode> nodes = new List<CRegistryNode>(parent.SelectNodes("menuItem"));
+			// Stable sort: items without a merge order keep their place at the end.
+			nodes = new List<CRegistryNode>(System.Linq.Enumerable.OrderBy(nodes, n => MergeOrder(n)));
+			foreach (CRegistryNode node in nodes)
+			{
+				string id = node.Attributes["id"];
+				MenuItem item = null;
+				// Items of the same id from several packages merge into one.
+				foreach (MenuItem existing in items)
+					if (existing.Tag is CRegistryNode && ((CRegistryNode)existing.Tag).Attributes["id"] == id && existing.MenuItems.Count > 0)
+						item = existing;
+				if (item == null)
+				{
+					string label = node.Attributes["defaultLabel"];
+					item = new MenuItem(id == "-1" ? "-" : (label != null ? label : id));
+					item.Tag = node;
+					if (node.Attributes["shortcut"] != null)
+						item.Shortcut = (Shortcut)Enum.Parse(typeof(Shortcut), node.Attributes["shortcut"]);
+					item.Click += new EventHandler(MenuItem_Click);
+					item.Popup += new EventHandler(MenuItem_Popup);
+					items.Add(item);
+				}
+				AddItems(item.MenuItems, node);
+			}
+		}
+
+		private static int MergeOrder(CRegistryNode node)
+		{
+			string order = node.Attributes["mergeOrder"];
+			return order == null ? int.MaxValue : Convert.ToInt32(order);
+		}
+
+		/// <summary>
+		/// Sets the state of the items of an opening menu from their expressions.
+		/// </summary>
+		private void MenuItem_Popup(object sender, EventArgs e)
+		{
+			foreach (MenuItem item in ((MenuItem)sender).MenuItems)
+				UpdateItemState(item);
+		}
+
+		public void UpdateItemState(MenuItem item)
+		{
+			CRegistryNode node = item.Tag as CRegistryNode;
+			if (node == null)
+				return;
+			item.Visible = m_checker.EvaluateExpression(node.Attributes["visibilityState"], true, true);
+			item.Enabled = m_checker.EvaluateExpression(node.Attributes["enableState"], true, true);
+			item.Checked = m_checker.EvaluateExpression(node.Attributes["checkState"], false, true);
+		}
+
+		/// <summary>
+		/// Runs the action of a clicked item: the actionMember method, (object sender, EventArgs e),
+		/// of the service provider named by actionClass.
+		/// </summary>
+		private void MenuItem_Click(object sender, EventArgs e)
+		{
+			CRegistryNode node = (CRegistryNode)((MenuItem)sender).Tag;
+			if (node.Attributes["actionType"] != "ServiceProvider" || node.Attributes["actionClass"] == null)
+				return;
+			IServiceWrapper wrapper = CServiceManager.Instance.ServiceWrappers[node.Attributes["actionClass"]];
+			if (!wrapper.IsStarted)
+				wrapper.StartService();
+			object service = wrapper.Service;
+			MethodInfo method = service.GetType().GetMethod(node.Attributes["actionMember"], new Type[] { typeof(object), typeof(EventArgs) });
+			try
+			{
+				method.Invoke(service, new object[] { sender, e });
+			}
+			catch (TargetInvocationException ex)
+			{
+				throw ex.InnerException;
+			}
+		}
+
+		public void Dispose()
+		{
+			m_instance = null;
+		}
+
+		/// <summary>
+		/// Gives the SERVICE and COMMAND terms of menu expressions their values: "SERVICE.Name.Member"
+		/// is the member (property or field) of the running service Name, "COMMAND.name.Specified"
+		/// whether the switch /name is on the command line.
+		/// </summary>
+		private class MenuExpressionChecker : ExpressionChecker
+		{
+			protected override object EvaluateServiceValue(string serviceName, bool evaluate)
+			{
+				object res = base.EvaluateServiceValue(serviceName, evaluate);
+				if (!evaluate)
+					return res;
+				string[] servProp = serviceName.Split('.');
+				IServiceWrapper wrapper = CServiceManager.Instance.ServiceWrappers[servProp[servProp.Length - 2]];
+				if (servProp[servProp.Length - 1] == "Started")
+					return wrapper.IsStarted;
+				object service = wrapper.Service;
+				if (service == null)
+					return false;
+				object value = ReflectionHelper.GetPropertyValue(servProp[servProp.Length - 1], service, service.GetType());
+				return value != null ? value : ReflectionHelper.GetFieldValue(servProp[servProp.Length - 1], service, service.GetType());
+			}
+
+			protected override object EvaluateCommandValue(string commandName, bool evaluate)
+			{
+				object res = base.EvaluateCommandValue(commandName, evaluate);
+				if (!evaluate)
+					return res;
+				string[] prop = commandName.Split('.');
+				return !ApplicationCommands.Instance.FindCommandOnCmdLine(prop[prop.Length - 2]).IsEmpty;
+			}
+		}
+	}
+}
