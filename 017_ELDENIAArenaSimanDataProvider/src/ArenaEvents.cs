@@ -11,25 +11,16 @@ namespace ELDENIA.Arena.SimanDataProvider
     /// The value arrives as a COM BSTR and is marshalled to a managed string.
     /// </summary>
     public delegate void PictureCreateEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)]string value);
-    public delegate void SetAttributeEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int attribute, [System.Runtime.InteropServices.In]int value, [System.Runtime.InteropServices.In]int entityType);
-    public delegate void InsertInQueueEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int queue, [System.Runtime.InteropServices.In]int rank);
-    public delegate void RemoveFromQueueEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int queue);
-    public delegate void InsertInStorageEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int storage);
-    public delegate void RemoveFromStorageEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int storage);
     public delegate void DisposeEventHandler([System.Runtime.InteropServices.In]int entity);
-    public delegate void TransferEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int beginStation, [System.Runtime.InteropServices.In]int endStation, [System.Runtime.InteropServices.In]double duration, [System.Runtime.InteropServices.In]int Path, [System.Runtime.InteropServices.In]int transporter, [System.Runtime.InteropServices.In]int unit, [System.Runtime.InteropServices.In]int block, [System.Runtime.InteropServices.In]int Direction, [System.Runtime.InteropServices.In]double velocity);
     /// <summary>
     /// The value is marshalled as a VARIANT, so its runtime type depends on what the engine sends;
     /// tnow is the simulation time of the change.
     /// </summary>
     public delegate void StatusChangedEventHandler([System.Runtime.InteropServices.In]int objId, [System.Runtime.InteropServices.In, System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.Struct)]object value, [System.Runtime.InteropServices.In]int index, [System.Runtime.InteropServices.In]double tnow);
-    public delegate void StatusErrorEventHandler([System.Runtime.InteropServices.In]int objId);
-    public delegate void StationEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int station, [System.Runtime.InteropServices.In]int transporter, [System.Runtime.InteropServices.In]int unit);
     public delegate void AccessConveyorEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int link, [System.Runtime.InteropServices.In]int conveyor, [System.Runtime.InteropServices.In]int moving);
     public delegate void ConveyEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int beginStation, [System.Runtime.InteropServices.In]int endStation, [System.Runtime.InteropServices.In]int conveyor, [System.Runtime.InteropServices.In]double velocity, [System.Runtime.InteropServices.In]int accum, [System.Runtime.InteropServices.In]int Distance, [System.Runtime.InteropServices.In]int link, [System.Runtime.InteropServices.In]int moving);
     public delegate void ExitEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int conveyor, [System.Runtime.InteropServices.In]int moving);
     public delegate void AccumulateEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int Go, [System.Runtime.InteropServices.In]int Distance);
-    public delegate void MoveResourceEventHandler([System.Runtime.InteropServices.In]int resource, [System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int oldPosition, [System.Runtime.InteropServices.In]int newPosition);
     public delegate void AddGuidedEventHandler([System.Runtime.InteropServices.In]int entity, [System.Runtime.InteropServices.In]int transporter, [System.Runtime.InteropServices.In]int unit, [System.Runtime.InteropServices.In]int display);
     public delegate void ChangeConveyorOwnerEventHandler([System.Runtime.InteropServices.In] int conveyor, [System.Runtime.InteropServices.In]int oldEntity, [System.Runtime.InteropServices.In]int newEntity);
     public delegate void ChangeResourceStateEventHandler([System.Runtime.InteropServices.In] int resource, [System.Runtime.InteropServices.In]int State);

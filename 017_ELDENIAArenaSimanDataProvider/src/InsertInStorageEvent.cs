@@ -77,7 +77,7 @@ namespace ELDENIA.Arena.SimanDataProvider
             // returns true.
             if (rt.State.Entities.ContainsKey(Entity) && rt.State.Storages.ContainsKey(Storage))
             {
-                Storages.Storage storage = rt.State.Storages[Storage];
+                Storage storage = rt.State.Storages[Storage];
                 if (!storage.Filtered)
                 {
                     Entity entity = rt.State.Entities[Entity];

@@ -81,7 +81,7 @@ namespace ELDENIA.Arena.SimanDataProvider
             // leaves the entity untouched but returns true.
             if (rt.State.Entities.ContainsKey(Entity) && rt.State.Queues.ContainsKey(Queue))
             {
-                Queues.Queue queue = rt.State.Queues[Queue];
+                Queue queue = rt.State.Queues[Queue];
                 if (!queue.Filtered)
                 {
                     Entity entity = rt.State.Entities[Entity];
@@ -103,7 +103,7 @@ namespace ELDENIA.Arena.SimanDataProvider
         protected override bool Undo(IRuntime rt)
         {
             Entity entity = rt.State.Entities[Entity];
-            Queues.Queue queue = rt.State.Queues[Queue];
+            Queue queue = rt.State.Queues[Queue];
 
             entity.AddContainer(_oldEntityContainer, _oldRank);
             entity.SetMoveInfo(_oldMoveInfo);

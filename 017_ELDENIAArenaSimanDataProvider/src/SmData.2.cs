@@ -599,6 +599,8 @@ namespace ELDENIA.Arena.SimanDataProvider
     public enum PathType
     {
         Route = 0,
-        Distance = 1
+        Distance = 1,
+        Loose = 2,
+        Rigid = 3
     }
 }
