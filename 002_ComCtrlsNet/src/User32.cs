@@ -414,9 +414,6 @@ namespace ComCtrlsNet
 		[DllImport(_USER32FILE, EntryPoint = "SendMessage", CharSet = CharSet.Auto)]
 		public static extern int SendMessage(IntPtr hWnd, uint msg, int wParam, ref RECT lParam);
 
-		[DllImport(_USER32FILE, EntryPoint = "SendMessage", CharSet = CharSet.Auto)]
-		public static extern int SendMessage(IntPtr hWnd, int msg, ref int wParam, ref int lParam);
-
 		/// <summary>
 		/// Message numbers sent to common controls.
 		/// </summary>
