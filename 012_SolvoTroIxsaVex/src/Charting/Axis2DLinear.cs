@@ -628,7 +628,7 @@ namespace SolvoTro.IxsaVex.Charting
 		public float TransformPointHorizontal(double point)
 		{
 			// convert point into horizontal drawing coordinates
-			if( AxisMode.ValueLinear == this.AxisMode && IsGapAligned )
+			if( AxisMode.Category == this.AxisMode && IsGapAligned )
 			{
 				// Gap alignment moves points by half an interval so values sit between ticks
 				// rather than on them.
@@ -657,7 +657,7 @@ namespace SolvoTro.IxsaVex.Charting
 		}
 		public float TransformPointVertical(double point)
 		{
-			if( AxisMode.ValueLinear == this.AxisMode && true == IsGapAligned )
+			if( AxisMode.Category == this.AxisMode && true == IsGapAligned )
 			{
 				if( false == propReverseValueDirection )
 				{

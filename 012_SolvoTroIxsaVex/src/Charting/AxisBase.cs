@@ -423,7 +423,7 @@ namespace SolvoTro.IxsaVex.Charting
 					str = obj.ToString();
 				}
 				// otherwise, try to obtain from series table
-				else if((null != labelSeries) && (AxisMode.ValueLinear == this.AxisMode) && (0 <= val))
+				else if((null != labelSeries) && (AxisMode.Category == this.AxisMode) && (0 <= val))
 				{
 					// The value is truncated to a category index, so 2.7 reads the label of point
 					// 2. Negative values skip this branch.

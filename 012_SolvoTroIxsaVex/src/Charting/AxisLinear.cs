@@ -324,14 +324,14 @@ namespace SolvoTro.IxsaVex.Charting
 				chartTypeHelper.GetAxisData(this, seriesDrawingList, startDataPoint, endDataPoint, out minValue, out maxValue, out totalPoints);
 				totalDataPoints = totalPoints;
 
-				if(AxisMode.ValueLinear == this.AxisMode)
+				if(AxisMode.Category == this.AxisMode)
 				{
 					// sanity
 					int minSlot = 0;
 					int maxSlot = 0;
 					int slotCount = 0;
 					chartTypeHelper.CalcDataPointRange(startDataPoint, endDataPoint, this.totalDataPoints, out minSlot, out maxSlot, out slotCount);
-					// In linear mode the range comes from data slot indices, not from the min and
+					// In category mode the range comes from data slot indices, not from the min and
 					// max returned by GetAxisData.
 					minAxisValueCalculated = (double)minSlot;
 

@@ -866,6 +866,59 @@ public class SeriesMarker2DArea : SeriesMarker2DLinear{
     public SeriesMarker2DArea(Grid grid, SeriesDrawing wrapper, System.Collections.Hashtable axisMap) : base(grid, wrapper, axisMap){
     }
 
+    /// <summary>
+    /// The area between each point's Y value and the Y axis' zero line.
+    /// </summary>
+    public override void GenerateDrawingObjects(int startDataPoint, int endDataPoint)
+    {
+        try{
+            int startAt, endAt, totalPoints;
+            CalcDataPointRange(startDataPoint, endDataPoint, out startAt, out endAt, out totalPoints);
+            int count = System.Math.Max(totalPoints, 0);
+            float zero = (float)this.axisY.TransformPoint(this.axisY.GetZeroValue());
+            double[] values = new double[count];
+            System.Drawing.PointF[] top = new System.Drawing.PointF[count];
+            System.Drawing.PointF[] bottom = new System.Drawing.PointF[count];
+            for (int row = 0; row < count; row++){
+                float x;
+                if (AxisMode.Scalar == axisX.AxisMode){
+                    x = (float)this.axisX.TransformPoint((float)(row+startAt));
+                }else{
+                    x = (float)this.axisX.TransformPoint(this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.X, row+startAt));
+                }
+                values[row] = this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, this.axisX.GetSortedDataPoint(row+startAt));
+                top[row] = new System.Drawing.PointF(x, (float)this.axisY.TransformPoint(values[row]));
+                bottom[row] = new System.Drawing.PointF(x, zero);
+            }
+            BuildArea(top, bottom, values, startAt);
+        }catch(System.Exception){
+        }
+    }
+
+    /// <summary>
+    /// The area runs along the tops and back along the bottoms; one label marker per point,
+    /// its label halfway between the two.
+    /// </summary>
+    protected void BuildArea(System.Drawing.PointF[] top, System.Drawing.PointF[] bottom, double[] values, int startAt)
+    {
+        int count = top.Length;
+        this.seriesArea.Reset();
+        if (count > 0){
+            System.Drawing.PointF[] outline = new System.Drawing.PointF[2 * count];
+            for (int row = 0; row < count; row++){
+                outline[row] = top[row];
+                outline[2 * count - 1 - row] = bottom[row];
+            }
+            this.seriesArea.AddPolygon(outline);
+        }
+        for (int row = 0; row < count; row++){
+            System.Collections.ArrayList markerLabelData = new System.Collections.ArrayList();
+            CreateMarkerLabel(values[row], this.seriesDrawing, this.axisY, markerLabelData);
+            Marker2DArea marker = new Marker2DArea(this.grid, this.seriesDrawing, this.axisX.GetSortedDataPoint(row+startAt), top[row], TextPainter.LabelPosition.Center, markerLabelData, (top[row].Y + bottom[row].Y) / 2);
+            this.markerList.Add(marker);
+        }
+    }
+
     //
     // this method will draw each marker object if it has
     // marker is not null
@@ -1005,21 +1058,7 @@ public class SeriesMarker2DAreaStacked : SeriesMarker2DArea {
             if (IsFloating() && 1 == this.seriesNumber){
                 return;
             }
-            this.seriesArea.Reset();
-            if (count > 0){
-                System.Drawing.PointF[] outline = new System.Drawing.PointF[2 * count];
-                for (int row = 0; row < count; row++){
-                    outline[row] = top[row];
-                    outline[2 * count - 1 - row] = bottom[row];
-                }
-                this.seriesArea.AddPolygon(outline);
-            }
-            for (int row = 0; row < count; row++){
-                System.Collections.ArrayList markerLabelData = new System.Collections.ArrayList();
-                CreateMarkerLabel(values[row], this.seriesDrawing, this.axisY, markerLabelData);
-                Marker2DArea marker = new Marker2DArea(this.grid, this.seriesDrawing, this.axisX.GetSortedDataPoint(row+startAt), top[row], TextPainter.LabelPosition.Center, markerLabelData, (top[row].Y + bottom[row].Y) / 2);
-                this.markerList.Add(marker);
-            }
+            BuildArea(top, bottom, values, startAt);
         }catch(System.Exception){
         }
     }
