@@ -506,8 +506,9 @@ namespace ELDENIA.ADK.UI
                 hSysMenu = GetSystemMenu(Handle, false);
             }
             IntPtr ptr = Marshal.AllocHGlobal(Marshal.SizeOf(typeof(MENUITEMINFO)));
-            // fState 3 grays and disables the Close item.
-            Marshal.StructureToPtr(new MENUITEMINFO(1) { fState = 3 }, ptr, true);
+            // fState 3 grays and disables the Close item. The fresh block holds no old structure
+            // to free.
+            Marshal.StructureToPtr(new MENUITEMINFO(1) { fState = 3 }, ptr, false);
             SetMenuItemInfo(hSysMenu, 0xf060, false, ptr);
             Marshal.FreeHGlobal(ptr);
             return false;
