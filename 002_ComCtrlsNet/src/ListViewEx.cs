@@ -7,8 +7,8 @@ namespace ComCtrlsNet
 {
 	/// <summary>
 	/// A details list view that lets a subclass paint each cell (DoListCustomDrawing with the
-	/// row in nmcd.dwItemSpec and the column in iSubItem), hooks the messages of its column header
-	/// (HeaderHook) and reports its scrolling.
+	/// row in nmcd.dwItemSpec and the column in iSubItem, from NM_CUSTOMDRAW), hooks the messages
+	/// of its column header (HeaderHook) and reports its scrolling.
 	/// </summary>
 	public class ListViewEx : ListView
 	{
@@ -17,6 +17,11 @@ namespace ComCtrlsNet
 		/// </summary>
 		public const int CDRF_SKIPDEFAULT = 4;
 		public const int CDRF_DODEFAULT = 0;
+		private const int CDRF_NOTIFYITEMDRAW = 0x20;
+		private const int CDDS_PREPAINT = 1;
+		private const int CDDS_ITEMPREPAINT = 0x10001;
+		private const int CDDS_SUBITEM = 0x20000;
+		private const int NM_CUSTOMDRAW = -12;
 
 		private HeaderHook _headerHook;
 
@@ -43,7 +48,6 @@ namespace ComCtrlsNet
 		{
 			View = View.Details;
 			FullRowSelect = true;
-			OwnerDraw = true;
 		}
 
 		/// <summary>
@@ -108,7 +112,8 @@ namespace ComCtrlsNet
 		}
 
 		/// <summary>
-		/// Hands each cell to DoListCustomDrawing with a device context of the paint graphics.
+		/// Where owner drawing stands in for NM_CUSTOMDRAW, hands each cell to DoListCustomDrawing
+		/// with a device context of the paint graphics.
 		/// </summary>
 		protected override void OnDrawSubItem(DrawListViewSubItemEventArgs e)
 		{
@@ -135,6 +140,10 @@ namespace ComCtrlsNet
 		protected override void OnHandleCreated(EventArgs e)
 		{
 			base.OnHandleCreated(e);
+			// Mono's list view is drawn by managed code and sends no NM_CUSTOMDRAW; there owner
+			// drawing brings the cells to DoListCustomDrawing.
+			if (Type.GetType("Mono.Runtime") != null)
+				OwnerDraw = true;
 			IntPtr header = new IntPtr((long)User32.SendMessage(Handle, (int)User32.SendMessages.LVM_GETHEADER, IntPtr.Zero, IntPtr.Zero));
 			if (header == IntPtr.Zero)
 				header = FindHeaderWindow();
@@ -169,6 +178,21 @@ namespace ComCtrlsNet
 
 		protected override void WndProc(ref Message m)
 		{
+			if (m.Msg == (int)MSG.OCM_NOTIFY && ((NMHDR)Marshal.PtrToStructure(m.LParam, typeof(NMHDR))).code == NM_CUSTOMDRAW)
+			{
+				NMLVCUSTOMDRAW lvcd = (NMLVCUSTOMDRAW)Marshal.PtrToStructure(m.LParam, typeof(NMLVCUSTOMDRAW));
+				switch (lvcd.nmcd.dwDrawStage)
+				{
+					case CDDS_PREPAINT:
+					case CDDS_ITEMPREPAINT:
+						// Asks for a notice per item, then per cell.
+						m.Result = new IntPtr(CDRF_NOTIFYITEMDRAW);
+						return;
+					case CDDS_ITEMPREPAINT | CDDS_SUBITEM:
+						m.Result = DoListCustomDrawing(ref lvcd);
+						return;
+				}
+			}
 			base.WndProc(ref m);
 			if (m.Msg == (int)User32.WindowsMessages.WM_HSCROLL)
 				OnHorizontalScroll(EventArgs.Empty);

@@ -241,7 +241,7 @@ namespace ComCtrlsNet.Tests
         [Fact]
         public void List_view_hands_each_cell_to_its_custom_draw()
         {
-            DrawingListView list = new DrawingListView { Size = new Size(300, 150) };
+            DrawingListView list = new DrawingListView { Size = new Size(300, 150), OwnerDraw = false };
             list.Columns.Add("Task", 100);
             list.Columns.Add("Detail", 150);
             list.Items.Add(new ListViewItem(new[] { "t1", "first" }));
