@@ -45,6 +45,37 @@ namespace ComCtrlsNet.Tests
         }
 
         [Fact]
+        public void Tab_container_shows_the_content_of_the_selected_tab()
+        {
+            TabControlContainer container = new TabControlContainer { Size = new Size(400, 200) };
+            using (Form form = Ui.Host(container))
+            {
+                Label a = new Label { Text = "A" }, b = new Label { Text = "B" }, c = new Label { Text = "C" };
+                container.addTabItem(null, "one", a);
+                container.addTabItem(null, "two", b);
+                container.addTabItem(null, "three", c);
+                Assert.Same(c, container.SelectedTabItem);
+                Assert.Same(container, c.Parent);
+
+                container.selectTabItem(0);
+                Assert.Same(a, container.SelectedTabItem);
+                Assert.Same(container, a.Parent);
+                Assert.Null(c.Parent);
+                container.SelectPreviousTabItem();
+                Assert.Same(c, container.SelectedTabItem);
+
+                container.swapTabItems(0, 2);
+                Assert.Equal(new Control[] { c, b, a }, container.TabPages);
+                Assert.Equal(0, container.SelectedTabIndex);
+
+                // Removing the shown tab shows the one selected before it.
+                container.removeTabItem(0);
+                Assert.Same(a, container.SelectedTabItem);
+                Assert.Same(container, a.Parent);
+            }
+        }
+
+        [Fact]
         public void Trackbar_keeps_its_range_inside_minimum_and_maximum()
         {
             TrackbarEx trackbar = new TrackbarEx();
