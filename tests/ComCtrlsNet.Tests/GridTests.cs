@@ -43,6 +43,18 @@ namespace ComCtrlsNet.Tests
                 grid.Send(ref m);
                 Assert.Equal(1, m.Result.ToInt32());
                 Assert.Equal(new Position(3, 4), grid.CurrentCellPos.GetPosition());
+
+                // At 200 % a click lands on the cell under the zoomed point.
+                grid.Zoom = 200;
+                Ui.Click(grid, new Position(5, 2), 10, 5);
+                Assert.Equal(new Position(5, 2), grid.CurrentCellPos.GetPosition());
+                grid.Zoom = 100;
+
+                // Scrolling brings a far row into view.
+                grid.Rows.Add(new RowInfoBase(20), 40);
+                Assert.True(grid.EnsureVisible(new Position(45, 4)));
+                Assert.True(grid.ScrollPosition.Y > 0);
+                Assert.True(grid.IsRectVisible(Rectangle.Ceiling(grid.Cells.CellRectangle(new Position(45, 4))), true));
             }
         }
 
