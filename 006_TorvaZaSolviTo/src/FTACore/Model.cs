@@ -249,7 +249,8 @@ namespace TorvaZa.SolviTo.FTACore
                     }
                 }
                 // return a copy of it (because the "searchPathCache" object will be modified by callers.)
-                return this.searchPathCache.Clone();
+                // A write just made clears the cache; the list written is the current one then.
+                return (this.searchPathCache ?? this.searchPathToWrite).Clone();
             }
         }   // End of GetSearchPathCopy
 

@@ -2,7 +2,6 @@ using System.Windows.Forms;
 using System.ComponentModel;
 using System.Drawing;
 
-using TorvaZa.SolviTo.FTAManager.Model;
 using TorvaZa.SolviTo.FTACore;
 using TorvaZa.SolviTo.FTAManager.Presenter;
 

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 
 using TorvaZa.SolviTo.FTAManager.Presenter;
-using TorvaZa.SolviTo.FTAManager.Model;
 using TorvaZa.SolviTo.FTACore;
 
 

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using System.ComponentModel;
 
-using TorvaZa.SolviTo.FTAManager.Model;
 using TorvaZa.SolviTo.FTACore;
 using TorvaZa.SolviTo.FTAManager.Presenter;
 

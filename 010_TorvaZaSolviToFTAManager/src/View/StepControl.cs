@@ -6,7 +6,6 @@ using System.ComponentModel;
 using System.Drawing;
 
 using TorvaZa.SolviTo.FTACore;
-using TorvaZa.SolviTo.FTAManager.Model;
 using TorvaZa.SolviTo.FTAManager.Presenter;
 
 namespace TorvaZa.SolviTo.FTAManager.View

@@ -1,0 +1,9 @@
+namespace TorvaZa.SolviTo.FTAManager.Presenter
+{
+    public enum RehostResultCode
+    {
+        Success,
+        FailAndRetry,
+        FailButContinue
+    }
+}

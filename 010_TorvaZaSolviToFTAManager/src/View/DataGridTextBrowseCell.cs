@@ -1,0 +1,58 @@
+using System;
+using System.Windows.Forms;
+
+namespace TorvaZa.SolviTo.FTAManager.View
+{
+    /// <summary>
+    /// A text cell whose value can also be chosen by browsing: a double click (or F4) calls
+    /// BrowseHandler with the current text and puts the result in the cell.
+    /// </summary>
+    public class DataGridTextBrowseCell : DataGridViewTextBoxCell
+    {
+        private BrowseTextHandler browseHandler;
+
+        public BrowseTextHandler BrowseHandler
+        {
+            get { return browseHandler; }
+            set { browseHandler = value; }
+        }
+
+        public override object Clone()
+        {
+            DataGridTextBrowseCell cell = (DataGridTextBrowseCell)base.Clone();
+            cell.browseHandler = this.browseHandler;
+            return cell;
+        }
+
+        protected override void OnDoubleClick(DataGridViewCellEventArgs e)
+        {
+            base.OnDoubleClick(e);
+            Browse();
+        }
+
+        protected override void OnKeyDown(KeyEventArgs e, int rowIndex)
+        {
+            base.OnKeyDown(e, rowIndex);
+            if (e.KeyCode == Keys.F4)
+            {
+                Browse();
+            }
+        }
+
+        private void Browse()
+        {
+            if (browseHandler == null || this.ReadOnly || this.DataGridView == null)
+            {
+                return;
+            }
+            string text = this.Value as string;
+            string result = browseHandler(text);
+            if (result != text)
+            {
+                this.DataGridView.EndEdit();
+                this.Value = result;
+                this.DataGridView.NotifyCurrentCellDirty(true);
+            }
+        }
+    }
+}
