@@ -161,7 +161,8 @@ Partial Public Class ExplorerForm
             ' m_simIF just below.
             m_simIF.Connect()
 
-            ' Send the startup information
+            ' Send the startup information; the child size comes from a layout of the window first
+            Me.OnResize(EventArgs.Empty)
             m_StartUpForm = New StartUpForm(Me)
             m_StartUpForm.DemoVersion = Me.m_simIF.DemoVersion
             m_StartUpForm.Show()

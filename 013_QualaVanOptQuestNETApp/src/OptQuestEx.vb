@@ -20,12 +20,12 @@ Public Module OptQuestEx
     Public Sub ShowException(ByVal ex As Exception)
         Dim text As String = ex.Message
         If m_ShowDebug Then text = text & vbNewLine & ex.StackTrace
-        Trace.WriteLine(ex.ToString())
+        Console.Error.WriteLine(ex.ToString())
         MessageBox.Show(text, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
     Public Sub ShowOQExException(ByVal ex As COptQuestException)
-        Trace.WriteLine(ex.ToString())
+        Console.Error.WriteLine(ex.ToString())
         MessageBox.Show(ex.Description, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
