@@ -219,6 +219,11 @@ namespace ELDENIA.Arena.SimanDataProvider
             {
                 State.Transporters.Add(id++, new Transporter(item, State.DistanceSets, State.Networks));
             }
+            id = 1;
+            foreach (EntityTypeTableItem item in m_reader.Initials.Tables.EntityTypeTable)
+            {
+                State.EntityTypes.Add(id++, item.Name);
+            }
             // Status expressions keep their table keys rather than positional ids.
             foreach (var item in m_reader.Initials.Tables.StatusExprTable)
             {
