@@ -23,6 +23,14 @@ namespace ELDENIA.Arena3D.Design
     /// Sets a SunSet Texture
     /// </summary>
 		SunSet,
+    /// <summary>
+    /// No background
+    /// </summary>
+		None,
+    /// <summary>
+    /// Gradient background
+    /// </summary>
+		Gradient,
   }
 
   /// <summary>

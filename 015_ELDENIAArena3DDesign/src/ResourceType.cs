@@ -19,6 +19,16 @@ namespace ELDENIA.Arena3D.Design
     /// Any other ResourceType
     /// </summary>
     Other = 3,
+
+    /// <summary>
+    /// No resource type
+    /// </summary>
+    None = 0,
+
+    /// <summary>
+    /// A group of resources
+    /// </summary>
+    Group = 4,
   }
 
 }

@@ -29,6 +29,23 @@ namespace ELDENIA.Arena3D.Design
     /// </summary>
     Entity = 3,
 
+    /// <summary>
+    /// State node
+    /// </summary>
+    State = 4,
+
+    /// <summary>
+    /// Station node
+    /// </summary>
+    Station = 5,
+
+    /// <summary>
+    /// Style class kinds of the scene editor (018)
+    /// </summary>
+    ObjectSceneNodeTemplate = 6,
+    RangeSceneNodeTemplate = 7,
+    ResourceSceneNodeTemplate = 8,
+
   }
 
   /// <summary>

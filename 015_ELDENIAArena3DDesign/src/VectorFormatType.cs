@@ -13,6 +13,11 @@ namespace ELDENIA.Arena3D.Design
     /// <summary>
     /// Vertical Bar separated digits with 'points' between X and Y.
     /// </summary>
-		VLineDigitsA = 1
+		VLineDigitsA = 1,
+
+    /// <summary>
+    /// X and Y only, comma separated with 2 decimals.
+    /// </summary>
+		XY = 2
   }
 }

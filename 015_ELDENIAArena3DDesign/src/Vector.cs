@@ -1,0 +1,118 @@
+using System;
+using System.ComponentModel;
+using System.Globalization;
+
+namespace ELDENIA.Arena3D.Design
+{
+	/// <summary>
+	/// A point, rotation or size in design space. Stored as text "X|Y|Z" (e.g. "0|0|0.01"), the
+	/// form FromString reads and templates use.
+	/// </summary>
+	[TypeConverter(typeof(Vector.Converter))]
+	public class Vector : IConvertible
+	{
+		private double m_x, m_y, m_z;
+
+		public Vector()
+		{
+		}
+
+		public Vector(double x, double y, double z)
+		{
+			Set(x, y, z);
+		}
+
+		/// <summary>
+		/// A new (0, 0, 0) on each call, so changing one never changes another.
+		/// </summary>
+		public static Vector Empty { get { return new Vector(); } }
+
+		public static Vector One { get { return new Vector(1, 1, 1); } }
+
+		public double X { get { return m_x; } set { m_x = value; } }
+
+		public double Y { get { return m_y; } set { m_y = value; } }
+
+		public double Z { get { return m_z; } set { m_z = value; } }
+
+		public void Set(double x, double y, double z)
+		{
+			m_x = x;
+			m_y = y;
+			m_z = z;
+		}
+
+		public Vector Clone()
+		{
+			return new Vector(m_x, m_y, m_z);
+		}
+
+		/// <summary>
+		/// Reads "X|Y|Z" (commas are accepted as separators too).
+		/// </summary>
+		public void FromString(string value)
+		{
+			string[] parts = value.Split('|', ',');
+			if (parts.Length != 3)
+				throw new FormatException("Vector value '" + value + "' is not X|Y|Z.");
+			Set(double.Parse(parts[0], CultureInfo.InvariantCulture), double.Parse(parts[1], CultureInfo.InvariantCulture), double.Parse(parts[2], CultureInfo.InvariantCulture));
+		}
+
+		public override string ToString()
+		{
+			return string.Format(CultureInfo.InvariantCulture, "{0:R}|{1:R}|{2:R}", m_x, m_y, m_z);
+		}
+
+		public string GetFormattedString(VectorFormatType format)
+		{
+			switch (format)
+			{
+				case VectorFormatType.CommaDigits2:
+					return string.Format(CultureInfo.CurrentCulture, "{0:0.00}, {1:0.00}, {2:0.00}", m_x, m_y, m_z);
+				case VectorFormatType.XY:
+					return string.Format(CultureInfo.CurrentCulture, "{0:0.00}, {1:0.00}", m_x, m_y);
+				default:
+					return string.Format(CultureInfo.CurrentCulture, "{0:0.00} | {1:0.00} | {2:0.00}", m_x, m_y, m_z);
+			}
+		}
+
+		/// <summary>
+		/// Reads the stored text back into a Vector.
+		/// </summary>
+		public class Converter : TypeConverter
+		{
+			public override bool CanConvertFrom(ITypeDescriptorContext context, Type sourceType)
+			{
+				return sourceType == typeof(string) || base.CanConvertFrom(context, sourceType);
+			}
+
+			public override object ConvertFrom(ITypeDescriptorContext context, CultureInfo culture, object value)
+			{
+				if (!(value is string)) return base.ConvertFrom(context, culture, value);
+				Vector result = new Vector();
+				result.FromString((string)value);
+				return result;
+			}
+		}
+
+		#region IConvertible (the stored text)
+		TypeCode IConvertible.GetTypeCode() { return TypeCode.Object; }
+		string IConvertible.ToString(IFormatProvider provider) { return ToString(); }
+		object IConvertible.ToType(Type conversionType, IFormatProvider provider) { if (conversionType == typeof(string)) return ToString(); throw new InvalidCastException(); }
+		bool IConvertible.ToBoolean(IFormatProvider provider) { throw new InvalidCastException(); }
+		byte IConvertible.ToByte(IFormatProvider provider) { throw new InvalidCastException(); }
+		char IConvertible.ToChar(IFormatProvider provider) { throw new InvalidCastException(); }
+		DateTime IConvertible.ToDateTime(IFormatProvider provider) { throw new InvalidCastException(); }
+		decimal IConvertible.ToDecimal(IFormatProvider provider) { throw new InvalidCastException(); }
+		double IConvertible.ToDouble(IFormatProvider provider) { throw new InvalidCastException(); }
+		short IConvertible.ToInt16(IFormatProvider provider) { throw new InvalidCastException(); }
+		int IConvertible.ToInt32(IFormatProvider provider) { throw new InvalidCastException(); }
+		long IConvertible.ToInt64(IFormatProvider provider) { throw new InvalidCastException(); }
+		sbyte IConvertible.ToSByte(IFormatProvider provider) { throw new InvalidCastException(); }
+		float IConvertible.ToSingle(IFormatProvider provider) { throw new InvalidCastException(); }
+		ushort IConvertible.ToUInt16(IFormatProvider provider) { throw new InvalidCastException(); }
+		uint IConvertible.ToUInt32(IFormatProvider provider) { throw new InvalidCastException(); }
+		ulong IConvertible.ToUInt64(IFormatProvider provider) { throw new InvalidCastException(); }
+		#endregion
+	}
+}

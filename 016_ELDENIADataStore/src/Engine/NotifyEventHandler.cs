@@ -1,0 +1,4 @@
+namespace ELDENIA.DataStore.Engine
+{
+	public delegate void NotifyEventHandler(object sender, NotifyEventArgs e);
+}

@@ -1,0 +1,10 @@
+namespace ELDENIA.DataStore.Xml
+{
+	/// <summary>
+	/// Holds the namespace that model files import (using ELDENIA.DataStore.Xml) and take no
+	/// type from.
+	/// </summary>
+	internal static class NamespaceDoc
+	{
+	}
+}
