@@ -23,7 +23,7 @@ namespace SolvoTro.IxsaVex.Charting
 		private PolarAxisPositionType propAxisStartLocation;
 		private RotationDirection propRotationDirection;
 		private AngularUnits propAngularUnits;
-		private float propDegreesPerRevolution;
+		private float propDegreesPerRevolution = 360.0F;
 		private double propUserMinValue;
 		private double propUserMaxValue;
 		private double propMajorTickInterval;

@@ -819,6 +819,18 @@ public class SeriesMarkerBase : VisualGridObject {
             marker.WriteImageMapInfo(output);
         }
     }
+
+    /// <summary>
+    /// The same areas as WriteImageMapInfo, as a string (Chart.GetImageMap).
+    /// </summary>
+    public override string WriteImageMapString()
+    {
+        string mapString = "";
+        foreach (MarkerBase marker in markerList){
+            mapString += marker.WriteImageMapString();
+        }
+        return mapString;
+    }
 };
 
 
