@@ -129,29 +129,47 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             }
         }
 
-        // 7.3: the image map lists a hot spot per marker with the series' url; the web control
-        // builds its chart with the default series.
+        // 7.3: a page holding the web control gets an image of the chart, written under the web
+        // root, and the image map with a hot spot per marker linking to the series' url.
         [Fact]
-        public void ImageMapListsTheMarkersOfTheWebChart()
+        public void WebChartRendersImageAndImageMap()
         {
+            string site = Path.Combine(Path.GetTempPath(), "ixsavex-web-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(site);
+            File.WriteAllText(Path.Combine(site, "chart.aspx"),
+                "<%@ Page Language=\"C#\" %>\n" +
+                "<%@ Register TagPrefix=\"cc\" Namespace=\"SolvoTro.IxsaVex.Charting\" Assembly=\"SolvoTro.IxsaVex.Charting\" %>\n" +
+                "<script runat=\"server\">\n" +
+                "void Page_Load(object sender, System.EventArgs e) {\n" +
+                "  var data = new SolvoTro.IxsaVex.SeriesData.MemoryDataProvider();\n" +
+                "  data.SetValue(\"y\", 0, 3.0); data.SetValue(\"y\", 1, 5.0); data.SetValue(\"y\", 2, 2.0);\n" +
+                "  var s = new SolvoTro.IxsaVex.SeriesData.Series();\n" +
+                "  s.BindComponent(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, data, \"y\");\n" +
+                "  c1.Chart.RemoveAllSeries();\n" +
+                "  c1.Chart.AddSeries(s);\n" +
+                "  c1.Chart.EnableWebHotSpots = true;\n" +
+                "  c1.Chart.GetSeriesDrawing(0).ImageMapUrl = \"detail.aspx\";\n" +
+                "  c1.Chart.ReconcileAndRecalcAll();\n" +
+                "}\n</script>\n" +
+                "<html><body><cc:IxsaVexWebChart id=\"c1\" runat=\"server\" Width=\"400\" Height=\"300\" /></body></html>\n");
+
+            string html = WebHost.Get(site, "chart.aspx");
+
+            System.Text.RegularExpressions.Match img = System.Text.RegularExpressions.Regex.Match(html, "<img src=\"([^\"]+)\" BORDER=\"0\" USEMAP=\"#([^\"]+)\"");
+            Assert.True(img.Success, html);
+            Assert.Contains("<MAP NAME=\"" + img.Groups[2].Value + "\">", html);
+            Assert.Equal(3, html.Split(new[] { "HREF=\"detail.aspx\"" }, StringSplitOptions.None).Length - 1);
+            // the image is written under the web root by the path in src, as the code names it
+            using (Bitmap image = new Bitmap(Path.Combine(site, img.Groups[1].Value)))
+            {
+                Assert.Equal(new Size(400, 300), image.Size);
+                Assert.True(ChartHelper.BluePixels(image) > 1000);
+            }
+            Directory.Delete(site, true);
+
             Chart chart = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 3, 5, 2));
             chart.GetSeriesDrawing(0).ImageMapUrl = "detail.aspx";
-            string map = chart.GetImageMap("m");
-            Assert.Contains("<MAP NAME=\"m\">", map);
-            int areas = map.Split(new[] { "<AREA" }, StringSplitOptions.None).Length - 1;
-            Assert.True(areas >= 3, map);
-            Assert.Contains("detail.aspx", map);
-
-            IxsaVexWebChart web = new IxsaVexWebChart();
-            Assert.NotNull(web.Chart);
-            web.Width = 400;
-            web.Height = 300;
-            web.Chart.AddSeries(ChartHelper.YSeries("S", 1, 2));
-            web.Chart.BestFitControlsInChart(new Size(400, 300));
-            StringWriter text = new StringWriter();
-            web.RenderControl(new System.Web.UI.HtmlTextWriter(text));
-            Assert.StartsWith("<img", text.ToString());
-            Assert.Contains("width:400px", text.ToString());
+            Assert.Equal(3, chart.GetImageMap("m").Split(new[] { "HREF=\"detail.aspx\"" }, StringSplitOptions.None).Length - 1);
         }
 
         // 7.4: a template written by one chart and read by another carries the chart type, the
