@@ -289,7 +289,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
         }
 
         // 7.8: the property sheet shows the pages the run-time settings ask for, and the gallery
-        // page changes the chart type.
+        // page changes the chart type; the designer serializer emits the series bindings.
         [Fact]
         public void PropertySheetPagesEditTheChart()
         {
@@ -331,6 +331,40 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Contains("About", pageNames);
             Assert.Equal(10, pageNames.Count);
             Assert.Equal(ChartType.Pie2D, chart.ChartType);
+
+            // the designer's code generation binds the series and reconciles the chart
+            Assert.Equal(new[]
+            {
+                "this.chart1.Chart.SeriesDrawingList.GetSeriesDrawing(0).GetSeries().BindComponent(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, this.chart1.Chart.OleDBConnect.OleDBDataProvider, \"@userData\");",
+                "this.chart1.Chart.ReconcileDataAndRecalcForCodeGen();"
+            }, DesignerCode());
+        }
+
+        private static string[] DesignerCode()
+        {
+            using (System.ComponentModel.Design.DesignSurface surface = new System.ComponentModel.Design.DesignSurface(typeof(Form)))
+            {
+                System.ComponentModel.Design.IDesignerHost host = (System.ComponentModel.Design.IDesignerHost)surface.GetService(typeof(System.ComponentModel.Design.IDesignerHost));
+                GalriRexChart control = (GalriRexChart)host.CreateComponent(typeof(GalriRexChart), "chart1");
+                control.Chart.AddSeries(ChartHelper.YSeries("S", 1, 2));
+                System.ComponentModel.Design.Serialization.DesignerSerializationManager manager = new System.ComponentModel.Design.Serialization.DesignerSerializationManager(surface);
+                using (manager.CreateSession())
+                {
+                    System.ComponentModel.Design.Serialization.CodeDomSerializer serializer = (System.ComponentModel.Design.Serialization.CodeDomSerializer)
+                        manager.GetSerializer(typeof(GalriRexChart), typeof(System.ComponentModel.Design.Serialization.CodeDomSerializer));
+                    Assert.IsType<WinChartSerializer>(serializer);
+                    System.CodeDom.CodeStatementCollection statements = (System.CodeDom.CodeStatementCollection)serializer.Serialize(manager, control);
+                    StringWriter code = new StringWriter();
+                    Microsoft.CSharp.CSharpCodeProvider provider = new Microsoft.CSharp.CSharpCodeProvider();
+                    foreach (System.CodeDom.CodeStatement statement in statements)
+                        provider.GenerateCodeFromStatement(statement, code, new System.CodeDom.Compiler.CodeGeneratorOptions());
+                    List<string> lines = new List<string>();
+                    foreach (string line in code.ToString().Split('\n'))
+                        if (line.StartsWith("this.chart1.Chart."))
+                            lines.Add(line.Trim());
+                    return lines.ToArray();
+                }
+            }
         }
 
         // 7.9: at run time the licence provider hands out a licence; in a design-time context
