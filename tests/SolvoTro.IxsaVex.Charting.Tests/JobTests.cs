@@ -332,6 +332,34 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(10, pageNames.Count);
             Assert.Equal(ChartType.Pie2D, chart.ChartType);
 
+            // the property window shows the control's properties
+            object shown = null;
+            using (Form form = new Form())
+            {
+                GalriRexChart control = new GalriRexChart();
+                form.Controls.Add(control);
+                form.Show();
+                Timer closer = new Timer();
+                closer.Interval = 200;
+                closer.Tick += delegate
+                {
+                    foreach (Form f in Application.OpenForms)
+                        if (f is ChartProperties)
+                        {
+                            closer.Stop();
+                            foreach (Control c in f.Controls)
+                                if (c is PropertyGrid)
+                                    shown = ((PropertyGrid)c).SelectedObject;
+                            f.Close();
+                            return;
+                        }
+                };
+                closer.Start();
+                control.Chart.DisplayChartPropertyWindow(control);
+                closer.Dispose();
+                Assert.Same(control, shown);
+            }
+
             // the designer's code generation binds the series and reconciles the chart
             Assert.Equal(new[]
             {
