@@ -55,9 +55,9 @@ namespace ELDENIA.Arena.SimanDataProvider
 
 		private static IArenaApp CreateArenaApplication()
 		{
-			// Creates the application through this class's own Guid attribute, so that Guid must
-			// match the registered COM class.
-			return (IArenaApp)Activator.CreateInstance(Type.GetTypeFromCLSID(typeof(ArenaObject).GUID));
+			// There is no COM activation on Mono: the class whose ProgId fits is made, as VB's
+			// CreateObject does.
+			return (IArenaApp)Microsoft.VisualBasic.Interaction.CreateObject(ArenaObject.ProgId);
 		}
 
 		public static bool IsArenaApplicationRunning
@@ -73,7 +73,7 @@ namespace ELDENIA.Arena.SimanDataProvider
 		{
 			try
 			{
-				return (Marshal.GetActiveObject(ArenaObject.ProgId) as IArenaApp);
+				return (Microsoft.VisualBasic.Interaction.CreateObject(ArenaObject.ProgId) as IArenaApp); // no running object table on Mono
 			}
 			catch
 			{

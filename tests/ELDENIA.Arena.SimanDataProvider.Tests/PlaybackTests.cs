@@ -263,7 +263,7 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             // The reader shows the parse error in a message box; close it when it comes up.
             int reports = 0;
             System.Windows.Forms.Timer closer = new System.Windows.Forms.Timer { Interval = 100 };
-            closer.Tick += (s, e) => { foreach (Form form in Application.OpenForms.Cast<Form>().ToList()) { reports++; form.Close(); } };
+            closer.Tick += (s, e) => { foreach (Form form in Application.OpenForms.Cast<Form>().Where(x => x.Modal).ToList()) { reports++; form.Close(); } };
             closer.Start();
             PBFReader reader = new PBFReader();
             reader.Load(path);
