@@ -1,0 +1,314 @@
+// Stand-in for the 3D engine control (a WinForms control over a native 3D engine). The renderer is
+// not rebuilt: the control keeps the scene that the command batches build (EngineScene), answers
+// queries and results from it, raises its Fire* events from its own input, and paints a plain view
+// (background, view layout and a summary of the scene).
+using System;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Windows.Forms;
+using ELDENIA.Arena.UI.Visualization.StreamConversions;
+using Vector = ELDENIA.Arena3D.Design.Vector;
+
+namespace EngineLibrary
+{
+    public class EngineLibraryControl : UserControl
+    {
+        public delegate void DFireNodeRotationChanged(object sender, VectorPropertyEventArgs args);
+        public delegate void DFireNodePositionChanged(object sender, List<MNodeItemInfo> NodeItems);
+        public delegate void DFireNodeScaleChanged(object sender, ScalarPropertyEventArgs args);
+        public delegate void DFireNodeSelectionChanged(object sender, SelectionChangeEventArgs args);
+        public delegate void DFireGOChanged(object sender, List<MNodeItemInfo> NodeItems, Action action);
+        public delegate void DFireTrackPointClicked(object sender, TrackPointClickedEventArgs args);
+        public delegate void DFireTrackDoubleClick(object sender, TrackPointClickedEventArgs args);
+        public delegate void DFireNodeLockChanged(object sender, SelectionChangeEventArgs args);
+        public delegate void DImmediateInfo(object sender, ImmediateInfoEventArgs args);
+        public delegate void DNodeItemsChanged(object sender, NodeItemsEventArgs args);
+        public delegate void DModeChanged(object sender, IrrlichtModeEventArgs args);
+        public delegate void DWalkthroughChanged(object sender, WalkthroughEventArgs args);
+        public delegate void DFireKeyPress(object sender, KeyPressEventArgs args);
+        public delegate void DNodeDoubleClicked(object sender, NodeDoubleClickedArgs args);
+
+        public event DFireNodeRotationChanged FireNodeRotationChanged;
+        public event DFireNodePositionChanged FireNodePositionChanged;
+        public event DFireNodeScaleChanged FireNodeScaleChanged;
+        public event DFireNodeSelectionChanged FireNodeSelectionChanged;
+        public event DFireGOChanged FireGOChanged;
+        public event DFireTrackPointClicked FireTrackPointClicked;
+        public event DFireTrackDoubleClick FireTrackDoubleClick;
+        public event DFireNodeLockChanged FireNodeLockChanged;
+        public event DImmediateInfo FireImmediateInfo;
+        public event DNodeItemsChanged FireNodeItemsChanged;
+        public event DModeChanged FireModeChanged;
+        public event DWalkthroughChanged FireWalkthroughChanged;
+        public event DFireKeyPress FireKeyPress;
+        public event DNodeDoubleClicked FireNodeDoubleClicked;
+
+        private readonly EngineScene m_scene = new EngineScene();
+        private bool m_initialized;
+        private string m_slowInfo;
+
+        public EngineLibraryControl()
+        {
+            SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.UserPaint | ControlStyles.Selectable, true);
+        }
+
+        /// <summary>The scene the command batches built.</summary>
+        public EngineScene Scene
+        {
+            get { return m_scene; }
+        }
+
+        /// <summary>True once InitializeEngine ran.</summary>
+        public bool Initialized
+        {
+            get { return m_initialized; }
+        }
+
+        /// <summary>Starts the engine with a background colour; the stand-in always can.</summary>
+        public bool InitializeEngine(Color backColor)
+        {
+            m_scene.BackgroundColor = backColor;
+            m_initialized = true;
+            Invalidate();
+            return true;
+        }
+
+        /// <summary>Runs the batch's commands in order on the scene; one result per command.</summary>
+        public List<CCommandResult> RunCommandBatch(CCommandBatch batch)
+        {
+            List<CCommandResult> results = new List<CCommandResult>();
+            foreach (CCommand command in batch.Commands)
+            {
+                CCommandResult result = command.Execute(m_scene);
+                results.Add(result);
+                CCommandSetNodePosition move = command as CCommandSetNodePosition;
+                if (move != null && move.EnabledBackNotification && result.Success && FireNodePositionChanged != null)
+                {
+                    MNodeItemInfo info = new MNodeItemInfo();
+                    info.NodeIndex = move.nodeID;
+                    info.ItemType = EDT_GO_TYPE.NODE;
+                    info.ItemVector = m_scene.GetNode(move.nodeID).Position.Clone();
+                    FireNodePositionChanged(this, new List<MNodeItemInfo> { info });
+                }
+            }
+            Invalidate();
+            return results;
+        }
+
+        public void SetMode(IrrlichtMode mode)
+        {
+            m_scene.Mode = mode;
+            Invalidate();
+        }
+
+        public void SetGridParameters(bool visible, double majorSpacing, double size, Color majorColor, Color color)
+        {
+            m_scene.GridVisible = visible;
+            m_scene.GridMajorSpacing = majorSpacing;
+            m_scene.GridSize = size;
+            m_scene.GridMajorColor = majorColor;
+            m_scene.GridColor = color;
+            Invalidate();
+        }
+
+        public void HideGrid()
+        {
+            m_scene.GridVisible = false;
+            Invalidate();
+        }
+
+        public void SetMaxFrameRate(int frameRate)
+        {
+            m_scene.MaxFrameRate = frameRate;
+        }
+
+        public void SetInfoVisible(bool visible)
+        {
+            m_scene.InfoVisible = visible;
+            Invalidate();
+        }
+
+        public void SetBackgroundColor(Color color)
+        {
+            m_scene.BackgroundColor = color;
+            m_scene.HasSkyTexture = false;
+            Invalidate();
+        }
+
+        public void SetSkyTexture(CStreamObject texture, double texturePercentage, double halfSpherePercentage)
+        {
+            m_scene.HasSkyTexture = texture != null;
+            m_scene.SkyTexturePercentage = texturePercentage;
+            m_scene.SkyHalfSpherePercentage = halfSpherePercentage;
+            Invalidate();
+        }
+
+        public void SetSpeed(double speed)
+        {
+            m_scene.Speed = speed;
+        }
+
+        public void SynchronizeCameras(bool synchronize)
+        {
+            m_scene.CamerasSynchronized = synchronize;
+        }
+
+        /// <summary>Aims the perspective camera (view 0) at the middle of the given edge points.</summary>
+        public void FindInScenePerspective(Vector[] edges)
+        {
+            if (edges == null || edges.Length == 0)
+                return;
+            double x = 0, y = 0, z = 0;
+            foreach (Vector v in edges)
+            {
+                x += v.X; y += v.Y; z += v.Z;
+            }
+            LookAt(new Vector(x / edges.Length, y / edges.Length, z / edges.Length));
+        }
+
+        /// <summary>Aims the perspective camera (view 0) at a node.</summary>
+        public void FindInScenePerspective(int nodeID, double zoom)
+        {
+            SceneNodeState node = m_scene.GetNode(nodeID);
+            if (node != null)
+                LookAt(node.Position);
+        }
+
+        private void LookAt(Vector target)
+        {
+            CameraState camera;
+            if (!m_scene.Cameras.TryGetValue(0, out camera))
+            {
+                camera = new CameraState();
+                m_scene.Cameras[0] = camera;
+            }
+            camera.Position = new Vector(camera.Position.X - camera.Target.X + target.X, camera.Position.Y - camera.Target.Y + target.Y, camera.Position.Z - camera.Target.Z + target.Z);
+            camera.Target = target.Clone();
+            Invalidate();
+        }
+
+        /// <summary>The area of the active view, in client coordinates.</summary>
+        public Rectangle ActiveRectangle
+        {
+            get
+            {
+                if (m_scene.ViewRects.Count > 0)
+                    return ToClient(m_scene.ViewRects[0]);
+                return ClientRectangle;
+            }
+        }
+
+        /// <summary>
+        /// Ground-plane point under a desktop point: one unit a pixel from the active view's centre,
+        /// around the target of camera 0 (the stand-in has no projection).
+        /// </summary>
+        public Vector ConvertDesktopCoordinates(int x, int y)
+        {
+            Point p = PointToClient(new Point(x, y));
+            return ConvertClientCoordinates(p.X, p.Y);
+        }
+
+        internal Vector ConvertClientCoordinates(int x, int y)
+        {
+            Rectangle view = ActiveRectangle;
+            CameraState camera;
+            Vector origin = m_scene.Cameras.TryGetValue(0, out camera) ? camera.Target : new Vector();
+            return new Vector(origin.X + x - (view.Left + view.Width / 2), origin.Y - (y - (view.Top + view.Height / 2)), 0);
+        }
+
+        /// <summary>Shows that rendering cannot keep up with the simulation.</summary>
+        public void ShowSlowInfo(object source)
+        {
+            m_slowInfo = "Rendering performance diminished";
+            Invalidate();
+        }
+
+        public void CancelGraphicDiminishedInfo()
+        {
+            m_slowInfo = null;
+            Invalidate();
+        }
+
+        protected override bool IsInputKey(Keys keyData)
+        {
+            return true;
+        }
+
+        protected override void OnKeyDown(KeyEventArgs e)
+        {
+            base.OnKeyDown(e);
+            if (FireKeyPress != null)
+                FireKeyPress(this, new KeyPressEventArgs(e.KeyCode));
+        }
+
+        private Rectangle ToClient(CFractionRectangle r)
+        {
+            Rectangle c = ClientRectangle;
+            return Rectangle.FromLTRB(c.Left + (int)(r.left * c.Width), c.Top + (int)(r.top * c.Height), c.Left + (int)(r.right * c.Width), c.Top + (int)(r.bottom * c.Height));
+        }
+
+        /// <summary>Plain view: background, the view layout, and a few lines on the scene.</summary>
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            Graphics g = e.Graphics;
+            g.Clear(m_scene.BackgroundColor.IsEmpty ? SystemColors.ControlDark : m_scene.BackgroundColor);
+            List<Rectangle> views = new List<Rectangle>();
+            if (m_scene.ViewRects.Count > 0)
+            {
+                foreach (CFractionRectangle r in m_scene.ViewRects)
+                    views.Add(ToClient(r));
+            }
+            else if (m_scene.SplitMode)
+            {
+                Rectangle c = ClientRectangle;
+                if (m_scene.SplitVertical)
+                {
+                    int w = (int)(c.Width * m_scene.SplitPercentage / 100.0);
+                    views.Add(new Rectangle(c.Left, c.Top, w, c.Height));
+                    views.Add(Rectangle.FromLTRB(c.Left + w, c.Top, c.Right, c.Bottom));
+                }
+                else
+                {
+                    int h = (int)(c.Height * m_scene.SplitPercentage / 100.0);
+                    views.Add(new Rectangle(c.Left, c.Top, c.Width, h));
+                    views.Add(Rectangle.FromLTRB(c.Left, c.Top + h, c.Right, c.Bottom));
+                }
+            }
+            else
+                views.Add(ClientRectangle);
+            using (Pen pen = new Pen(Color.White, Math.Max(1, m_scene.SplitterThickness)))
+            using (Brush brush = new SolidBrush(Color.White))
+            {
+                for (int i = 0; i < views.Count; i++)
+                {
+                    Rectangle v = views[i];
+                    if (views.Count > 1)
+                        g.DrawRectangle(pen, v.X, v.Y, Math.Max(0, v.Width - 1), Math.Max(0, v.Height - 1));
+                    CameraState camera;
+                    string text = "view " + i + (m_scene.Cameras.TryGetValue(i, out camera) ? ": " + camera.Type : "");
+                    g.DrawString(text, Font, brush, v.X + 4, v.Y + 4);
+                }
+                string summary = string.Format("{0} nodes, {1} lights, {2} cameras, mode {3}{4}", m_scene.Nodes.Count, m_scene.Lights.Count, m_scene.Cameras.Count, m_scene.Mode, m_slowInfo == null ? "" : " - " + m_slowInfo);
+                g.DrawString(summary, Font, brush, 4, Math.Max(0, ClientSize.Height - Font.Height - 4));
+            }
+        }
+    }
+
+    /// <summary>Helpers on the engine control.</summary>
+    public static class EngineLibraryControlExtension
+    {
+        /// <summary>Ground-plane point under a client point of the control.</summary>
+        public static Vector ConvertControlCoordinates(EngineLibraryControl control, int x, int y)
+        {
+            return control.ConvertClientCoordinates(x, y);
+        }
+
+        /// <summary>Clears the selection of every node.</summary>
+        public static void UnSelectAll(EngineLibraryControl control)
+        {
+            foreach (SceneNodeState node in control.Scene.Nodes.Values)
+                node.Selected = false;
+            control.Invalidate();
+        }
+    }
+}
