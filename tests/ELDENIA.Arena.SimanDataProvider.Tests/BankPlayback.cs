@@ -1,5 +1,6 @@
 // Test helper: the playback file of a small bank run, written by PlaybackFile. Customer 1 comes in, waits, is served by
-// the Teller and leaves; customer 2 waits in the queue at the end. Times 0, 5, 10, 15.
+// the Teller and leaves; customer 2 waits in the queue at the end; customer 3, a copy of 2, stays in the lobby a while
+// and then walks from the entrance to the exit. Times 0, 5, 10, 15.
 namespace ELDENIA.Arena.SimanDataProvider.Tests
 {
     public static class BankPlayback
@@ -52,7 +53,11 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             f.Event(8, "ChgResourceEntity", e => e.Int(1).Int(1).Int(0));
             f.Event(7, "ChgResourceState", e => e.Int(1).Int(-1));
             f.Event(20, "DisposeEntity", e => e.Int(1));
+            f.Event(29, "CopyPicture", e => e.Int(2).Int(3));
+            f.Event(5, "InsertInStorage", e => e.Int(3).Int(1));
             f.Event(0, "TimeAdvance", e => e.Dbl(15).Dbl(5));
+            f.Event(6, "RemoveFromStorage", e => e.Int(3).Int(1));
+            f.Event(10, "Transfer", e => e.Int(3).Int(1).Int(2).Dbl(2).Int(0).Int(0).Int(0).Int(15).Dbl(0));
             f.Event(2, "StatusEvent", e => { e.Int(5); if (v559) e.Int(0); e.Dbl(1).Int(0).Dbl(15); });
             f.Event(12, "Marker", e => e.Int(0));
             return f;

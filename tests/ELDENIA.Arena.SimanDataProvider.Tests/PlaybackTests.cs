@@ -29,7 +29,8 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             return path;
         }
 
-        /// <summary>What the animation binds to: 018 unfilters the objects it shows when replication 1 begins.</summary>
+        /// <summary>What the animation binds to: 018 unfilters the objects it shows and adds the routes it draws when
+        /// replication 1 begins.</summary>
         private static void ShowAll(SimulationEngine engine)
         {
             engine.State.ReplicationChanged += (s, e) =>
@@ -39,6 +40,9 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
                 foreach (Storage st in engine.State.Storages.Values) st.Filtered = false;
                 foreach (Resource r in engine.State.Resources.Values) r.Filtered = false;
                 foreach (Station st in engine.State.Stations.Values) st.Filtered = false;
+                Path route = new Path(engine.State.Stations[1], engine.State.Stations[2], PathType.Route);
+                route.Filtered = false;
+                engine.State.Paths.Add(route);
             };
         }
 
@@ -53,8 +57,8 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
         }
 
         /// <summary>
-        /// The visible state: the clock, each entity with its picture, type and containers, the queues, the resources
-        /// and the status values. An entity with no picture, type or container is left out (undoing the SetAttribute
+        /// The visible state: the clock, each entity with its picture, type, queue, seize area, storage and path, the
+        /// resources and the status values. An entity with no picture, type or container is left out (undoing the SetAttribute
         /// that created it leaves it blank in the table).
         /// </summary>
         internal static string Snapshot(RuntimeState s)
@@ -63,9 +67,10 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             foreach (var e in s.Entities.OrderBy(p => p.Key))
             {
                 var names = new List<string>();
-                var probe = new List<IAnimationContainer>();
                 foreach (Queue q in s.Queues.Values) if (q.IndexOf(e.Value) >= 0) names.Add("Q:" + q.Name + "#" + q.IndexOf(e.Value));
                 foreach (Resource r in s.Resources.Values) if (r.Seize.IndexOf(e.Value) >= 0) names.Add("R:" + r.Name);
+                foreach (Storage st in s.Storages.Values) if (st.IndexOf(e.Value) >= 0) names.Add("S:" + st.Name);
+                if (e.Value.Path != null) names.Add("P:" + e.Value.Path.BeginStation.Name + ">" + e.Value.Path.EndStation.Name + "/" + e.Value.Duration);
                 if (e.Value.Value == null && e.Value.EntityType == null && names.Count == 0 && e.Value.LastContainer == null) continue;
                 parts.Add(string.Format("e{0}={1}/{2}[{3}]", e.Key, e.Value.Value, e.Value.EntityType, string.Join(",", names)));
             }
@@ -104,7 +109,7 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             Assert.Equal("Customer", t.EntityTypeTable.Single().Name);
 
             Assert.IsType<InitResourceEvent>(reader.Initials.Batch.Single());
-            Assert.Equal(17, reader.BodyEvents.Count);
+            Assert.Equal(21, reader.BodyEvents.Count);
             Assert.Equal(1, ((SetAttributeEvent)reader.BodyEvents[0]).EntityType);
             Assert.Equal("Ann", reader.BodyEvents.OfType<StatusEvent>().Single(e => e.ObjId == 6).Value);
             Assert.Equal(15.0, reader.BodyEvents.OfType<TimeAdvanceEvent>().Last().TNow);
@@ -120,7 +125,7 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             Assert.Empty(reader.Initials.Tables.EntityTypeTable);
             Assert.All(reader.BodyEvents.OfType<SetAttributeEvent>(), e => Assert.Equal(0, e.EntityType));
             Assert.Equal(new object[] { 0.0, 1.0 }, reader.BodyEvents.OfType<StatusEvent>().Select(e => e.Value));
-            Assert.Equal(16, reader.BodyEvents.Count);
+            Assert.Equal(20, reader.BodyEvents.Count);
         }
 
         [Fact]
@@ -140,10 +145,10 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
 
                 engine.Start();
                 WaitFor(() => engine.State.TNOW == 15 && engine.State.History.AllDone);
-                const string final = "t=15 e2=Picture.Report/Customer[Q:Teller.Queue#0] r1=Idle NQ Teller=1@15 Label=Ann@5";
+                const string final = "t=15 e2=Picture.Report/Customer[Q:Teller.Queue#0] e3=Picture.Report/Customer[P:Entrance>Exit/2] r1=Idle NQ Teller=1@15 Label=Ann@5";
                 Assert.Equal(final, Snapshot(engine.State));
                 Assert.Equal(1, engine.State.Replication);
-                Assert.Equal(2, added);
+                Assert.Equal(3, added);
 
                 engine.Pause();
                 Assert.Equal(RunMode.Paused, engine.RunMode);
@@ -174,7 +179,7 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
                 engine.Start();
                 WaitFor(() => engine.State.TNOW == 15 && engine.State.History.AllDone);
                 engine.Pause();
-                Assert.Equal(18, done.Count);
+                Assert.Equal(22, done.Count);
 
                 // Each undo gives back the state before that event's Do, newest first.
                 int undone = 0;
@@ -187,7 +192,7 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
                 Assert.True(engine.State.History.Undo(engine));
                 Assert.Equal("t=0 r1=Undefined NQ Teller=0@0 Label=0@0", Snapshot(engine.State));
                 Assert.False(engine.State.History.Undo(engine));
-                Assert.Equal(18, undone);
+                Assert.Equal(22, undone);
 
                 Assert.True(engine.State.History.DoAll(engine));
                 Assert.Equal(done.Last(), Snapshot(engine.State));
