@@ -16,31 +16,6 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             Assert.NotNull(MainWindow.Form);
         }
 
-        private static void WaitFor(Func<bool> condition)
-        {
-            DateTime end = DateTime.Now.AddSeconds(30);
-            while (!condition())
-            {
-                Assert.True(DateTime.Now < end, "timed out");
-                Thread.Sleep(10);
-            }
-        }
-
-        /// <summary>As 018 joins a run: on replication 1 it shows the objects it binds and the route it draws.</summary>
-        private static void ShowBankScene(ArenaEngine engine)
-        {
-            engine.State.ReplicationChanged += (s, e) =>
-            {
-                if (engine.State.Replication != 1) return;
-                foreach (Queue q in engine.State.Queues.Values) q.Filtered = false;
-                foreach (Resource r in engine.State.Resources.Values) r.Filtered = false;
-                foreach (Station st in engine.State.Stations.Values) st.Filtered = false;
-                Path route = new Path(engine.State.Stations[1], engine.State.Stations[2], PathType.Route);
-                route.Filtered = false;
-                engine.State.Paths.Add(route);
-            };
-        }
-
         [Fact]
         public void RunsTheModelLiveWithItsEventsOverTheChannel()
         {
@@ -59,12 +34,12 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
                 engine.RunReplicationChanged += (s, r) => replications.Add(r);
                 engine.State.SystemCleared += (s, e) => cleared++;
                 engine.State.TimeEvent += (s, e) => clock.Add(new KeyValuePair<double, DateTime>(e.Time, DateTime.Now));
-                ShowBankScene(engine);
+                PlaybackTests.ShowAll(engine);
                 // 0.5 time units a frame of 0.05 s: a walk of 1 time unit takes 0.1 s.
                 engine.Properties.TimeUnitsPerFrame = 0.5;
 
                 engine.Start();
-                WaitFor(() => engine.RunMode == RunMode.Stopped && statuses.Contains(StatusType.RunEnd));
+                PlaybackTests.WaitFor(() => engine.RunMode == RunMode.Stopped && statuses.Contains(StatusType.RunEnd));
 
                 Assert.Equal("RunBegin RunBeginSimulation RunBeginReplication RunEndReplication ClearSystem RunBeginReplication RunEndReplication RunEndSimulation RunEnd", string.Join(" ", statuses));
                 Assert.Equal("Initialized EndReplication EndReplication Completed", string.Join(" ", replications));
@@ -103,21 +78,21 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             {
                 var statuses = new List<StatusType>();
                 engine.StatusChanged += (s, e) => statuses.Add(e.Status);
-                ShowBankScene(engine);
+                PlaybackTests.ShowAll(engine);
                 engine.Properties.TimeUnitsPerFrame = 100;
 
                 engine.Start();
-                WaitFor(() => engine.State.TNOW > 5);
+                PlaybackTests.WaitFor(() => engine.State.TNOW > 5);
                 engine.Pause();
-                WaitFor(() => engine.RunMode == RunMode.Paused);
+                PlaybackTests.WaitFor(() => engine.RunMode == RunMode.Paused);
                 double paused = engine.State.TNOW;
                 Thread.Sleep(300);
                 Assert.Equal(paused, engine.State.TNOW);
 
                 engine.Start();
-                WaitFor(() => engine.RunMode == RunMode.Running && engine.State.TNOW > paused);
+                PlaybackTests.WaitFor(() => engine.RunMode == RunMode.Running && engine.State.TNOW > paused);
                 engine.Stop();
-                WaitFor(() => engine.RunMode == RunMode.Stopped && statuses.Contains(StatusType.RunEnd));
+                PlaybackTests.WaitFor(() => engine.RunMode == RunMode.Stopped && statuses.Contains(StatusType.RunEnd));
                 Assert.True(engine.State.TNOW < 100000);
                 Assert.Equal("Pause Resume", string.Join(" ", statuses.Where(x => x == StatusType.Pause || x == StatusType.Resume)));
                 Assert.Equal(StatusType.RunEnd, statuses.Last());

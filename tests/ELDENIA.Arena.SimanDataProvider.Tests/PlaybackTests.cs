@@ -31,7 +31,7 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
 
         /// <summary>What the animation binds to: 018 unfilters the objects it shows and adds the routes it draws when
         /// replication 1 begins.</summary>
-        private static void ShowAll(SimulationEngine engine)
+        internal static void ShowAll(SimulationEngine engine)
         {
             engine.State.ReplicationChanged += (s, e) =>
             {
@@ -46,9 +46,9 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             };
         }
 
-        private static void WaitFor(Func<bool> condition)
+        internal static void WaitFor(Func<bool> condition)
         {
-            DateTime end = DateTime.Now.AddSeconds(20);
+            DateTime end = DateTime.Now.AddSeconds(30);
             while (!condition())
             {
                 Assert.True(DateTime.Now < end, "timed out");
