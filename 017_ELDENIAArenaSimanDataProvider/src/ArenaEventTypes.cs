@@ -2,7 +2,8 @@ namespace ELDENIA.Arena.SimanDataProvider
 {
     /// <summary>
     /// The status notification codes (nInfo) that ArenaEngine acts on. ArenaEngine casts the same
-    /// nInfo to StatusType, so each code has the value of the StatusType member of the same step.
+    /// nInfo to StatusType, so each code has the value of the StatusType member of the same step;
+    /// the statistics steps that StatusType does not name take codes it leaves free (17 to 19).
     /// </summary>
     public enum ArenaEventTypes
     {
