@@ -58,6 +58,12 @@ namespace EngineLibrary
             get { return m_scene; }
         }
 
+        /// <summary>The batch RunCommandBatch ran last.</summary>
+        public CCommandBatch LastBatch { get; private set; }
+
+        /// <summary>Number of batches RunCommandBatch ran.</summary>
+        public int BatchCount { get; private set; }
+
         /// <summary>True once InitializeEngine ran.</summary>
         public bool Initialized
         {
@@ -76,6 +82,8 @@ namespace EngineLibrary
         /// <summary>Runs the batch's commands in order on the scene; one result per command.</summary>
         public List<CCommandResult> RunCommandBatch(CCommandBatch batch)
         {
+            LastBatch = batch;
+            BatchCount++;
             List<CCommandResult> results = new List<CCommandResult>();
             foreach (CCommand command in batch.Commands)
             {
