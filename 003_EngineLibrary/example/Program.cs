@@ -67,7 +67,7 @@ namespace EngineLibrary.Example
             foreach (CameraState c in scene.Cameras.Values)
                 Console.WriteLine("camera {0}: {1} at {2} -> {3}, near {4}, far {5}, width {6}, FOV {7}", c.Index, c.Type, c.Position, c.Target, c.Near, c.Far, c.Width, c.FOV);
             foreach (SceneNodeState n in scene.Lights)
-                Console.WriteLine("light node {0}: {1} at {2}, radius {3}, colour {4}, shadow {5}", n.ID, n.Light.Type, n.Position, n.Light.Radius, n.Light.Color, n.Light.CastShadow);
+                Console.WriteLine("light node {0}: {1} at {2}, rotation {3}, radius {4}, colour {5}, shadow {6}", n.ID, n.Light.Type, n.Position, n.Rotation, n.Light.Radius, n.Light.Color, n.Light.CastShadow);
             foreach (SceneNodeState n in scene.Nodes.Values.Where(n => n.Light == null))
                 Console.WriteLine("node {0}: {1} meshes, {2} lines, hidden parts {3}, animation {4}", n.ID, n.Structure.Meshes.Count, n.Structure.Lines.Count,
                     n.ItemVisibility.Count(p => !p.Value), n.Animation == null ? "-" : n.Animation.StartFrame + ".." + n.Animation.EndFrame);

@@ -56,10 +56,10 @@ namespace EngineLibrary
     /// <summary>Kind of a light.</summary>
     public enum EnumLightType
     {
-        LT_POINT,
+        enumLT_Point = 0,
+        LT_POINT = 0,
         LT_SPOT,
         LT_DIRECTIONAL,
-        enumLT_Point = LT_POINT,
     }
 
     /// <summary>Editing actions allowed on nodes and items.</summary>
