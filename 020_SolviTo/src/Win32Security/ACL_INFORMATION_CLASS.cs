@@ -1,8 +1,8 @@
 namespace Win32Security
 {
-	public enum ACL_INFORMATION_CLASS
-	{
-		AclRevisionInformation = 1,
-		AclSizeInformation = 2
-	}
+    public enum ACL_INFORMATION_CLASS
+    {
+        AclRevisionInformation = 1,
+        AclSizeInformation = 2
+    }
 }

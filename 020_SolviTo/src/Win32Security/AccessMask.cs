@@ -1,6 +1,6 @@
 namespace Win32Security
 {
-	public enum AccessMask : uint
-	{
-	}
+    public enum AccessMask : uint
+    {
+    }
 }

@@ -1,6 +1,6 @@
 namespace Win32Security
 {
-	public enum AceFlags : byte
-	{
-	}
+    public enum AceFlags : byte
+    {
+    }
 }

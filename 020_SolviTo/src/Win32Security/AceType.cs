@@ -1,8 +1,8 @@
 namespace Win32Security
 {
-	public enum AceType : byte
-	{
-		ACCESS_ALLOWED_ACE_TYPE = 0,
-		ACCESS_DENIED_ACE_TYPE = 1
-	}
+    public enum AceType : byte
+    {
+        ACCESS_ALLOWED_ACE_TYPE = 0,
+        ACCESS_DENIED_ACE_TYPE = 1
+    }
 }

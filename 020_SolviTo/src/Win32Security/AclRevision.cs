@@ -1,6 +1,6 @@
 namespace Win32Security
 {
-	public enum AclRevision : byte
-	{
-	}
+    public enum AclRevision : byte
+    {
+    }
 }

@@ -1,6 +1,6 @@
 namespace Win32Security
 {
-	public enum SID_NAME_USE
-	{
-	}
+    public enum SID_NAME_USE
+    {
+    }
 }

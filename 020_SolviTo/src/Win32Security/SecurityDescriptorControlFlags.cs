@@ -1,6 +1,6 @@
 namespace Win32Security
 {
-	public enum SecurityDescriptorControlFlags : ushort
-	{
-	}
+    public enum SecurityDescriptorControlFlags : ushort
+    {
+    }
 }

@@ -1,7 +1,7 @@
 namespace Win32Security
 {
-	public enum SecurityDescriptorRevision : uint
-	{
-		Revision1 = 1
-	}
+    public enum SecurityDescriptorRevision : uint
+    {
+        Revision1 = 1
+    }
 }

@@ -1,7 +1,7 @@
 namespace Win32Security
 {
-	public enum WELL_KNOWN_SID_TYPE
-	{
-		WinAnonymousSid = 13
-	}
+    public enum WELL_KNOWN_SID_TYPE
+    {
+        WinAnonymousSid = 13
+    }
 }
