@@ -24,6 +24,7 @@ namespace ComCtrlsNet
 		private const int NM_CUSTOMDRAW = -12;
 
 		private HeaderHook _headerHook;
+		private bool _customDraw;
 
 		/// <summary>
 		/// Subclasses the window of a list view's column header, so a subclass can filter the
@@ -48,6 +49,20 @@ namespace ComCtrlsNet
 		{
 			View = View.Details;
 			FullRowSelect = true;
+		}
+
+		/// <summary>
+		/// Whether the cells are handed to DoListCustomDrawing (NM_CUSTOMDRAW, or owner drawing on Mono).
+		/// </summary>
+		public bool CustomDraw
+		{
+			get { return _customDraw; }
+			set
+			{
+				_customDraw = value;
+				if (IsHandleCreated && Type.GetType("Mono.Runtime") != null)
+					OwnerDraw = value;
+			}
 		}
 
 		/// <summary>
@@ -142,7 +157,7 @@ namespace ComCtrlsNet
 			base.OnHandleCreated(e);
 			// Mono's list view is drawn by managed code and sends no NM_CUSTOMDRAW; there owner
 			// drawing brings the cells to DoListCustomDrawing.
-			if (Type.GetType("Mono.Runtime") != null)
+			if (_customDraw && Type.GetType("Mono.Runtime") != null)
 				OwnerDraw = true;
 			IntPtr header = new IntPtr((long)User32.SendMessage(Handle, (int)User32.SendMessages.LVM_GETHEADER, IntPtr.Zero, IntPtr.Zero));
 			if (header == IntPtr.Zero)
@@ -178,7 +193,7 @@ namespace ComCtrlsNet
 
 		protected override void WndProc(ref Message m)
 		{
-			if (m.Msg == (int)MSG.OCM_NOTIFY && ((NMHDR)Marshal.PtrToStructure(m.LParam, typeof(NMHDR))).code == NM_CUSTOMDRAW)
+			if (_customDraw && m.Msg == (int)MSG.OCM_NOTIFY && ((NMHDR)Marshal.PtrToStructure(m.LParam, typeof(NMHDR))).code == NM_CUSTOMDRAW)
 			{
 				NMLVCUSTOMDRAW lvcd = (NMLVCUSTOMDRAW)Marshal.PtrToStructure(m.LParam, typeof(NMLVCUSTOMDRAW));
 				switch (lvcd.nmcd.dwDrawStage)

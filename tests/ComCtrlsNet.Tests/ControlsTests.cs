@@ -311,6 +311,11 @@ namespace ComCtrlsNet.Tests
         {
             public HashSet<string> Drawn = new HashSet<string>();
 
+            public DrawingListView()
+            {
+                CustomDraw = true;
+            }
+
             protected override HeaderHook CreateHeaderHookInstance()
             {
                 return new CountingHook(this);
