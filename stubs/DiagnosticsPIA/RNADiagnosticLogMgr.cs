@@ -29,7 +29,11 @@ namespace WelraRix.SolviTo.Diagnostics.PIA
 	{
 		public void CreateRNADiagnosticLog(string strNode, string strProvider, out IRNADiagnosticLog log)
 		{
-			log = new RNADiagnosticLogClass(strNode == null ? Environment.MachineName : strNode, strProvider, LogFilePath);
+			string file = LogFilePath;
+			string dir = Path.GetDirectoryName(file);
+			if (dir.Length > 0)
+				Directory.CreateDirectory(dir);		// a log whose folder can't be made can't be created
+			log = new RNADiagnosticLogClass(strNode == null ? Environment.MachineName : strNode, strProvider, file);
 		}
 
 		/// <summary>The log file the records go to.</summary>

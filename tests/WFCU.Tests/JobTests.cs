@@ -133,6 +133,24 @@ namespace WFCU.Tests
 				string[] records = File.ReadAllLines(diag);
 				Assert.True(records.Length > before);
 				Assert.Contains(records, r => r.Contains("\tWFCU\t") && r.Contains("Ports opened: Port 8082 TCP, Port 1900 UDP"));
+
+				// Without a diagnostics log (its folder can't be made), the closing entry goes to the event log.
+				using (RegistryKey k = Registry.LocalMachine.CreateSubKey(@"Software\WelraRix\SolviTo Diagnostics"))
+				{
+					k.SetValue("LogFile", "/proc/none/FTDiag.log");
+					k.Flush();
+					try
+					{
+						Assert.Equal((int)ErrorEnum.ERR_NOERROR, wfcu.Run("-S", "-I", Wfcu.Sample("server.wfcu")));
+					}
+					finally
+					{
+						k.DeleteValue("LogFile");
+					}
+				}
+				string entry = File.ReadAllText(Directory.GetFiles(Path.Combine(wfcu.Dir, "eventlog", "Application"))[0]);
+				Assert.Contains("Source: Windows Firewall Configuration Utility", entry);
+				Assert.Contains("completed without errors", entry);
 			}
 		}
 	}
