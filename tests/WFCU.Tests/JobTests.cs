@@ -91,7 +91,7 @@ namespace WFCU.Tests
 			using (Wfcu wfcu = new Wfcu())
 			{
 				Directory.CreateDirectory(Path.Combine(wfcu.Dir, "INETSRV", "Config"));
-				File.Copy(Wfcu.Sample("applicationHost.config"), Path.Combine(wfcu.Dir, "INETSRV", "Config", "applicationHost.config"));
+				File.Copy(Wfcu.Sample("INETSRV/Config/applicationHost.config"), Path.Combine(wfcu.Dir, "INETSRV", "Config", "applicationHost.config"));
 				string iis = wfcu.Write("iis.wfcu", "<FirewallConfig xmlns='urn://www.solvito.net/schema/2004/WFCU'><IISWebServiceConfig/></FirewallConfig>");
 				Assert.Equal((int)ErrorEnum.ERR_NOERROR, wfcu.Run("-S", "-I", iis));
 				Assert.Equal(new[] { "80NET_FW_IP_PROTOCOL_TCP", "8443NET_FW_IP_PROTOCOL_TCP" },
