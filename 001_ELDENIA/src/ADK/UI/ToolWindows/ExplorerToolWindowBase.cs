@@ -1706,6 +1706,10 @@ namespace ELDENIA.ADK.UI.ToolWindows {
 
 	}
 		#region INavigationService Methods
+		public string ID {
+			get { return GetType().Name; }
+		}
+
 		public NavigationServicePriority Priority {
 			get {
 				return NavigationServicePriority.High;

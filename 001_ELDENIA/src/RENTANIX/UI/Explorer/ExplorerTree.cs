@@ -1,4 +1,4 @@
-namespace ELDENIA.RENTANIX.UI.Explorer
+namespace ELDENIA.ADK.UI.Explorer
 {
 	using System;
 	using System.ComponentModel;
@@ -7,15 +7,15 @@ namespace ELDENIA.RENTANIX.UI.Explorer
 
 	using ComCtrlsNet;
 
-	using ELDENIA.RENTANIX.Base;
-	using ELDENIA.RENTANIX.UI.BusinessClasses;
-	using ELDENIA.RENTANIX.UI.RenderClasses;
-	using ELDENIA.RENTANIX.UI.Services;
+	using ELDENIA.ADK.Base;
+	using ELDENIA.ADK.UI.BusinessClasses;
+	using ELDENIA.ADK.UI.RenderClasses;
+	using ELDENIA.ADK.UI.Services;
 
 	/// Thin wrapper around the TreeView which adds drag and drop source and target support,
 	/// also while a node label is edited.
 	public class ExplorerTree : TreeView, IDataSourceControl, IDataTargetControl, IDataTargetItem,
-																						 ELDENIA.RENTANIX.UI.RenderClasses.IRCTreeViewExtension
+																						 ELDENIA.ADK.UI.RenderClasses.IRCTreeViewExtension
 	{
 		/// <summary>
 		/// Win32 message identifiers used to drive the label edit text box directly.
@@ -447,7 +447,7 @@ namespace ELDENIA.RENTANIX.UI.Explorer
 		/// Paired with the public ResumeEvents below; the two must be balanced, or AfterSelect
 		/// stays silent.
 		/// </summary>
-		void ELDENIA.RENTANIX.UI.RenderClasses.IRCTreeViewExtension.SuspendEvents()
+		void ELDENIA.ADK.UI.RenderClasses.IRCTreeViewExtension.SuspendEvents()
 		{
 			this.SuspendEvents = true;
 		}

@@ -3,7 +3,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.ComponentModel;
 
-namespace ELDENIA.RENTANIX.UI.ToolWindows
+namespace ELDENIA.ADK.UI.ToolWindows
 {
 	/// <summary>
 	/// Borderless single line text box hosted in a user control.

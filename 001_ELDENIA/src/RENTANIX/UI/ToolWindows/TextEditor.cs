@@ -5,7 +5,7 @@ using System.Drawing.Design;
 using System.ComponentModel;
 using System.Drawing.Imaging;
 
-namespace ELDENIA.RENTANIX.UI.ToolWindows
+namespace ELDENIA.ADK.UI.ToolWindows
 {
 	public class TextEditor : UITypeEditor
 	{

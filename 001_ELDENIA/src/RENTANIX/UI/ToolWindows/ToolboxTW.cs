@@ -1,4 +1,4 @@
-namespace ELDENIA.RENTANIX.UI.ToolWindows
+namespace ELDENIA.ADK.UI.ToolWindows
 {
 	using System;
 	using System.Collections;
@@ -6,12 +6,12 @@ namespace ELDENIA.RENTANIX.UI.ToolWindows
 	using System.Drawing;
 	using System.Windows.Forms;
 
-	using ELDENIA.RENTANIX.UI;
-	using ELDENIA.RENTANIX.UI.BusinessClasses;
-	using ELDENIA.RENTANIX.UI.Editors;
-	using ELDENIA.RENTANIX.UI.Services;
-	using ELDENIA.RENTANIX.UI.States;
-	using ELDENIA.RENTANIX.UI.Registration;
+	using ELDENIA.ADK.UI;
+	using ELDENIA.ADK.UI.BusinessClasses;
+	using ELDENIA.ADK.UI.Editors;
+	using ELDENIA.ADK.UI.Services;
+	using ELDENIA.ADK.UI.States;
+	using ELDENIA.ADK.UI.Registration;
 
 	/// <summary>
 	/// Tool window that shows the toolbox groups of the active editor.

@@ -1,9 +1,9 @@
-namespace ELDENIA.RENTANIX.UI.ToolWindows
+namespace ELDENIA.ADK.UI.ToolWindows
 {
 	using System;
 
-	using ELDENIA.RENTANIX.UI;
-	using ELDENIA.RENTANIX.UI.RenderClasses;
+	using ELDENIA.ADK.UI;
+	using ELDENIA.ADK.UI.RenderClasses;
 
 	/// <summary>
 	/// Timer that carries a tree node and extra Info to its tick handlers.

@@ -1,0 +1,133 @@
+using System;
+using ELDENIA.ADK.UI.Services;
+using ELDENIA.DataStore.Engine;
+
+namespace ELDENIA.ADK.UI.BusinessClasses
+{
+	/// <summary>
+	/// Base of the business objects: the application-side object around a data object. It gives
+	/// the data object's ID and name, its status and its property editor (the property wrapper
+	/// registered for the data class).
+	/// </summary>
+	public abstract class BCBase
+	{
+		/// <summary>
+		/// Status flags of a business object.
+		/// </summary>
+		[Flags]
+		public enum BCStates
+		{
+			None = 0,
+			/// <summary>Changed since the document was saved.</summary>
+			Dirty = 1,
+			/// <summary>Deleted from the document.</summary>
+			Deleted = 2,
+			/// <summary>Its data object is gone.</summary>
+			Invalid = 4
+		}
+
+		private object m_data;
+		private string m_id;
+		private BCStates m_status = BCStates.None;
+
+		protected BCBase(object data)
+		{
+			m_data = data;
+		}
+
+		/// <summary>
+		/// The data object as a document member (null when it is none).
+		/// </summary>
+		public IMember Data
+		{
+			get { return m_data as IMember; }
+		}
+
+		/// <summary>
+		/// The data object itself.
+		/// </summary>
+		public object UnderlyingData
+		{
+			get { return m_data; }
+		}
+
+		/// <summary>
+		/// The ID of the business object: the ID of its data object unless InitBCBaseID gives one.
+		/// </summary>
+		public string ID
+		{
+			get
+			{
+				if (m_id == null)
+					m_id = InitBCBaseID();
+				return m_id;
+			}
+		}
+
+		protected virtual string InitBCBaseID()
+		{
+			return Data != null ? Data.ID : null;
+		}
+
+		public virtual string Name
+		{
+			get { return Data != null ? Data.Name : (m_data != null ? m_data.ToString() : ""); }
+			set
+			{
+				if (Data != null)
+					Data.Name = value;
+			}
+		}
+
+		public BCStates Status
+		{
+			get
+			{
+				IDataDisposable dd = m_data as IDataDisposable;
+				return dd != null && dd.IsDisposed ? m_status | BCStates.Invalid : m_status;
+			}
+			set { m_status = value; }
+		}
+
+		/// <summary>
+		/// False once the object is deleted or its data object is gone.
+		/// </summary>
+		public bool IsStatusValid
+		{
+			get { return (Status & (BCStates.Deleted | BCStates.Invalid)) == 0; }
+		}
+
+		/// <summary>
+		/// The object shown in the Properties window.
+		/// </summary>
+		public virtual IPropertyEditor PropertyEditor
+		{
+			get { return CDataAccessServiceProvider.Instance.CreatePropertyEditor(this); }
+		}
+
+		/// <summary>
+		/// Called when a property of the object has changed.
+		/// </summary>
+		public virtual void OnPropertyChanged(string propertyName)
+		{
+			m_status |= BCStates.Dirty;
+		}
+
+		/// <summary>
+		/// The edit mode of this object in a document of the given edit mode.
+		/// </summary>
+		public virtual EditMode GetEditMode(EditMode documentEditMode)
+		{
+			return documentEditMode;
+		}
+
+		public virtual void Dispose()
+		{
+		}
+
+		public override string ToString()
+		{
+			return Name;
+		}
+	}
+}

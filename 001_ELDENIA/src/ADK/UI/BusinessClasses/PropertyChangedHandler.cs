@@ -1,0 +1,4 @@
+namespace ELDENIA.ADK.UI.BusinessClasses
+{
+	public delegate void PropertyChangedHandler(object sender, PropertyChangedArgs args);
+}

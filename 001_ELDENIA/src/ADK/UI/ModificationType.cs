@@ -1,0 +1,13 @@
+namespace ELDENIA.ADK.UI
+{
+	/// <summary>
+	/// Kind of change reported by the DataAccess_ObjectModified state.
+	/// </summary>
+	public enum ModificationType
+	{
+		Update, Insert, Delete, Rename, ChangeData, RemoveData,
+		Add, Added, Remove, ObjectRemoved, ChildrenChanged, Synchronize, RefreshProperty, Active,
+		NewObject, New, NEW, Save, Create, OwnData, Deleted, Inserted, Display, Edit, Explorer,
+		Modified, Modify, Property, Recalculate, ReloadTreeView, SHALLOW, VrlAndPropertyGrid, Update_Descendants
+	}
+}

@@ -1,0 +1,112 @@
+using System;
+using System.Windows.Forms;
+using ELDENIA.ADK.UI.BusinessClasses;
+using ELDENIA.ADK.UI.Editors;
+using ELDENIA.ADK.UI.Registration;
+using ELDENIA.ADK.UI.States;
+
+namespace ELDENIA.ADK.UI.Services
+{
+	/// <summary>
+	/// The editor windows service: opens the editor window registered for a business object's
+	/// data class as an MDI child of the main window (or activates the one already open), keeps
+	/// the open editors and publishes EditorWindows_LastEditorChange when one opens, is
+	/// activated or closes.
+	/// </summary>
+	[ServiceProvider(ServiceStartup.Auto, new string[] { "CRegistryServiceProvider", "CStateServiceProvider" })]
+	public class EditorWindowsServiceProvider : IDisposable
+	{
+		private static EditorWindowsServiceProvider m_instance;
+		private EditorWindowsCollection m_editorWindows = new EditorWindowsCollection();
+		private EditorWindow m_activeEditorWindow;
+
+		public EditorWindowsServiceProvider()
+		{
+			m_instance = this;
+		}
+
+		public static EditorWindowsServiceProvider Instance
+		{
+			get { return m_instance; }
+		}
+
+		public string ID
+		{
+			get { return GetType().Name; }
+		}
+
+		public EditorWindowsCollection EditorWindows
+		{
+			get { return m_editorWindows; }
+		}
+
+		public EditorWindow ActiveEditorWindow
+		{
+			get { return m_activeEditorWindow; }
+		}
+
+		/// <summary>
+		/// Opens (or activates) the editor of dataObject; null when no editor is registered for its
+		/// data class.
+		/// </summary>
+		public EditorWindow OpenEditor(BCBase dataObject)
+		{
+			EditorWindow[] open = m_editorWindows.GetEditorsByDataObject(dataObject);
+			if (open.Length > 0)
+			{
+				open[0].Activate();
+				return open[0];
+			}
+			CRegistryNode node = null;
+			CRegistryServiceProvider rsp = (CRegistryServiceProvider)CServiceManager.Instance.Services[typeof(CRegistryServiceProvider)];
+			for (Type t = dataObject.UnderlyingData == null ? null : dataObject.UnderlyingData.GetType(); t != null && node == null; t = t.BaseType)
+				foreach (CRegistryNode n in rsp.SelectNodes("//editorWindow[@dataClass='" + t.FullName + "']"))
+					if (node == null || n.Attributes["default"] == bool.TrueString)
+						node = n;
+			if (node == null)
+				return null;
+			Type type = ReflectionHelper.GetTypeFromAssembly(node.Attributes["assembly"], node.Attributes["class"]);
+			EditorWindow ew = (EditorWindow)Activator.CreateInstance(type, new object[] { this, dataObject });
+			AddEditorWindow(ew);
+			ew.Show();
+			return ew;
+		}
+
+		/// <summary>
+		/// Takes an editor into the open editors: MDI child of the main window, followed when it
+		/// is activated and closed.
+		/// </summary>
+		public void AddEditorWindow(EditorWindow ew)
+		{
+			Form parent = CServiceManager.IsInitialized ? CServiceManager.Instance.Parent : null;
+			if (parent != null && parent.IsMdiContainer)
+				ew.MdiParent = parent;
+			m_editorWindows.Add(ew);
+			ew.Activated += new EventHandler(EditorWindow_Activated);
+			ew.FormClosed += new FormClosedEventHandler(EditorWindow_FormClosed);
+			m_activeEditorWindow = ew;
+			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.OpenDocument, ew));
+		}
+
+		private void EditorWindow_Activated(object sender, EventArgs e)
+		{
+			m_activeEditorWindow = (EditorWindow)sender;
+			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.ActivatedDocument, m_activeEditorWindow));
+		}
+
+		private void EditorWindow_FormClosed(object sender, FormClosedEventArgs e)
+		{
+			EditorWindow ew = (EditorWindow)sender;
+			m_editorWindows.Remove(ew);
+			if (m_activeEditorWindow == ew)
+				m_activeEditorWindow = m_editorWindows.Count > 0 ? m_editorWindows[m_editorWindows.Count - 1] : null;
+			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.ClosedDocument, ew));
+		}
+
+		public void Dispose()
+		{
+			if (m_instance == this)
+				m_instance = null;
+		}
+	}
+}

@@ -1,0 +1,4 @@
+namespace ELDENIA.ADK.UI.States
+{
+	public delegate void BoolStateChangeEventHandler(object sender, BoolStateChangeEventArgs args);
+}

@@ -1,0 +1,8 @@
+using System;
+
+namespace ELDENIA.DataStore.Engine
+{
+	public interface IMemberMutable : IMember
+	{
+	}
+}
