@@ -92,6 +92,7 @@ namespace ELDENIA.DataStore.Tests
 			Assert.Equal(new[] { a, c }, scene.Queues.ToArray());
 			Assert.True(b.IsDisposed);
 			Assert.Same(c, scene.Queues.GetByArenaName<Queue>("c"));
+			Assert.Null(scene.Queues.GetByArenaName("B"));
 
 			Entity e = scene.Entities.Add("Part", null);
 			e.SimIndex = 7;
@@ -162,6 +163,7 @@ namespace ELDENIA.DataStore.Tests
 			SceneNodeTemplate kept = viz.Library.Templates.AddFromXmlTemplate(data, true);
 			Assert.Equal("33_DEFAULT_RESOURCE", kept.ID);
 			Assert.Same(kept, viz.GetObjectByID("33_DEFAULT_RESOURCE"));
+			Assert.Null(viz.GetObjectByID("nothing"));
 
 			Resource resource = viz.SetSceneDesignScene().Resources.Add(kept);
 			Assert.Same(kept, resource.Template);
@@ -182,20 +184,6 @@ namespace ELDENIA.DataStore.Tests
 			Exception error = Assert.Throws<Exception>(() => r2.Name = "R");
 			Assert.Contains("Not unique", error.Message);
 			Assert.Null(r2.Name);
-		}
-
-		[Fact]
-		public void LookUpsByIdAndName()
-		{
-			Visualization viz = Visualization.CreateDocument();
-			Scene scene = viz.SetSceneDesignScene();
-			Station station = scene.Stations.Add();
-			station.Name = "Press";
-			Assert.Same(station, viz.GetObjectByID(station.ID));
-			Assert.Same(station, scene.Stations[station.ID]);
-			Assert.Same(station, scene.Stations.GetByArenaName<Station>("PRESS"));
-			Assert.Null(scene.Stations.GetByArenaName("Saw"));
-			Assert.Null(viz.GetObjectByID("nothing"));
 		}
 
 		[Fact]
