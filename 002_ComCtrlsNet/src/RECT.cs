@@ -19,10 +19,5 @@ namespace ComCtrlsNet
 			right = rect.Right;
 			bottom = rect.Bottom;
 		}
-
-		public Rectangle ToRectangle()
-		{
-			return Rectangle.FromLTRB(left, top, right, bottom);
-		}
 	}
 }

@@ -325,7 +325,7 @@ namespace ComCtrlsNet.Tests
             {
                 Drawn.Add(lvcd.nmcd.dwItemSpec + ":" + lvcd.iSubItem);
                 using (Graphics g = Graphics.FromHdc(lvcd.nmcd.hdc))
-                    g.FillRectangle(Brushes.LightYellow, lvcd.nmcd.rc.ToRectangle());
+                    g.FillRectangle(Brushes.LightYellow, Rectangle.FromLTRB(lvcd.nmcd.rc.left, lvcd.nmcd.rc.top, lvcd.nmcd.rc.right, lvcd.nmcd.rc.bottom));
                 return new IntPtr(CDRF_SKIPDEFAULT);
             }
         }
