@@ -320,15 +320,6 @@ namespace SolvoTro.IxsaVex.Charting
 			totalPoints = endAt - startAt + 1;
 		}
 
-		/// <summary>
-		/// Gives a data point a fill of its own (a pie slice, a bar).
-		/// </summary>
-		public void SetDataPointMarkerFill(int dataPoint, Background fill)
-		{
-			dataPointFills[dataPoint] = fill;
-			FireChangedEvent();
-		}
-
 		public bool GetDataPointMarkerFillSpecified(int dataPoint)
 		{
 			return dataPointFills.Contains(dataPoint);

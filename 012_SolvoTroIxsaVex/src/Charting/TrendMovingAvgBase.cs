@@ -32,13 +32,6 @@ namespace SolvoTro.IxsaVex.Charting
 		/// </summary>
 		public float Tension
 		{ get{return propTension;} }
-
-		/// <summary>
-		/// The averages of the last recalculation.
-		/// </summary>
-		[System.ComponentModel.ReadOnly(true)]
-		public double[] Averages
-		{ get{return (double[])averages.ToArray(typeof(double));} }
 		#endregion
 
 		#region Constructors
