@@ -10,10 +10,5 @@ namespace System.ServiceProcess
         {
             framework::System.ServiceProcess.ServiceBase.Run(services);
         }
-
-        public static void Run(ServiceBase service)
-        {
-            framework::System.ServiceProcess.ServiceBase.Run(service);
-        }
     }
 }

@@ -1,6 +1,6 @@
 // Plain stand-in for System.ServiceProcess.ServiceController: there is no Service Control Manager here, so
 // each named service is a state kept in this process. A service starts stopped; Start and Stop change its
-// state at once, and WaitForStatus returns when the state is reached (or throws on timeout).
+// state at once, and WaitForStatus returns when the state is reached.
 using System.Collections.Generic;
 using System.Threading;
 
@@ -61,18 +61,8 @@ namespace System.ServiceProcess
 
         public void WaitForStatus(ServiceControllerStatus desiredStatus)
         {
-            WaitForStatus(desiredStatus, TimeSpan.MaxValue);
-        }
-
-        public void WaitForStatus(ServiceControllerStatus desiredStatus, TimeSpan timeout)
-        {
-            DateTime start = DateTime.UtcNow;
             while (Status != desiredStatus)
             {
-                if (timeout != TimeSpan.MaxValue && DateTime.UtcNow - start > timeout)
-                {
-                    throw new System.ServiceProcess.TimeoutException("Time out has expired and the operation has not been completed.");
-                }
                 Thread.Sleep(250);
             }
         }
@@ -85,18 +75,7 @@ namespace System.ServiceProcess
             }
         }
 
-        public void Close()
-        {
-        }
-
         public void Dispose()
-        {
-        }
-    }
-
-    public class TimeoutException : Exception
-    {
-        public TimeoutException(string message) : base(message)
         {
         }
     }

@@ -18,23 +18,16 @@ namespace System.Management
     {
         public ManagementEventWatcher(WqlEventQuery query)
         {
-            Query = query;
         }
-
-        public WqlEventQuery Query { get; private set; }
 
         public event EventArrivedEventHandler EventArrived;
 
-        public bool IsStarted { get; private set; }
-
         public void Start()
         {
-            IsStarted = true;
         }
 
         public void Stop()
         {
-            IsStarted = false;
         }
     }
 }

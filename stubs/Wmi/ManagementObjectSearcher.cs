@@ -16,12 +16,7 @@ namespace System.Management
     {
         public ManagementObjectSearcher(ManagementScope scope, RelatedObjectQuery query)
         {
-            Scope = scope;
-            Query = query;
         }
-
-        public ManagementScope Scope { get; private set; }
-        public RelatedObjectQuery Query { get; private set; }
 
         public ManagementObjectCollection Get()
         {

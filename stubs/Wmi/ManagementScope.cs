@@ -7,10 +7,7 @@ namespace System.Management
 
         public ManagementScope(string path)
         {
-            Path = path;
         }
-
-        public string Path { get; private set; }
 
         public ConnectionOptions Options
         {

@@ -1,13 +1,10 @@
-// Plain stand-in for System.Management.RelatedObjectQuery: holds the query text.
+// Plain stand-in for System.Management.RelatedObjectQuery: no WMI here to run the query.
 namespace System.Management
 {
     public class RelatedObjectQuery
     {
         public RelatedObjectQuery(string queryOrSourceObject)
         {
-            QueryString = queryOrSourceObject;
         }
-
-        public string QueryString { get; private set; }
     }
 }
