@@ -45,11 +45,6 @@ namespace NUnit.Mocks
             }
         }
 
-        public void Expect(string methodName, params object[] args)
-        {
-            Add(methodName, new Expectation { Args = args });
-        }
-
         public void ExpectAndReturn(string methodName, object returnValue, params object[] args)
         {
             Add(methodName, new Expectation { Args = args, ReturnValue = returnValue });
