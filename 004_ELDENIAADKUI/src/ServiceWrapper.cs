@@ -132,11 +132,11 @@ namespace ELDENIA.ADK.UI
 		}
 
 		/// <summary>
-		/// The short class name, the id the registration gives the service.
+		/// The short class name (Type.Name), the id the registration gives the service.
 		/// </summary>
 		public string ID
 		{
-			get { return m_classname.Substring(m_classname.LastIndexOf('.') + 1); }
+			get { return m_classname.Substring(Math.Max(m_classname.LastIndexOf('.'), m_classname.LastIndexOf('+')) + 1); }
 		}
 
 		public string FileName

@@ -76,6 +76,9 @@ namespace ELDENIA.ADK.UI
 
       // The document is first written to the data layer stream, which is then persisted to
       // fileName in the registry format.
+      // A fresh data layer: the one a registry was loaded from is read to its end (or read-only),
+      // and writing there would append a second document.
+      m_regStream.DataLayer = new System.IO.MemoryStream();
       m_RegistryDocument.Save(m_regStream.DataLayer);
       m_regStream.SaveDataLayer(fileName, m_format);
     }

@@ -1,0 +1,65 @@
+using System;
+using System.IO;
+using System.Windows.Forms;
+using System.Xml;
+using ELDENIA.ADK.UI.Services;
+using Xunit;
+
+namespace ELDENIA.ADK.UI.Tests
+{
+	/// <summary>
+	/// Jobs 1.1, 1.8 and 1.11: the shell started in this process the way Executor starts it in its
+	/// domain (execution driver, service manager, manager driver), on the registry that the
+	/// program's /register wrote for the assemblies beside this test.
+	/// </summary>
+	public class ShellTests
+	{
+		[Fact]
+		public void StartShowsTheShellWithItsMenusAndServicesAndStopsThemOnExit()
+		{
+			Assert.Equal(0, Shell.Run(Shell.Bin, Shell.Data, "/register", "/silent"));
+
+			CServiceManager manager = CServiceManager.InitializeSingleton(new ExecutionDriver());
+			IServiceWrapper menuService = manager.ServiceWrappers["MenuServiceProvider"];
+			try
+			{
+				// 1.1: the main window with menu bar, toolbar, status bar and tool window area.
+				ShellForm shell = Assert.IsType<ShellForm>(manager.Parent);
+				Assert.NotNull(shell.ToolBar);
+				Assert.NotNull(shell.StatusBar);
+				Assert.NotNull(shell.ToolWindowArea);
+				Assert.Equal("File", shell.MainMenu.MenuItems[0].Text);
+				Assert.Equal("Tools", shell.MainMenu.MenuItems[1].Text);
+				Assert.True(menuService.IsStarted);
+				Assert.True(manager.ServiceWrappers["CRegistryServiceProvider"].IsStarted);
+				Assert.Contains("Application", manager.LoadedPackages);
+
+				// 1.11: the item's expressions decide its state when its menu opens.
+				XmlDocument doc = new XmlDocument();
+				doc.LoadXml("<menuItem id='x' enableState='!SERVICE.MenuServiceProvider.Started' checkState='COMMAND.debug.Specified' visibilityState='service.MenuServiceProvider.Started OR COMMAND.debug.Specified'/>");
+				MenuItem item = new MenuItem("x");
+				item.Tag = new XDocRegistryNode(doc.DocumentElement);
+				MenuServiceProvider.Instance.UpdateItemState(item);
+				Assert.False(item.Enabled);
+				Assert.False(item.Checked);
+				Assert.True(item.Visible);
+
+				// 1.8: Tools/Services opens the services overview listing every service.
+				int listed = -1;
+				Shell.OnDialog(f =>
+				{
+					listed = Shell.Find<ListView>(f).Items.Count;
+					f.Close();
+				});
+				shell.MainMenu.MenuItems[1].MenuItems[0].PerformClick();
+				Assert.Equal(manager.ServiceWrappers.Count, listed);
+			}
+			finally
+			{
+				manager.Dispose();
+			}
+			// On exit the services are stopped.
+			Assert.False(menuService.IsStarted);
+		}
+	}
+}
