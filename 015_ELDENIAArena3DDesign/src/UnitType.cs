@@ -45,16 +45,6 @@ namespace ELDENIA.Arena3D.Design
     /// <summary>
     /// Defines Millimeters
     /// </summary>
-    Millimeter = 7,
-
-    /// <summary>
-    /// Yards
-    /// </summary>
-    Yards = 8,
-
-    /// <summary>
-    /// A unit of none of the above
-    /// </summary>
-    Other = 9
+    Millimeter = 7
   }
 }
