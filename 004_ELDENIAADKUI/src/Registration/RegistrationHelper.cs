@@ -1267,8 +1267,8 @@ namespace ELDENIA.ADK.UI.Registration
 			{
 				string lowerAbsolutePath = absolutePath.ToLower();
 				// Matches the startup folder case-insensitively and only as a leading prefix
-				// followed by a backslash. Paths outside the folder come back unchanged.
-				int indexOf = lowerAbsolutePath.IndexOf(Application.StartupPath.ToLower() + "\\");
+				// followed by a directory separator. Paths outside the folder come back unchanged.
+				int indexOf = lowerAbsolutePath.IndexOf(Application.StartupPath.ToLower() + Path.DirectorySeparatorChar);
 				if (indexOf == 0)
 				{
 					return absolutePath.Substring(Application.StartupPath.Length + 1);
