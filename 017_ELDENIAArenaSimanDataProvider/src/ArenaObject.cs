@@ -66,14 +66,14 @@ namespace ELDENIA.Arena.SimanDataProvider
 		}
 
 		/// <summary>
-		/// Returns a running instance if one is registered in the running object table, otherwise
+		/// Returns the instance made by its ProgId (there is no running object table on Mono), otherwise
 		/// null; every failure is swallowed.
 		/// </summary>
 		private static IArenaApp ObtainArenaApplication()
 		{
 			try
 			{
-				return (Microsoft.VisualBasic.Interaction.CreateObject(ArenaObject.ProgId) as IArenaApp); // no running object table on Mono
+				return (Microsoft.VisualBasic.Interaction.CreateObject(ArenaObject.ProgId) as IArenaApp);
 			}
 			catch
 			{
