@@ -160,12 +160,14 @@ namespace ELDENIA.ADK.UI.Services
 				handlers.Remove(handler);
 		}
 
+		/// <summary>
+		/// Forgets the states and subscribers; the instance stays reachable for the windows that
+		/// unsubscribe while the services stop.
+		/// </summary>
 		public void Dispose()
 		{
 			m_states.Clear();
 			m_subscribers.Clear();
-			if (m_instance == this)
-				m_instance = null;
 		}
 	}
 }

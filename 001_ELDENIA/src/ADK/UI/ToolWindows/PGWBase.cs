@@ -35,11 +35,13 @@ namespace ELDENIA.ADK.UI.ToolWindows
 			m_readOnly = readOnly;
 		}
 
+		[Browsable(false)]
 		public BCBase DataObject
 		{
 			get { return m_BCBaseObject; }
 		}
 
+		[Browsable(false)]
 		public bool IsReadOnly
 		{
 			get { return m_readOnly; }

@@ -1,0 +1,149 @@
+using System;
+using System.ComponentModel;
+using System.Windows.Forms;
+using ELDENIA.ADK.UI.BusinessClasses;
+using ELDENIA.ADK.UI.Logging;
+using ELDENIA.ADK.UI.Registration;
+using ELDENIA.ADK.UI.Services;
+using ELDENIA.ADK.UI.States;
+using ELDENIA.ADK.UI.ToolWindows;
+using Xunit;
+
+namespace ELDENIA.ADK.UI.Tests
+{
+	/// <summary>
+	/// Jobs 1.13 and 1.16 and the tool windows' content, in the started shell.
+	/// </summary>
+	[Collection("Shell")]
+	public class ToolWindowJobsTests
+	{
+		private readonly ShellFixture m_shell;
+
+		public ToolWindowJobsTests(ShellFixture shell)
+		{
+			m_shell = shell;
+		}
+
+		private static TestDocument LoadDocument(string taskListItems)
+		{
+			TestDocument doc = new TestDocument { Name = "Plant", TaskListItems = taskListItems };
+			doc.Add("QUEUE1", "Queue 1", "STATION1");
+			doc.Add("STATION1", "Station 1");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(new BCTestDocument(doc), "/tmp/Plant.doe", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			return doc;
+		}
+
+		// 1.13: every registered tool window has a View menu item (with its shortcut) that shows it
+		// as a tab of the main window; the item of the shown tab hides it; development tools only
+		// with /debug.
+		[Fact]
+		public void ViewMenuShowsEachToolWindowAsATabAndHidesItAgain()
+		{
+			Assert.Null(m_shell.ViewItem("Trace"));
+			Assert.Equal(Shortcut.CtrlShiftP, m_shell.ViewItem("Properties").Shortcut);
+			foreach (string text in new[] { "Properties", "Output", "Task List", "Cross References", "Toolbox" })
+			{
+				MenuItem item = m_shell.ViewItem(text);
+				item.PerformClick();
+				ToolWindow tw = (ToolWindow)item.Tag;
+				Assert.True(tw.IsToolVisible);
+				Assert.Same(tw, m_shell.Tabs.SelectedTab.Controls[0]);
+			}
+			Assert.Equal(5, m_shell.Tabs.TabPages.Count);
+
+			MenuItem toolbox = m_shell.ViewItem("Toolbox");
+			toolbox.PerformClick();
+			Assert.False(((ToolWindow)toolbox.Tag).IsToolVisible);
+			Assert.Equal(4, m_shell.Tabs.TabPages.Count);
+			toolbox.PerformClick();
+			Assert.True(((ToolWindow)toolbox.Tag).IsToolVisible);
+		}
+
+		// 1.16: the windows' strings come from the package's text table and their icons from its
+		// icon library.
+		[Fact]
+		public void StringsAndIconsComeFromThePackageResources()
+		{
+			Assert.Equal("Output", ResourcesServiceProvider.Instance.GetPackageString("OutputTool.Caption"));
+			Assert.Equal("Output", OutputToolWindow.Instance.Caption);
+			Assert.StartsWith("Properties", PropertyToolWindow.Instance.Caption);
+			Assert.True(GraphicsServiceProvider.Instance.GetPictureIndex("TaskList") >= 0);
+			Assert.Equal(-1, GraphicsServiceProvider.Instance.GetPictureIndex("NoSuchIcon"));
+			Assert.Equal(new System.Drawing.Size(24, 16), GraphicsServiceProvider.Instance.ImageList24x16.ImageSize);
+		}
+
+		// Properties: the current object's property wrapper (registered for its data class) is shown
+		// once the opened document's post rule lets the window follow the current object; an edit
+		// marks the document dirty and reports the changed property.
+		[Fact]
+		public void PropertiesShowTheCurrentObjectAndEditIt()
+		{
+			TestDocument doc = LoadDocument(null);
+			try
+			{
+				CStateServiceProvider ssp = CStateServiceProvider.Instance;
+				ssp.SetState(new Application_CurrentObject(new BCTestItem(doc.Items[0])));
+				PropertyGrid grid = ShellFixture.Find<PropertyGrid>(PropertyToolWindow.Instance);
+				PGWTestItem editor = Assert.IsType<PGWTestItem>(grid.SelectedObject);
+
+				PropertyDescriptor name = TypeDescriptor.GetProperties(editor)["Name"];
+				name.SetValue(editor, "Queue 2");
+				editor.OnPropertyChanged(name, null);
+
+				Assert.Equal("Queue 2", doc.Items[0].Name);
+				Assert.True(((DataAccess_Dirty)ssp.GetState(typeof(DataAccess_Dirty))).Value);
+				DataAccess_ObjectModified modified = (DataAccess_ObjectModified)ssp.GetState(typeof(DataAccess_ObjectModified));
+				Assert.Equal("Name", modified.ChangedProperty);
+				Assert.Equal("QUEUE1", modified.Value.ID);
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		// Task List: the document-loaded rule fills the list with the document's stored tasks; a new
+		// task is stored back into the document.
+		[Fact]
+		public void TaskListLoadsTheStoredTasksAndStoresNewOnes()
+		{
+			TestDocument doc = LoadDocument("<taskList><taskListItem class=\"ELDENIA.ADK.UI.Logging.UserTaskListItem\" priority=\"High\" checked=\"False\" description=\"Check the queue\" /></taskList>");
+			try
+			{
+				ILogManager log = ((TaskListControl)ToolWindowsServiceProvider.Instance[typeof(TaskListControl)]).LogManager;
+				Assert.Equal(1, log.Items.Count);
+				UserTaskListItem stored = Assert.IsType<UserTaskListItem>(log.Items[0]);
+				Assert.Equal("Check the queue", stored.Description);
+				Assert.Equal(TaskListItemPriority.High, stored.Priority);
+
+				log.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Low, false));
+				Assert.Contains("description=\"Move the station\"", doc.TaskListItems);
+				Assert.Contains("description=\"Check the queue\"", doc.TaskListItems);
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		// Cross References: the tree of the current object lists the objects that use it.
+		[Fact]
+		public void CrossReferencesListTheObjectsThatUseTheCurrentObject()
+		{
+			TestDocument doc = LoadDocument(null);
+			try
+			{
+				m_shell.ViewItem("Cross References").PerformClick();
+				CStateServiceProvider.Instance.SetState(new CrossRefs_CurrentObject(new BCTestItem(doc.Items[0])));
+				XRefTree tree = ShellFixture.Find<XRefTree>(ToolWindowsServiceProvider.Instance[typeof(CrossReferencesToolControl)]);
+				Assert.Equal("Queue 1", tree.Nodes[0].Text);
+				Assert.Equal("Station 1", tree.Nodes[0].Nodes[0].Text);
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+	}
+}
