@@ -42,6 +42,19 @@ namespace ELDENIA.ADK.UI.Tests
 		}
 
 		[Fact]
+		public void SilentRegistrationWithErrorsIsAbortedWithExitCode1()
+		{
+			string app = Shell.Install();
+			string data = Path.Combine(app, "data");
+			// A second copy of the Application package's assembly is a registration error.
+			Directory.CreateDirectory(Path.Combine(app, "sub"));
+			File.Copy(Path.Combine(app, "Core.dll"), Path.Combine(app, "sub", "Core.dll"));
+			Assert.Equal(1, Shell.Run(app, data, "/register", "xml", "log", "/silent"));
+			Assert.False(File.Exists(Path.Combine(data, "Registry.xml")));
+			Assert.Contains("duplicate", File.ReadAllText(Path.Combine(data, "registration.log")));
+		}
+
+		[Fact]
 		public void RegfileNamesTheRegistryWritten()
 		{
 			string app = Shell.Install();
