@@ -44,6 +44,10 @@ namespace ELDENIA.ADK.UI.Tests
 				Assert.False(item.Checked);
 				Assert.True(item.Visible);
 
+				// The status bar shows the text of the item moved to.
+				shell.MainMenu.MenuItems[1].MenuItems[0].PerformSelect();
+				Assert.Equal("Lists the services, starts and stops them", shell.StatusText);
+
 				// 1.8: Tools/Services opens the services overview listing every service.
 				int listed = -1;
 				Shell.OnDialog(f =>

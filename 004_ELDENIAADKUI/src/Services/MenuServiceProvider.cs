@@ -64,6 +64,7 @@ namespace ELDENIA.ADK.UI.Services
 						item.Shortcut = (Shortcut)Enum.Parse(typeof(Shortcut), node.Attributes["shortcut"]);
 					item.Click += new EventHandler(MenuItem_Click);
 					item.Popup += new EventHandler(MenuItem_Popup);
+					item.Select += new EventHandler(MenuItem_Select);
 					items.Add(item);
 				}
 				AddItems(item.MenuItems, node);
@@ -83,6 +84,17 @@ namespace ELDENIA.ADK.UI.Services
 		{
 			foreach (MenuItem item in ((MenuItem)sender).MenuItems)
 				UpdateItemState(item);
+		}
+
+		/// <summary>
+		/// Shows the status bar text of the item the user moves to.
+		/// </summary>
+		private void MenuItem_Select(object sender, EventArgs e)
+		{
+			ShellForm shell = CServiceManager.Instance.Parent as ShellForm;
+			string text = ((CRegistryNode)((MenuItem)sender).Tag).Attributes["statusBarText"];
+			if (shell != null)
+				shell.StatusText = text != null ? text : "";
 		}
 
 		public void UpdateItemState(MenuItem item)
