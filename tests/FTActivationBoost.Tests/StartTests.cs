@@ -38,6 +38,8 @@ namespace FTActivationBoost.Tests
                     Assert.True(index > takenIndex, "port " + helper.Port + " is not after the taken " + HelperProcess.Ports[takenIndex]);
                     Assert.NotNull(helper.Send("command", "getinfo")["version"]);
 
+                    // the start messages come before "service started"; the port may accept before that line is out
+                    HelperProcess.WaitFor(() => helper.Output.Contains("service started") ? 1 : 0, 15);
                     string output = helper.Output;
                     foreach (string started in new[] { "AutoServerRefresher started", "Dongle watcher started", "DongleStarter.Start called",
                                                        "BorrowSync started", "PathSync.Start", "LogonDetector started", "service started" })
@@ -46,8 +48,8 @@ namespace FTActivationBoost.Tests
                     }
 
                     helper.PressKey();
-                    HelperProcess.WaitFor(() => helper.Output.Contains("tranceiver thread exiting") ? 1 : 0, 15);
-                    Assert.Contains("service stopped", helper.Output);
+                    // the listener thread and the main thread report their ends in either order
+                    HelperProcess.WaitFor(() => helper.Output.Contains("tranceiver thread exiting") && helper.Output.Contains("service stopped") ? 1 : 0, 15);
                     helper.PressKey();
                     Assert.True(helper.WaitForExit(10000));
                 }
