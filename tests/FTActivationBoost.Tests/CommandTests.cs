@@ -158,7 +158,8 @@ namespace FTActivationBoost.Tests
             AssertSuccess(helper.Send("command", "startflexservice"));
             AssertSuccess(helper.Send("command", "stopflexservice"));
             AssertSuccess(helper.Send("command", "rereadflexservice"));
-            Assert.Contains("FlexControl.RationedReread", helper.Output);
+            // the helper's output comes through its terminal after the answer; wait for the line
+            HelperProcess.WaitFor(() => helper.Output.Contains("FlexControl.RationedReread") ? 1 : 0, 15);
         }
 
         [Fact]
