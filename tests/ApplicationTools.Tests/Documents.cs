@@ -93,6 +93,7 @@ namespace ELDENIA.ADK.UI.Tests
 	}
 
 	[PropertyWrapperClass("ELDENIA.ADK.UI.Tests.TestItem")]
+	[PGWResourceFile("ELDENIA.ADK.UI.Tests.PGWTestItem")]
 	public class PGWTestItem : PGWBase
 	{
 		public PGWTestItem(BCBase bc) : base(bc) { }

@@ -88,6 +88,9 @@ namespace ELDENIA.ADK.UI.Tests
 				PGWTestItem editor = Assert.IsType<PGWTestItem>(grid.SelectedObject);
 
 				PropertyDescriptor name = TypeDescriptor.GetProperties(editor)["Name"];
+				// 1.16: the wrapper's property texts come from its resource file.
+				Assert.Equal("Item name", name.DisplayName);
+				Assert.Equal("The name of the item.", name.Description);
 				name.SetValue(editor, "Queue 2");
 				editor.OnPropertyChanged(name, null);
 
