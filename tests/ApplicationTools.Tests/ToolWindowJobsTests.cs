@@ -92,7 +92,7 @@ namespace ELDENIA.ADK.UI.Tests
 				Assert.Equal("Item name", name.DisplayName);
 				Assert.Equal("The name of the item.", name.Description);
 				name.SetValue(editor, "Queue 2");
-				editor.OnPropertyChanged(name, null);
+				((IPropertyEditor)editor).OnPropertyChanged(name, null);
 
 				Assert.Equal("Queue 2", doc.Items[0].Name);
 				Assert.True(((DataAccess_Dirty)ssp.GetState(typeof(DataAccess_Dirty))).Value);

@@ -55,6 +55,22 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		}
 
 		/// <summary>
+		/// The kind of the object (the data object's class name unless overridden).
+		/// </summary>
+		public virtual string Type
+		{
+			get { return UnderlyingData != null ? UnderlyingData.GetType().Name : GetType().Name; }
+		}
+
+		/// <summary>
+		/// Orders this object's children after their sorting priority; null orders them by name.
+		/// </summary>
+		public virtual System.Collections.IComparer Comparer
+		{
+			get { return null; }
+		}
+
+		/// <summary>
 		/// The data object of the parent node.
 		/// </summary>
 		public virtual IMember ParentData

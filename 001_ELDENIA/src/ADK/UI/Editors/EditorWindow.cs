@@ -1,7 +1,9 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
 using ELDENIA.ADK.UI.BusinessClasses;
+using ELDENIA.ADK.UI.Layouts;
 using ELDENIA.ADK.UI.Services;
 
 namespace ELDENIA.ADK.UI.Editors
@@ -46,11 +48,68 @@ namespace ELDENIA.ADK.UI.Editors
 		}
 
 		/// <summary>
+		/// False when the editor cannot be initialized (it is then not shown).
+		/// </summary>
+		protected virtual bool BeforeInitialize()
+		{
+			return true;
+		}
+
+		/// <summary>
+		/// Builds the editor's content from its data object.
+		/// </summary>
+		protected virtual void Initialize()
+		{
+		}
+
+		protected virtual void AfterShowEditor()
+		{
+		}
+
+		/// <summary>
+		/// Initializes and shows the editor.
+		/// </summary>
+		public virtual void ShowEditorWindow()
+		{
+			if (!BeforeInitialize())
+				return;
+			Initialize();
+			Show();
+			AfterShowEditor();
+		}
+
+		/// <summary>
+		/// The layouts of the editor that are kept from one session to the next.
+		/// </summary>
+		protected virtual IEnumerable<ControlLayout> ProvidePersistentLayout()
+		{
+			yield break;
+		}
+
+		/// <summary>
+		/// The data states of the editor that are kept with the document.
+		/// </summary>
+		protected virtual IEnumerable<ControlLayout> ProvidePersistentDataState()
+		{
+			yield break;
+		}
+
+		/// <summary>
 		/// Writes the editor's changes to the data object.
 		/// </summary>
-		public virtual void ApplyChanges()
+		public void ApplyChanges()
 		{
-			m_isModified = false;
+			PromptResult result = PromptResult.OK;
+			OnApplyChanges(ref result);
+		}
+
+		/// <summary>
+		/// Applies the changes when result is OK; an editor may turn the result into Cancel.
+		/// </summary>
+		protected virtual void OnApplyChanges(ref PromptResult result)
+		{
+			if (result == PromptResult.OK)
+				m_isModified = false;
 		}
 
 		/// <summary>
@@ -65,7 +124,12 @@ namespace ELDENIA.ADK.UI.Editors
 				if (result == DialogResult.Cancel)
 					return false;
 				if (result == DialogResult.Yes)
-					ApplyChanges();
+				{
+					PromptResult prompt = PromptResult.OK;
+					OnApplyChanges(ref prompt);
+					if (prompt == PromptResult.Cancel)
+						return false;
+				}
 			}
 			m_isModified = false;
 			Close();

@@ -154,10 +154,13 @@ namespace ELDENIA.ADK.UI.RenderClasses
 			return children;
 		}
 
-		private static int CompareChildren(BCExplorerBase a, BCExplorerBase b)
+		private int CompareChildren(BCExplorerBase a, BCExplorerBase b)
 		{
 			int result = a.SortingPriority.CompareTo(b.SortingPriority);
-			return result != 0 ? result : string.Compare(a.Name, b.Name, StringComparison.CurrentCultureIgnoreCase);
+			if (result != 0)
+				return result;
+			System.Collections.IComparer comparer = m_scReference.Comparer;
+			return comparer != null ? comparer.Compare(a, b) : string.Compare(a.Name, b.Name, StringComparison.CurrentCultureIgnoreCase);
 		}
 
 		/// <summary>

@@ -68,7 +68,7 @@ namespace ELDENIA.ADK.UI.Services
 			Type type = ReflectionHelper.GetTypeFromAssembly(node.Attributes["assembly"], node.Attributes["class"]);
 			EditorWindow ew = (EditorWindow)Activator.CreateInstance(type, new object[] { this, dataObject });
 			AddEditorWindow(ew);
-			ew.Show();
+			ew.ShowEditorWindow();
 			return ew;
 		}
 

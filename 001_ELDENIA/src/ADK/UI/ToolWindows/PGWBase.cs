@@ -36,7 +36,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
 		}
 
 		[Browsable(false)]
-		public BCBase DataObject
+		public virtual BCBase DataObject
 		{
 			get { return m_BCBaseObject; }
 		}
@@ -98,21 +98,34 @@ namespace ELDENIA.ADK.UI.ToolWindows
 			}
 		}
 
-		/// <summary>
-		/// Called by the grid after it set a property: the business object is told, and the
-		/// PropertyChanged (and, for Name, NameChanged) listeners.
-		/// </summary>
-		public virtual void OnPropertyChanged(PropertyDescriptor property, PropertyDescriptor parent)
+		void IPropertyEditor.OnPropertyChanged(PropertyDescriptor property, PropertyDescriptor parent)
 		{
-			if (m_BCBaseObject != null)
-				m_BCBaseObject.OnPropertyChanged(property.Name);
-			if (PropertyChanged != null)
-				PropertyChanged(this, new PropertyChangedArgs(property.Name, parent, ModificationType.Update));
+			OnPropertyChanged(property, parent);
+		}
+
+		/// <summary>
+		/// Called by the grid after it set a property (part of parent, or null): the business
+		/// object is told, then the listeners, and for Name the name listeners.
+		/// </summary>
+		protected virtual void OnPropertyChanged(PropertyDescriptor property, PropertyDescriptor parent)
+		{
+			if (DataObject != null)
+				DataObject.OnPropertyChanged(property.Name);
+			OnPropertyChanged(new PropertyChangedArgs(property.Name, parent, ModificationType.Update));
 			if (property.Name == "Name")
 				OnNameChanged();
 		}
 
-		protected void OnNameChanged()
+		/// <summary>
+		/// Tells the PropertyChanged listeners (the Properties window publishes the change).
+		/// </summary>
+		protected virtual void OnPropertyChanged(PropertyChangedArgs args)
+		{
+			if (PropertyChanged != null)
+				PropertyChanged(this, args);
+		}
+
+		protected virtual void OnNameChanged()
 		{
 			if (NameChanged != null)
 				NameChanged(this, EventArgs.Empty);
