@@ -12,23 +12,21 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 	public abstract class BCBase
 	{
 		/// <summary>
-		/// Status flags of a business object.
+		/// The status bits by their short names.
 		/// </summary>
-		[Flags]
-		public enum BCStates
+		public static class BCStates
 		{
-			None = 0,
-			/// <summary>Changed since the document was saved.</summary>
-			Dirty = 1,
-			/// <summary>Deleted from the document.</summary>
-			Deleted = 2,
-			/// <summary>Its data object is gone.</summary>
-			Invalid = 4
+			public const BusinessClassStatus Dirty = BusinessClassStatus.Dirty;
+			public const BusinessClassStatus Deleted = BusinessClassStatus.Deleted;
+			public const BusinessClassStatus Invalid = BusinessClassStatus.Invalid;
 		}
+
+		private const BusinessClassStatus NOT_VALID = BusinessClassStatus.Deleted | BusinessClassStatus.Invalid | BusinessClassStatus.Removed
+			| BusinessClassStatus.DataRemoved | BusinessClassStatus.NotFound | BusinessClassStatus.Borken;
 
 		private object m_data;
 		private string m_id;
-		private BCStates m_status = BCStates.None;
+		private BusinessClassStatus m_status = BusinessClassStatus.Normal;
 
 		protected BCBase(object data)
 		{
@@ -79,12 +77,12 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 			}
 		}
 
-		public BCStates Status
+		public BusinessClassStatus Status
 		{
 			get
 			{
 				IDataDisposable dd = m_data as IDataDisposable;
-				return dd != null && dd.IsDisposed ? m_status | BCStates.Invalid : m_status;
+				return dd != null && dd.IsDisposed ? m_status | BusinessClassStatus.Invalid : m_status;
 			}
 			set { m_status = value; }
 		}
@@ -94,7 +92,7 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		/// </summary>
 		public bool IsStatusValid
 		{
-			get { return (Status & (BCStates.Deleted | BCStates.Invalid)) == 0; }
+			get { return (Status & NOT_VALID) == 0; }
 		}
 
 		/// <summary>
@@ -110,7 +108,6 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		/// </summary>
 		public virtual void OnPropertyChanged(string propertyName)
 		{
-			m_status |= BCStates.Dirty;
 		}
 
 		/// <summary>

@@ -164,7 +164,7 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 				IMember parent = bc.ParentData;
 				if (bc.Data != null)
 					bc.Data.Remove();
-				bc.Status |= BCStates.Deleted;
+				bc.Status |= BusinessClassStatus.Deleted;
 				BCExplorerBase parentBC = parent == null ? null : CDataAccessServiceProvider.Instance.CreateBusinessClass(parent) as BCExplorerBase;
 				if (parentBC != null)
 					refresh.Add(parentBC);
