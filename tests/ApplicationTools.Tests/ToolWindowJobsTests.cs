@@ -130,6 +130,32 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 		}
 
+		// 1.14: the task list is a drag source: the selected tasks go out as text, as copies.
+		[Fact]
+		public void TaskListDragsItsSelectedTasksAsText()
+		{
+			TestDocument doc = LoadDocument(null);
+			try
+			{
+				TaskListControl taskList = (TaskListControl)ToolWindowsServiceProvider.Instance[typeof(TaskListControl)];
+				taskList.LogManager.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Normal, false));
+				taskList.LogManager.AddItem(new UserTaskListItem("Check the queue", TaskListItemPriority.Normal, false));
+				ListView list = ShellFixture.Find<ListView>(taskList);
+				IDataSourceControl source = (IDataSourceControl)list;
+				Assert.NotEqual(IntPtr.Zero, list.Handle);
+				Assert.Equal(DragDropEffects.None, source.GetSourceEffects());
+				foreach (ListViewItem item in list.Items)
+					if (item.Tag is UserTaskListItem && ((UserTaskListItem)item.Tag).Description == "Check the queue")
+						item.Selected = true;
+				Assert.Equal(DragDropEffects.Copy, source.GetSourceEffects());
+				Assert.Equal("Check the queue" + Environment.NewLine, source.CreateDataObject(DragDropEffects.Copy).GetData(typeof(string)));
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
 		// Cross References: the tree of the current object lists the objects that use it.
 		[Fact]
 		public void CrossReferencesListTheObjectsThatUseTheCurrentObject()
