@@ -143,10 +143,11 @@ namespace ELDENIA.ADK.UI.Tests
 				ListView list = ShellFixture.Find<ListView>(taskList);
 				IDataSourceControl source = (IDataSourceControl)list;
 				Assert.NotEqual(IntPtr.Zero, list.Handle);
+				foreach (ListViewItem item in list.Items)
+					item.Selected = false;
 				Assert.Equal(DragDropEffects.None, source.GetSourceEffects());
 				foreach (ListViewItem item in list.Items)
-					if (item.Tag is UserTaskListItem && ((UserTaskListItem)item.Tag).Description == "Check the queue")
-						item.Selected = true;
+					item.Selected = item.Tag is UserTaskListItem && ((UserTaskListItem)item.Tag).Description == "Check the queue";
 				Assert.Equal(DragDropEffects.Copy, source.GetSourceEffects());
 				Assert.Equal("Check the queue" + Environment.NewLine, source.CreateDataObject(DragDropEffects.Copy).GetData(typeof(string)));
 			}
