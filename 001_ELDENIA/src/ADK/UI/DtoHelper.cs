@@ -59,6 +59,20 @@ namespace ELDENIA.ADK.UI
 			return dataItems.Count == 0 ? null : CreateDataObject(dataItems.ToArray());
 		}
 
+		/// <summary>
+		/// A data item of a business object: its package's document, its data object and ID, its
+		/// class, and the effects its source allows.
+		/// </summary>
+		public static DataItem CreateDataItem(ELDENIA.ADK.UI.BusinessClasses.BCBase bc)
+		{
+			ELDENIA.ADK.UI.Services.CDataAccessServiceProvider dasp = ELDENIA.ADK.UI.Services.CDataAccessServiceProvider.Instance;
+			DataAccessPort port = dasp != null ? dasp.DocumentPort : null;
+			IDataSourceItem source = bc as IDataSourceItem;
+			return new DataItem(port != null ? port.DocumentPackageID : null, port != null ? port.DocumentFullName : null,
+				bc.UnderlyingData, DataItemType.String, bc.ID, bc.GetType().FullName,
+				source != null ? source.GetSourceEffects() : DragDropEffects.Copy);
+		}
+
 		public static DataObject CreateDataObject(DataItem[] dataItems)
 		{
 			DataObject result = new DataObject();

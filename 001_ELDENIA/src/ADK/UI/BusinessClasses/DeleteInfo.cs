@@ -32,7 +32,7 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 			get { return m_deleteList; }
 		}
 
-		public BCExplorerBase[] DeleteNotificationList;
+		public BCObjectBase[] DeleteNotificationList;
 		public BCExplorerBase[] RefreshList;
 		public ELDENIA.ADK.UI.Diagnostics.DiagnosticLogItem[] DiagnosticLogItemList;
 		public bool DirtyStatusHandled;

@@ -33,6 +33,14 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 			get { return m_actionParameter; }
 		}
 
+		/// <summary>
+		/// The data class asked for: the action parameter of the insert command.
+		/// </summary>
+		public string DataClass
+		{
+			get { return m_actionParameter as string; }
+		}
+
 		public object[] InsertedList;
 		public string SelectNodeID;
 		public ELDENIA.ADK.UI.Diagnostics.DiagnosticLogItem[] DiagnosticLogItemList;

@@ -17,6 +17,10 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		{
 		}
 
+		public PropertyChangedArgs(string propertyName, ModificationType modificationType) : this(propertyName, null, modificationType)
+		{
+		}
+
 		public PropertyChangedArgs(string propertyName, PropertyDescriptor parent, ModificationType modificationType)
 		{
 			m_propertyName = propertyName;
@@ -37,6 +41,7 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		public ModificationType ModificationType
 		{
 			get { return m_modificationType; }
+			set { m_modificationType = value; }
 		}
 	}
 }

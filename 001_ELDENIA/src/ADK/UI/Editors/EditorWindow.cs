@@ -17,6 +17,13 @@ namespace ELDENIA.ADK.UI.Editors
 		protected EditorWindowsServiceProvider m_serviceprovider;
 		private BCBase m_dataObject;
 		private bool m_isModified;
+		private bool m_autoApply;
+		private string m_editorID;
+
+		/// <summary>
+		/// True when closing the editor asks about unapplied changes.
+		/// </summary>
+		protected bool m_closePrompt = true;
 
 		/// <summary>
 		/// Designer constructor.
@@ -41,10 +48,35 @@ namespace ELDENIA.ADK.UI.Editors
 		/// <summary>
 		/// True when the editor holds changes not yet applied to the data.
 		/// </summary>
-		public bool IsModified
+		public bool Dirty
 		{
 			get { return m_isModified; }
 			set { m_isModified = value; }
+		}
+
+		/// <summary>
+		/// True when the editor's changes are applied as they are made (nothing to ask on close).
+		/// </summary>
+		public bool AutoApply
+		{
+			get { return m_autoApply; }
+			set { m_autoApply = value; }
+		}
+
+		/// <summary>
+		/// The id the editor is registered under ([EditorWnd]).
+		/// </summary>
+		public string EditorID
+		{
+			get { return m_editorID; }
+			set { m_editorID = value; }
+		}
+
+		/// <summary>
+		/// Called when the application's package mode changes.
+		/// </summary>
+		protected virtual void ModeChangeHandler(ELDENIA.ADK.UI.States.StateBase state)
+		{
 		}
 
 		/// <summary>
@@ -118,7 +150,7 @@ namespace ELDENIA.ADK.UI.Editors
 		/// </summary>
 		public virtual bool CloseEditor(bool promptWhenModified)
 		{
-			if (m_isModified && promptWhenModified)
+			if (m_isModified && promptWhenModified && !m_autoApply)
 			{
 				DialogResult result = MessageBox.Show(this, "Apply the changes of '" + Text + "'?", Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
 				if (result == DialogResult.Cancel)

@@ -9,6 +9,23 @@ namespace ELDENIA.ADK.UI.Editors
 	public class EditorWindowsCollection : List<EditorWindow>
 	{
 		/// <summary>
+		/// The editors of the registered editor id (the [EditorWnd] id).
+		/// </summary>
+		public EditorWindow[] GetEditorsByID(string editorID)
+		{
+			return FindAll(delegate(EditorWindow ew) { return ew.EditorID == editorID; }).ToArray();
+		}
+
+		/// <summary>
+		/// The first editor of dataObject (null if none).
+		/// </summary>
+		public EditorWindow GetEditor(BCBase dataObject)
+		{
+			EditorWindow[] editors = GetEditorsByDataObject(dataObject);
+			return editors.Length > 0 ? editors[0] : null;
+		}
+
+		/// <summary>
 		/// The editors of the business object with the ID of dataObject.
 		/// </summary>
 		public EditorWindow[] GetEditorsByDataObject(BCBase dataObject)

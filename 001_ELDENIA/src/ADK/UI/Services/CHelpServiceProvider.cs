@@ -37,15 +37,19 @@ namespace ELDENIA.ADK.UI.Services
 		}
 
 		/// <summary>
-		/// Shows topic in the help file; reports when no help file is registered.
+		/// Shows topic in the help file; reports when no help file is registered. True when the
+		/// help was shown.
 		/// </summary>
-		public void OpenContextHelp(string topic)
+		public bool OpenContextHelp(string topic)
 		{
 			string helpFile = HelpFile;
 			if (helpFile == null)
+			{
 				CReports.ReportInfo("No help file is registered for topic '" + topic + "'.", MessageBoxButtons.OK, MessageBoxIcon.Information);
-			else
-				Help.ShowHelp(CServiceManager.Instance.Parent, helpFile, HelpNavigator.Topic, topic);
+				return false;
+			}
+			Help.ShowHelp(CServiceManager.Instance.Parent, helpFile, HelpNavigator.Topic, topic);
+			return true;
 		}
 
 		public void Dispose()

@@ -2,6 +2,7 @@ using System;
 using System.Windows.Forms;
 using ELDENIA.ADK.UI.BusinessClasses;
 using ELDENIA.ADK.UI.Editors;
+using ELDENIA.ADK.UI.Navigation;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.States;
 
@@ -14,7 +15,7 @@ namespace ELDENIA.ADK.UI.Services
 	/// activated or closes.
 	/// </summary>
 	[ServiceProvider(ServiceStartup.Auto, new string[] { "CRegistryServiceProvider", "CStateServiceProvider" })]
-	public class EditorWindowsServiceProvider : IDisposable
+	public class EditorWindowsServiceProvider : IDisposable, INavigationService
 	{
 		private static EditorWindowsServiceProvider m_instance;
 		private EditorWindowsCollection m_editorWindows = new EditorWindowsCollection();
@@ -67,6 +68,7 @@ namespace ELDENIA.ADK.UI.Services
 				return null;
 			Type type = ReflectionHelper.GetTypeFromAssembly(node.Attributes["assembly"], node.Attributes["class"]);
 			EditorWindow ew = (EditorWindow)Activator.CreateInstance(type, new object[] { this, dataObject });
+			ew.EditorID = node.Attributes["id"];
 			AddEditorWindow(ew);
 			ew.ShowEditorWindow();
 			return ew;
@@ -101,6 +103,36 @@ namespace ELDENIA.ADK.UI.Services
 			if (m_activeEditorWindow == ew)
 				m_activeEditorWindow = m_editorWindows.Count > 0 ? m_editorWindows[m_editorWindows.Count - 1] : null;
 			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.ClosedDocument, ew));
+		}
+
+		public INavigationService ParentService
+		{
+			get { return NavigationServiceProvider.Instance; }
+		}
+
+		public NavigationServicePriority Priority
+		{
+			get { return NavigationServicePriority.Normal; }
+		}
+
+		/// <summary>
+		/// Activates the open editor of the navigation's object; false when none is open.
+		/// </summary>
+		public bool NavigateObject(NavigationInfo navigationInfo)
+		{
+			string id = navigationInfo.NavigationPath != null ? navigationInfo.NavigationPath.DataObjectID : null;
+			foreach (EditorWindow ew in m_editorWindows)
+				if (id != null && ew.DataObject != null && ew.DataObject.ID == id)
+				{
+					ew.Activate();
+					return true;
+				}
+			return false;
+		}
+
+		public NavigationInfo CreateNavigationInfo(object targetObject)
+		{
+			return NavigationServiceProvider.Instance.CreateNavigationInfo(targetObject);
 		}
 
 		public void Dispose()

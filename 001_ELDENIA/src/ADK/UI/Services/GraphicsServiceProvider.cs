@@ -126,6 +126,29 @@ namespace ELDENIA.ADK.UI.Services
 			return new KeyValuePair<string, int>(key, GetPictureIndex(key));
 		}
 
+		/// <summary>
+		/// The icon of key with the overlay icon drawn over it (added under "key+overlay" the first
+		/// time); the icon itself when the overlay is unknown.
+		/// </summary>
+		public KeyValuePair<string, int> GetOverlayedPictureItem(string overlayKey, string key)
+		{
+			string combinedKey = key + "+" + overlayKey;
+			int index = GetPictureIndex(combinedKey);
+			if (index < 0)
+			{
+				int baseIndex = GetPictureIndex(key);
+				int overlayIndex = GetPictureIndex(overlayKey);
+				if (baseIndex < 0 || overlayIndex < 0)
+					return new KeyValuePair<string, int>(key, baseIndex);
+				Bitmap bmp = new Bitmap(m_imageList.Images[baseIndex]);
+				using (Graphics g = Graphics.FromImage(bmp))
+					g.DrawImage(m_imageList.Images[overlayIndex], 0, 0, 16, 16);
+				AddImage(combinedKey, bmp);
+				index = GetPictureIndex(combinedKey);
+			}
+			return new KeyValuePair<string, int>(combinedKey, index);
+		}
+
 		public void Dispose()
 		{
 			m_imageList.Dispose();

@@ -47,6 +47,14 @@ namespace ELDENIA.ADK.UI.States
 			get { return m_data; }
 		}
 
+		/// <summary>
+		/// The registered id of the editor (null when there is none).
+		/// </summary>
+		public string EditorId
+		{
+			get { return m_editor != null ? m_editor.EditorID : null; }
+		}
+
 		public BCBase OldData
 		{
 			get { return m_oldData; }

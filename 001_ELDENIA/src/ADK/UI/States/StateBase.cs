@@ -19,11 +19,11 @@ namespace ELDENIA.ADK.UI.States
 		}
 
 		/// <summary>
-		/// The value of the state.
+		/// The value of the state (null unless the state class gives it).
 		/// </summary>
-		public abstract object ObjectValue
+		public virtual object ObjectValue
 		{
-			get;
+			get { return null; }
 		}
 
 		/// <summary>

@@ -29,9 +29,10 @@ namespace ELDENIA.ADK.UI.ToolWindows
 		{
 		}
 
-		public PGWBase(BCBase bcObject, bool readOnly)
+		/// <param name="dataObject">The business object edited (another data context gives no business object).</param>
+		public PGWBase(object dataObject, bool readOnly)
 		{
-			m_BCBaseObject = bcObject;
+			m_BCBaseObject = dataObject as BCBase;
 			m_readOnly = readOnly;
 		}
 
@@ -45,6 +46,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
 		public bool IsReadOnly
 		{
 			get { return m_readOnly; }
+			set { m_readOnly = value; }
 		}
 
 		[Browsable(false)]
@@ -117,6 +119,14 @@ namespace ELDENIA.ADK.UI.ToolWindows
 		}
 
 		/// <summary>
+		/// Reports a change of the named property (made by the wrapper itself).
+		/// </summary>
+		protected void OnPropertyChanged(string propertyName)
+		{
+			OnPropertyChanged(new PropertyChangedArgs(propertyName));
+		}
+
+		/// <summary>
 		/// Tells the PropertyChanged listeners (the Properties window publishes the change).
 		/// </summary>
 		protected virtual void OnPropertyChanged(PropertyChangedArgs args)
@@ -131,10 +141,32 @@ namespace ELDENIA.ADK.UI.ToolWindows
 				NameChanged(this, EventArgs.Empty);
 		}
 
-		public virtual void OnRefreshContent()
+		void IPropertyEditor.OnRefreshContent()
+		{
+			OnRefreshContent();
+		}
+
+		/// <summary>
+		/// Reads the values of the edited object again (the grid is told to show them).
+		/// </summary>
+		protected virtual void OnRefreshContent()
 		{
 			if (RefreshContent != null)
 				RefreshContent(this, EventArgs.Empty);
+		}
+
+		/// <summary>
+		/// This wrapper as a value that the grid shows expandable under a property of another
+		/// wrapper.
+		/// </summary>
+		public PGWStruct ToStruct()
+		{
+			return new PGWStruct(this);
+		}
+
+		public override string ToString()
+		{
+			return DisplayName;
 		}
 
 		#region ICustomTypeDescriptor

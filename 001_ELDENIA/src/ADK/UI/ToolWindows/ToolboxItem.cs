@@ -11,11 +11,16 @@ namespace ELDENIA.ADK.UI.ToolWindows
 		private object m_data;
 		private bool m_enabled = true;
 
-		public ToolboxItem(string caption, int imageIndex, object data)
+		public ToolboxItem(string caption, int imageIndex, object data) : this(caption, imageIndex, data, true)
+		{
+		}
+
+		public ToolboxItem(string caption, int imageIndex, object data, bool enabled)
 		{
 			m_caption = caption;
 			m_imageIndex = imageIndex;
 			m_data = data;
+			m_enabled = enabled;
 		}
 
 		public string Caption
