@@ -371,7 +371,7 @@ namespace ELDENIA.ADK.UI
             {
                 // Only services with automatic startup are queued. Others must be started on
                 // demand.
-                if (wrapper.Startup == ServiceStartupMode.Automatic)
+                if (wrapper.Startup == ServiceStartupMode.Automatic || wrapper.Startup == Registration.ServiceStartup.Eager || wrapper.Startup == Registration.ServiceStartup.Default)
                     m_startqueue.AddToQueue(wrapper);
             }
         }

@@ -27,5 +27,20 @@ namespace ELDENIA.ADK.UI
 		{
 			get { return m_effect; }
 		}
+
+		/// <summary>
+		/// The transfer the target carries out (the effect the user chose).
+		/// </summary>
+		public DragDropEffects TransferType
+		{
+			get { return m_effect; }
+		}
+
+		/// <summary>Objects the target changed; the source refreshes them.</summary>
+		public object[] ObjectsToUpdate;
+		/// <summary>Diagnostics of the transfer (DiagnosticLogItem), written to the output by the source.</summary>
+		public ELDENIA.ADK.UI.Logging.LogItemBase[] DiagnosticLogItemList;
+		/// <summary>The object the source selects after the transfer.</summary>
+		public object ObjectToSelect;
 	}
 }

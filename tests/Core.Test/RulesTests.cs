@@ -147,6 +147,28 @@ namespace ELDENIA.ADK.UI.Tests
 			Assert.True(checker.EvaluateExpression("", true, true));
 		}
 
+		[Fact]
+		public void ContextMenuOfADataClassIsBuiltFromItsRegistryNodeByOrder()
+		{
+			// The attributes as a package puts them on its service methods (not here, where /register scans).
+			XDocRegistry registry = new XDocRegistry(null, RegistryFormat.Encrypted);
+			System.Reflection.MethodInfo method = typeof(RulesTests).GetMethod("ContextMenuOfADataClassIsBuiltFromItsRegistryNodeByOrder");
+			foreach (IRegisterable attribute in new IRegisterable[] {
+				new ContextMenuItemServiceProviderMethodAttribute("Props", "&Properties", 300, null, null, Shortcut.None, "N.Data"),
+				new ContextMenuItemServiceProviderMethodAttribute("Hidden", "Hidden", 100, null, null, Shortcut.None, null, "FALSE", null, "N.Data"),
+				new ContextMenuItemSeparatorConditionalAttribute(200, "TRUE", "N.Data"),
+				new ContextMenuItemServiceProviderMethodAttribute("Open", "&Open", 50, null, null, Shortcut.None, "FALSE", null, null, "N.Data", "N.Other") })
+				attribute.Register(registry, "Pkg", "1", AttributeTargets.Method, method);
+
+			ContextMenuStrip menu = ELDENIA.ADK.UI.Services.MenuServiceProvider.ContextMenuFromRegistryNode(
+				registry.SelectSingleNode("//package[@id='Pkg']/contextMenus/contextMenu[@dataClass='N.Data']"));
+			List<string> items = new List<string>();
+			foreach (ToolStripItem item in menu.Items)
+				items.Add((item is ToolStripSeparator ? "-" : item.Text) + (item.Available ? "" : " hidden") + (item.Enabled ? "" : " disabled"));
+			Assert.Equal(new[] { "&Open disabled", "Hidden hidden", "-", "&Properties" }, items.ToArray());
+			Assert.Null(ELDENIA.ADK.UI.Services.MenuServiceProvider.ContextMenuFromRegistryNode(null));
+		}
+
 		private class Svc : IDisposable
 		{
 			public static List<string> Started = new List<string>();

@@ -32,7 +32,7 @@ namespace ELDENIA.ADK.UI.Tests
 			Directory.CreateDirectory(dir);
 			foreach (string f in new[] { "Starter.exe", "Core.dll", "Core.dll.config", "libuser32.so", "libRSsim32.so",
 				"System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll",
-				"System.Runtime.CompilerServices.Unsafe.dll", "System.Numerics.Vectors.dll" })
+				"System.Runtime.CompilerServices.Unsafe.dll", "System.Numerics.Vectors.dll", "ComCtrlsNet.dll", "PopupControl.dll" })
 				File.Copy(Path.Combine(Bin, f), Path.Combine(dir, f));
 			return dir;
 		}

@@ -48,7 +48,17 @@ namespace ELDENIA.ADK.UI.Registration
 		/// <summary>
 		/// The service is not started; the services overview cannot mark it to stop.
 		/// </summary>
-		Disabled = 3
+		Disabled = 3,
+
+		/// <summary>
+		/// Start Service when Package is Started, as Auto.
+		/// </summary>
+		Eager = 4,
+
+		/// <summary>
+		/// The default startup: as Auto.
+		/// </summary>
+		Default = 5
 	}
 
 	/// <summary>

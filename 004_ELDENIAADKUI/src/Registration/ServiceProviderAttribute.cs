@@ -33,6 +33,16 @@ namespace ELDENIA.ADK.UI.Registration
 		/// Constructor
 		/// </summary>
 		/// <param name="startup">Startup</param>
+		/// <param name="dependency">The one service this one depends on</param>
+		public ServiceProviderAttribute(ServiceStartup startup, string dependency)
+			: this(startup, new string[] { dependency })
+		{
+		}
+
+		/// <summary>
+		/// Constructor
+		/// </summary>
+		/// <param name="startup">Startup</param>
 		public ServiceProviderAttribute(ServiceStartup startup)
 		{
 			m_startUp = startup;

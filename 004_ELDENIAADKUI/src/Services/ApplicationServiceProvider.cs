@@ -35,6 +35,30 @@ namespace ELDENIA.ADK.UI.Services
 			CServiceManager.Instance.ShowOverviewDialog();
 		}
 
+		/// <summary>
+		/// Delete: runs the Edit/Delete command of the main menu, which the package of the current
+		/// object registers.
+		/// </summary>
+		public void OnDeleteAction(object sender, EventArgs e)
+		{
+			ShellForm shell = CServiceManager.Instance.Parent as ShellForm;
+			if (shell == null)
+				return;
+			Menu.MenuItemCollection items = shell.MainMenu.MenuItems;
+			MenuItem found = null;
+			foreach (string id in new string[] { "Edit", "Delete" })
+			{
+				found = null;
+				foreach (MenuItem item in items)
+					if (item.Tag is CRegistryNode && ((CRegistryNode)item.Tag).Attributes["id"] == id)
+						found = item;
+				if (found == null)
+					return;
+				items = found.MenuItems;
+			}
+			found.PerformClick();
+		}
+
 		public void Dispose()
 		{
 			m_instance = null;

@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Reflection;
 using System.Windows.Forms;
+using ComCtrlsNet;
 using ELDENIA.ADK.UI.Commands;
 using ELDENIA.ADK.UI.Registration;
 
@@ -18,6 +19,11 @@ namespace ELDENIA.ADK.UI.Services
 	{
 		private static MenuServiceProvider m_instance;
 		private ExpressionChecker m_checker = new MenuExpressionChecker();
+
+		/// <summary>
+		/// Raised with the item before the action of a clicked menu item runs.
+		/// </summary>
+		public event Action<IMenuItem> MenuItemClicked;
 
 		public MenuServiceProvider()
 		{
@@ -58,7 +64,7 @@ namespace ELDENIA.ADK.UI.Services
 				if (item == null)
 				{
 					string label = node.Attributes["defaultLabel"];
-					item = new MenuItem(id == "-1" ? "-" : (label != null ? label : id));
+					item = new ShellMenuItem(id == "-1" ? "-" : (label != null ? label : id));
 					item.Tag = node;
 					if (node.Attributes["shortcut"] != null)
 						item.Shortcut = (Shortcut)Enum.Parse(typeof(Shortcut), node.Attributes["shortcut"]);
@@ -113,7 +119,9 @@ namespace ELDENIA.ADK.UI.Services
 		/// </summary>
 		private void MenuItem_Click(object sender, EventArgs e)
 		{
-			CRegistryNode node = (CRegistryNode)((MenuItem)sender).Tag;
+			if (MenuItemClicked != null)
+				MenuItemClicked((IMenuItem)sender);
+			CRegistryNode node = (CRegistryNode)(sender is MenuItem ? ((MenuItem)sender).Tag : ((ToolStripItem)sender).Tag);
 			if (node.Attributes["actionType"] != "ServiceProvider" || node.Attributes["actionClass"] == null)
 				return;
 			IServiceWrapper wrapper = CServiceManager.Instance.ServiceWrappers[node.Attributes["actionClass"]];
@@ -131,9 +139,65 @@ namespace ELDENIA.ADK.UI.Services
 			}
 		}
 
+		/// <summary>
+		/// Builds the context menu of a data class from its contextMenu node: its menuItem children,
+		/// by order, name main menu items by their full path (reference) or are separators ("-1");
+		/// items show and enable by the expressions of the main menu item and run its action.
+		/// </summary>
+		public static ContextMenuStrip ContextMenuFromRegistryNode(CRegistryNode contextMenuNode)
+		{
+			if (contextMenuNode == null)
+				return null;
+			ExpressionChecker checker = m_instance != null ? m_instance.m_checker : new MenuExpressionChecker();
+			ContextMenuStrip menu = new ContextMenuStrip();
+			List<CRegistryNode> nodes = new List<CRegistryNode>(contextMenuNode.SelectNodes("menuItem"));
+			foreach (CRegistryNode node in System.Linq.Enumerable.OrderBy(nodes, n => Convert.ToInt32(n.Attributes["order"])))
+			{
+				string reference = node.Attributes["reference"];
+				if (reference == "-1")
+				{
+					ToolStripSeparator separator = new ToolStripSeparator();
+					separator.Available = checker.EvaluateExpression(node.Attributes["visibilityState"], true, true);
+					menu.Items.Add(separator);
+					continue;
+				}
+				string path = "mainMenu/menuItem[@id='" + reference.Replace("/", "']/menuItem[@id='") + "']";
+				// The item is looked up in the package of the context menu first, then in all packages.
+				CRegistryNode itemNode = contextMenuNode.ParentNode.ParentNode.SelectSingleNode(path);
+				if (itemNode == null)
+					itemNode = ((CRegistryServiceProvider)CServiceManager.Instance.Services[typeof(CRegistryServiceProvider)]).SelectSingleNode("//applicationPackages/package/" + path);
+				if (itemNode == null)
+					continue;
+				string label = itemNode.Attributes["defaultLabel"];
+				ShellToolStripItem item = new ShellToolStripItem(label != null ? label : itemNode.Attributes["id"]);
+				item.Tag = itemNode;
+				item.Available = checker.EvaluateExpression(node.Attributes["visibilityState"], true, true)
+					&& checker.EvaluateExpression(itemNode.Attributes["visibilityState"], true, true);
+				item.Enabled = checker.EvaluateExpression(itemNode.Attributes["enableState"], true, true);
+				item.Checked = checker.EvaluateExpression(itemNode.Attributes["checkState"], false, true);
+				if (m_instance != null)
+					item.Click += new EventHandler(m_instance.MenuItem_Click);
+				menu.Items.Add(item);
+			}
+			return menu;
+		}
+
 		public void Dispose()
 		{
 			m_instance = null;
+		}
+
+		/// <summary>
+		/// Menu items as IMenuItem (text, enabled, visible, click) for MenuItemClicked.
+		/// </summary>
+		private class ShellMenuItem : MenuItem, IMenuItem
+		{
+			public ShellMenuItem(string text) : base(text) { }
+		}
+
+		private class ShellToolStripItem : ToolStripMenuItem, IMenuItem
+		{
+			public ShellToolStripItem(string text) : base(text) { }
 		}
 
 		/// <summary>
