@@ -1,7 +1,8 @@
 using System;
 using System.IO;
+using ELDENIA.ADK.UI;
 
-namespace ELDENIA.ADK.UI
+namespace ELDENIA
 {
 	/// <summary>
 	/// The folders the set-up gives the application: the common (all users) data folder that holds
@@ -10,6 +11,21 @@ namespace ELDENIA.ADK.UI
 	/// </summary>
 	public class ADKSetup
 	{
+		private static ProductVersionInfo m_productInfo;
+
+		/// <summary>
+		/// The installed product's version and support information, read once.
+		/// </summary>
+		public static ProductVersionInfo ProductInfo
+		{
+			get
+			{
+				if (m_productInfo == null)
+					m_productInfo = new ProductVersionInfo();
+				return m_productInfo;
+			}
+		}
+
 		public static string CommonApplicationDataFolder
 		{
 			get { return GetFolder("ADK_COMMON_APPDATA", Environment.SpecialFolder.CommonApplicationData); }

@@ -15,7 +15,8 @@ namespace ELDENIA.ADK.UI
 	public enum DataItemType
 	{
 		String,
-		XML
+		XML,
+		Reference
 	}
 
 	#region IDataSource (gets dragged and copied around...).
