@@ -13,6 +13,7 @@ using ELDENIA.ADK.UI.Registration;
 [assembly: IconLibraryResource]
 [assembly: IconResource("ApplicationTools.Blank.ico", "Properties")]
 [assembly: IconResource("ApplicationTools.Blank.ico", "Explorer")]
+[assembly: IconResource("ApplicationTools.Blank.ico", "EditorExplorer")]
 [assembly: IconResource("ApplicationTools.Blank.ico", "SolutionExplorer")]
 [assembly: IconResource("ApplicationTools.Blank.ico", "TaskList")]
 [assembly: IconResource("ApplicationTools.Blank.ico", "Output")]

@@ -1,7 +1,8 @@
 using System.Collections.Generic;
 using ELDENIA.ADK.UI.BusinessClasses;
+using ELDENIA.ADK.UI.Editors;
 
-namespace ELDENIA.ADK.UI.Editors
+namespace ELDENIA.ADK.UI.Services
 {
 	/// <summary>
 	/// The open editor windows.

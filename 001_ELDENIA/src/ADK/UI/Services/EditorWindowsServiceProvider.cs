@@ -15,7 +15,7 @@ namespace ELDENIA.ADK.UI.Services
 	/// activated or closes.
 	/// </summary>
 	[ServiceProvider(ServiceStartup.Auto, new string[] { "CRegistryServiceProvider", "CStateServiceProvider" })]
-	public class EditorWindowsServiceProvider : IDisposable, INavigationService
+	public class EditorWindowsServiceProvider : IDisposable, INavigationService, IEditorWindowsService
 	{
 		private static EditorWindowsServiceProvider m_instance;
 		private EditorWindowsCollection m_editorWindows = new EditorWindowsCollection();
