@@ -157,6 +157,15 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 		}
 
+		// Output: the diagnostics of the application are written into the Output window.
+		[Fact]
+		public void OutputShowsTheDiagnostics()
+		{
+			DiagnosticsService.Instance.LogItem(new ELDENIA.ADK.UI.Diagnostics.DiagnosticLogItem("Queue 1 was inserted into 'Plant'.",
+				ELDENIA.ADK.UI.Diagnostics.DiagSeverity.Information, ELDENIA.ADK.UI.Diagnostics.DiagAudience.Developer));
+			Assert.Contains("Queue 1 was inserted into 'Plant'.", ShellFixture.Find<TextBoxBase>(OutputToolWindow.Instance).Text);
+		}
+
 		// Cross References: the tree of the current object lists the objects that use it.
 		[Fact]
 		public void CrossReferencesListTheObjectsThatUseTheCurrentObject()
