@@ -129,6 +129,15 @@ namespace ELDENIA.ADK.UI.Registration
 			m_ToolTipExpression = toolTipExpression;
     }
 
+    /// <summary>
+    /// Initializes a new instance with a merge type and no action parameter or tool tip expression.
+    /// </summary>
+    public MenuItemServiceProviderMethodAttribute(string fullName, string defaultLabel, int mergeOrder, string iconID, string statusBarText, System.Windows.Forms.Shortcut shortcut, string enableState, string visibilityState, string checkState, 
+      MenuItemMergeType mergeType)
+      : this(fullName, defaultLabel, mergeOrder, iconID, statusBarText, shortcut, enableState, visibilityState, checkState, mergeType, null, null)
+    {
+    }
+
 
     #endregion
 
