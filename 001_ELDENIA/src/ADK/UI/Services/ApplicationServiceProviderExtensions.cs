@@ -19,24 +19,5 @@ namespace ELDENIA.ADK.UI.Services
 			if (current != null && !current.IsNone)
 				EditorWindowsServiceProvider.Instance.OpenEditor(current.Value);
 		}
-
-		/// <summary>
-		/// Delete: deletes the current object when it may be deleted, and tells the application.
-		/// </summary>
-		public static void OnDeleteAction(this ApplicationServiceProvider applicationService, object sender, EventArgs e)
-		{
-			CStateServiceProvider ssp = CStateServiceProvider.Instance;
-			StateBusinessClass current = ssp.GetState(typeof(Application_CurrentObject)) as StateBusinessClass;
-			BCExplorerBase bc = current != null ? current.Value as BCExplorerBase : null;
-			if (bc == null || !bc.IsDeleteEnabled || !bc.DeleteValidation())
-				return;
-			DeleteInfo info = new DeleteInfo(false, null, new BCExplorerBase[] { bc });
-			if (!bc.Delete(info))
-				return;
-			if (!info.DirtyStatusHandled)
-				CDataAccessServiceProvider.Instance.DocumentPort.SetDocumentDirty();
-			ssp.SetState(new Application_CurrentObject(null, sender));
-			ssp.SetState(new DataAccess_ObjectModified(bc, ModificationType.Delete));
-		}
 	}
 }
