@@ -990,8 +990,21 @@ Public Class SimulationIF
     End Sub
 
     Public Sub WriteValueToModel(ByVal simVar As SimulationVariable, ByVal value As Double)
-
-
+        Try
+            Dim model As Arena.SIMAN = _oModel.SIMAN
+            Dim roundedVal As Double = New OQDouble(value).RoundToNPlaces(4)
+            If simVar.ControlType = SimulationVariable.SimulationVariableType.RESOURCE Then
+                model.InitialResourceCapacityFractional(simVar.SymbolNumber) = roundedVal
+                model.ResourceCapacityFractional(simVar.SymbolNumber) = roundedVal
+            ElseIf simVar.ControlType = SimulationVariable.SimulationVariableType.VARIABLE Then
+                model.InitialVariableArrayValue(simVar.SymbolNumber) = roundedVal
+                model.VariableArrayValue(simVar.SymbolNumber) = roundedVal
+            End If
+            simVar.CurrentValue = roundedVal
+        Catch ex As Exception
+            OptQuestEx.ShowException(ex)
+            Throw ex
+        End Try
     End Sub
 
     ' Calls OptQuest to initialize the next simulation

@@ -228,8 +228,12 @@ namespace com.qualavan.optquest
                 m_tried.Add(trial.Key());
                 m_completed++;
                 trial.Iteration = m_completed;
+                var bestBefore = m_database.Count > 0 ? m_database[0] : null;
+                double bestObjective = bestBefore != null ? bestBefore.Objective : 0;
+                bool bestFeasible = bestBefore != null && bestBefore.Feasible;
+                m_database.Add(trial);
                 Replicate(trial, m_useReplications ? m_minReps : 1, m_useReplications);
-                Keep(trial);
+                Keep(trial, bestBefore, bestObjective, bestFeasible);
                 if (m_logPath != null) File.AppendAllText(m_logPath, LogLine(trial));
                 if (varying != null && (m_completed - startIteration) % Math.Max(1, (lastIteration - startIteration) / 5) == 0 && m_database.Count > 0)
                     EfficientFrontier(m_database[0]);
@@ -254,6 +258,7 @@ namespace com.qualavan.optquest
                 s.RepObjectives.Add(m_objective.Value(n => { var v = FindVariable(n); double x; s.Values.TryGetValue(v, out x); return x; }));
                 s.Objective = s.RepObjectives.Average();
                 s.Feasible = m_constraints.All(c => c.Holds(n => s.GetVariableValue(FindVariable(n))));
+                Sort();
                 bool last = rep == target || m_stopRequested;
                 if (varying && !last && rep >= m_minReps && m_objective.ConfidenceType != 0)
                 {
@@ -301,14 +306,13 @@ namespace com.qualavan.optquest
             return null;
         }
 
-        private void Keep(COptQuestSolution s)
+        /// <summary>Orders the evaluated trial among the kept solutions and counts the trials since the best improved.</summary>
+        private void Keep(COptQuestSolution s, COptQuestSolution before, double bestObjective, bool bestFeasible)
         {
-            var before = m_database.Count > 0 ? m_database[0] : null;
-            m_database.Add(s);
             Sort();
             if (m_database.Count > m_dataBaseSize) m_database.RemoveAt(m_database.Count - 1);
             var after = m_database[0];
-            bool better = before == null || (after != before && Math.Abs(after.Objective - before.Objective) > m_objPrecision) || (after.Feasible && !before.Feasible);
+            bool better = before == null || (after != before && Math.Abs(after.Objective - bestObjective) > m_objPrecision) || (after.Feasible && !bestFeasible);
             m_sinceImprovement = better ? 0 : m_sinceImprovement + 1;
         }
 

@@ -68,6 +68,72 @@ namespace com.qualavan.optquest
             public override void Names(List<string> names) { E.Names(names); }
         }
 
+        /// <summary>A function of the keypad: sin, cos, ..., max, min, pow, mod, rand.</summary>
+        private sealed class Call : Node
+        {
+            private static readonly Random s_random = new Random();
+            private readonly string m_name;
+            private readonly List<Node> m_args;
+
+            public Call(string name, List<Node> args, string text)
+            {
+                m_name = name.ToLowerInvariant();
+                m_args = args;
+                int want;
+                switch (m_name)
+                {
+                    case "rand": want = 0; break;
+                    case "atan2": case "max": case "min": case "pow": case "mod": want = 2; break;
+                    case "sin": case "cos": case "tan": case "sinh": case "cosh": case "tanh": case "asin": case "acos": case "atan":
+                    case "dtor": case "rtod": case "sqrt": case "log": case "log10": case "exp": case "abs": case "floor": case "ceil": want = 1; break;
+                    default: throw new COptQuestException(26, "Unknown function " + name + " in expression " + text);
+                }
+                if (args.Count != want && !((m_name == "max" || m_name == "min") && args.Count >= 2))
+                    throw new COptQuestException(27, "Function " + name + " takes " + want + " argument(s) in expression " + text);
+            }
+
+            public override double Eval(Func<string, double> value)
+            {
+                double[] a = new double[m_args.Count];
+                for (int i = 0; i < a.Length; i++) a[i] = m_args[i].Eval(value);
+                switch (m_name)
+                {
+                    case "rand": return s_random.NextDouble();
+                    case "atan2": return Math.Atan2(a[0], a[1]);
+                    case "max": { double m = a[0]; foreach (double d in a) m = Math.Max(m, d); return m; }
+                    case "min": { double m = a[0]; foreach (double d in a) m = Math.Min(m, d); return m; }
+                    case "pow": return Math.Pow(a[0], a[1]);
+                    case "mod": return a[0] % a[1];
+                    case "sin": return Math.Sin(a[0]);
+                    case "cos": return Math.Cos(a[0]);
+                    case "tan": return Math.Tan(a[0]);
+                    case "sinh": return Math.Sinh(a[0]);
+                    case "cosh": return Math.Cosh(a[0]);
+                    case "tanh": return Math.Tanh(a[0]);
+                    case "asin": return Math.Asin(a[0]);
+                    case "acos": return Math.Acos(a[0]);
+                    case "atan": return Math.Atan(a[0]);
+                    case "dtor": return a[0] * Math.PI / 180;
+                    case "rtod": return a[0] * 180 / Math.PI;
+                    case "sqrt": return Math.Sqrt(a[0]);
+                    case "log": return Math.Log(a[0]);
+                    case "log10": return Math.Log10(a[0]);
+                    case "exp": return Math.Exp(a[0]);
+                    case "abs": return Math.Abs(a[0]);
+                    case "floor": return Math.Floor(a[0]);
+                    default: return Math.Ceiling(a[0]);
+                }
+            }
+
+            public override int Degree(Func<string, bool> isVar)
+            {
+                foreach (Node n in m_args) if (n.Degree(isVar) > 0) return 2;
+                return m_name == "rand" ? 2 : 0;
+            }
+
+            public override void Names(List<string> names) { foreach (Node n in m_args) n.Names(names); }
+        }
+
         private readonly string m_text;
         private int m_pos;
         private readonly Node m_root;
@@ -171,7 +237,23 @@ namespace com.qualavan.optquest
             {
                 int start = m_pos;
                 while (m_pos < m_text.Length && (char.IsLetterOrDigit(m_text[m_pos]) || m_text[m_pos] == '_' || m_text[m_pos] == '.')) m_pos++;
-                return new Var { Name = m_text.Substring(start, m_pos - start) };
+                string name = m_text.Substring(start, m_pos - start);
+                if (Peek() == '(')
+                {
+                    m_pos++;
+                    List<Node> args = new List<Node>();
+                    if (Peek() != ')')
+                    {
+                        args.Add(ParseSum());
+                        while (Peek() == ',') { m_pos++; args.Add(ParseSum()); }
+                    }
+                    if (Peek() != ')') throw new COptQuestException(22, "Missing ')' in expression " + m_text);
+                    m_pos++;
+                    return new Call(name, args, m_text);
+                }
+                if (string.Equals(name, "pi", StringComparison.OrdinalIgnoreCase)) return new Num { V = Math.PI };
+                if (string.Equals(name, "e", StringComparison.OrdinalIgnoreCase)) return new Num { V = Math.E };
+                return new Var { Name = name };
             }
             throw new COptQuestException(25, "Unexpected '" + (c == '\0' ? "end" : c.ToString()) + "' in expression " + m_text);
         }
