@@ -19,6 +19,7 @@ namespace ELDENIA.ADK.UI.Services
 	{
 		private static MenuServiceProvider m_instance;
 		private ExpressionChecker m_checker = new MenuExpressionChecker();
+		private ToolBar m_toolBar;
 
 		/// <summary>
 		/// Raised with the item before the action of a clicked menu item runs.
@@ -30,7 +31,10 @@ namespace ELDENIA.ADK.UI.Services
 			m_instance = this;
 			ShellForm shell = CServiceManager.Instance.Parent as ShellForm;
 			if (shell != null)
+			{
 				BuildMainMenu(shell.MainMenu.MenuItems);
+				BuildToolbar(shell.ToolBar);
+			}
 		}
 
 		public static MenuServiceProvider Instance
@@ -46,6 +50,59 @@ namespace ELDENIA.ADK.UI.Services
 			CRegistryServiceProvider rsp = (CRegistryServiceProvider)CServiceManager.Instance.Services[typeof(CRegistryServiceProvider)];
 			foreach (CRegistryNode menu in rsp.SelectNodes("//applicationPackages/package/mainMenu"))
 				AddItems(items, menu);
+		}
+
+		/// <summary>
+		/// Fills the toolbar with a button for each toolbar item the packages register for the
+		/// application ([ToolbarItem], by order): it names a main menu item by its full path, whose
+		/// label, status bar text and action it takes; "-1" is a separator. The buttons' state
+		/// follows the item's expressions whenever the application is idle.
+		/// </summary>
+		public void BuildToolbar(ToolBar toolBar)
+		{
+			CRegistryServiceProvider rsp = (CRegistryServiceProvider)CServiceManager.Instance.Services[typeof(CRegistryServiceProvider)];
+			List<CRegistryNode> nodes = new List<CRegistryNode>(rsp.SelectNodes("//applicationPackages/package/toolbar[@contextID='" + ToolbarItemAttribute.PACKAGE_CONTEXT_ID + "']/toolbarItem[@reference]"));
+			foreach (CRegistryNode node in System.Linq.Enumerable.OrderBy(nodes, n => Convert.ToInt32(n.Attributes["order"])))
+			{
+				ToolBarButton button = new ToolBarButton();
+				if (node.Attributes["reference"] == "-1")
+					button.Style = ToolBarButtonStyle.Separator;
+				else
+				{
+					CRegistryNode itemNode = rsp.SelectSingleNode("//applicationPackages/package/mainMenu/menuItem[@id='" + node.Attributes["reference"].Replace("/", "']/menuItem[@id='") + "']");
+					if (itemNode == null)
+						continue;
+					string label = itemNode.Attributes["defaultLabel"];
+					button.Text = (label != null ? label : itemNode.Attributes["id"]).Replace("&", "");
+					button.ToolTipText = itemNode.Attributes["statusBarText"] != null ? itemNode.Attributes["statusBarText"] : button.Text;
+					button.Tag = itemNode;
+					if (node.Attributes["itemType"] == ToolbarItemType.ToggleButton.ToString())
+						button.Style = ToolBarButtonStyle.ToggleButton;
+				}
+				toolBar.Buttons.Add(button);
+			}
+			toolBar.ButtonClick += new ToolBarButtonClickEventHandler(ToolBar_ButtonClick);
+			m_toolBar = toolBar;
+			Application.Idle += new EventHandler(UpdateToolbar);
+		}
+
+		private void UpdateToolbar(object sender, EventArgs e)
+		{
+			foreach (ToolBarButton button in m_toolBar.Buttons)
+			{
+				CRegistryNode node = button.Tag as CRegistryNode;
+				if (node == null)
+					continue;
+				button.Visible = m_checker.EvaluateExpression(node.Attributes["visibilityState"], true, true);
+				button.Enabled = m_checker.EvaluateExpression(node.Attributes["enableState"], true, true);
+				button.Pushed = m_checker.EvaluateExpression(node.Attributes["checkState"], false, true);
+			}
+		}
+
+		private void ToolBar_ButtonClick(object sender, ToolBarButtonClickEventArgs e)
+		{
+			if (e.Button.Tag is CRegistryNode)
+				RunAction((CRegistryNode)e.Button.Tag, e.Button, e);
 		}
 
 		private void AddItems(Menu.MenuItemCollection items, CRegistryNode parent)
@@ -121,7 +178,14 @@ namespace ELDENIA.ADK.UI.Services
 		{
 			if (MenuItemClicked != null)
 				MenuItemClicked((IMenuItem)sender);
-			CRegistryNode node = (CRegistryNode)(sender is MenuItem ? ((MenuItem)sender).Tag : ((ToolStripItem)sender).Tag);
+			RunAction((CRegistryNode)(sender is MenuItem ? ((MenuItem)sender).Tag : ((ToolStripItem)sender).Tag), sender, e);
+		}
+
+		/// <summary>
+		/// Runs the action of a menu item node, as the item or button sender.
+		/// </summary>
+		private static void RunAction(CRegistryNode node, object sender, EventArgs e)
+		{
 			if (node.Attributes["actionType"] != "ServiceProvider" || node.Attributes["actionClass"] == null)
 				return;
 			IServiceWrapper wrapper = CServiceManager.Instance.ServiceWrappers[node.Attributes["actionClass"]];
@@ -184,6 +248,7 @@ namespace ELDENIA.ADK.UI.Services
 
 		public void Dispose()
 		{
+			Application.Idle -= new EventHandler(UpdateToolbar);
 			m_instance = null;
 		}
 
