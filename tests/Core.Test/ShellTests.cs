@@ -55,8 +55,12 @@ namespace ELDENIA.ADK.UI.Tests
 					listed = Shell.Find<ListView>(f).Items.Count;
 					f.Close();
 				});
+				// Listeners hear of the clicked item before its action runs.
+				ComCtrlsNet.IMenuItem clicked = null;
+				MenuServiceProvider.Instance.MenuItemClicked += i => { clicked = i; Assert.Equal(-1, listed); };
 				shell.MainMenu.MenuItems[1].MenuItems[0].PerformClick();
 				Assert.Equal(manager.ServiceWrappers.Count, listed);
+				Assert.Equal("&Services...", clicked.Text);
 			}
 			finally
 			{
