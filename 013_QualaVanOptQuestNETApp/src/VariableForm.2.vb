@@ -103,7 +103,7 @@ Partial Public Class VariableForm
 
 	Private Function GroupBoxHasErrors(ByVal group As GroupBox) As Boolean
 		Dim ctrl As Control
-		For Each ctrl In group.Controls
+		For Each ctrl In New ArrayList(group.Controls)
 			If (Me.ErrProvider.GetError(ctrl).Length > 0) Then
 				' Focus goes to the first control in ValueGroup that has an error, so validating
 				' also moves the cursor. Controls outside that group are not checked.

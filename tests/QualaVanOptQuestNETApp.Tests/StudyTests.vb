@@ -205,6 +205,8 @@ Public Class StudyTests
 
     <Fact>
     Public Sub Job216_ConfigFileKeepsRecentFilesAndWindow()
+        ' The configuration goes to the local application data folder, here a folder of the test.
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N")))
         Dim settings As New ConfigSettings()
         settings.RecentFile1 = "b.opt"
         settings.RecentFile2 = "a.opt"

@@ -127,7 +127,8 @@ namespace C1.Win.C1TrueDBGrid
         }
 
         public C1DisplayColumnCollection DisplayColumns { get; private set; }
-        public int CaptionHeight { get { return 0; } set { } }
+        /// <summary>Height above the rows: the column headers of the grid.</summary>
+        public int CaptionHeight { get { return m_grid.ColumnHeadersVisible ? m_grid.ColumnHeadersHeight : 0; } set { } }
     }
 
     public class C1DisplayColumnCollection
