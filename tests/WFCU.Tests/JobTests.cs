@@ -90,12 +90,32 @@ namespace WFCU.Tests
 		{
 			using (Wfcu wfcu = new Wfcu())
 			{
-				Directory.CreateDirectory(Path.Combine(wfcu.Dir, "INETSRV", "Config"));
-				File.Copy(Wfcu.Sample("INETSRV/Config/applicationHost.config"), Path.Combine(wfcu.Dir, "INETSRV", "Config", "applicationHost.config"));
-				string iis = wfcu.Write("iis.wfcu", "<FirewallConfig xmlns='urn://www.solvito.net/schema/2004/WFCU'><IISWebServiceConfig/></FirewallConfig>");
-				Assert.Equal((int)ErrorEnum.ERR_NOERROR, wfcu.Run("-S", "-I", iis));
-				Assert.Equal(new[] { "80NET_FW_IP_PROTOCOL_TCP", "8443NET_FW_IP_PROTOCOL_TCP" },
-					Ports(wfcu.Firewall(NET_FW_PROFILE_TYPE_.NET_FW_PROFILE_DOMAIN)).ToArray());
+				// The utility reads SystemDirectory (empty on Mono) + "\\INETSRV\\Config\\applicationHost.config" from its working
+				// folder: <folder>/INETSRV/Config/… without MONO_IOMAP, /INETSRV/Config/… under MONO_IOMAP=all.
+				string config = new Uri(Path.GetFullPath(Path.Combine(wfcu.Dir,
+					Environment.SystemDirectory + "\\INETSRV\\Config\\applicationHost.config"))).LocalPath;
+				string made = null;
+				for (string d = Path.GetDirectoryName(config); !Directory.Exists(d); d = Path.GetDirectoryName(d))
+					made = d;
+				string saved = File.Exists(config) ? File.ReadAllText(config) : null;
+				Directory.CreateDirectory(Path.GetDirectoryName(config));
+				File.Copy(Wfcu.Sample("INETSRV/Config/applicationHost.config"), config, true);
+				try
+				{
+					string iis = wfcu.Write("iis.wfcu", "<FirewallConfig xmlns='urn://www.solvito.net/schema/2004/WFCU'><IISWebServiceConfig/></FirewallConfig>");
+					Assert.Equal((int)ErrorEnum.ERR_NOERROR, wfcu.Run("-S", "-I", iis));
+					Assert.Equal(new[] { "80NET_FW_IP_PROTOCOL_TCP", "8443NET_FW_IP_PROTOCOL_TCP" },
+						Ports(wfcu.Firewall(NET_FW_PROFILE_TYPE_.NET_FW_PROFILE_DOMAIN)).ToArray());
+				}
+				finally
+				{
+					if (made != null)
+						Directory.Delete(made, true);
+					else if (saved != null)
+						File.WriteAllText(config, saved);
+					else
+						File.Delete(config);
+				}
 			}
 		}
 

@@ -49,16 +49,22 @@ namespace WFCU.Tests
 			}
 		}
 
+		static void Touch(string path)
+		{
+			Directory.CreateDirectory(Path.GetDirectoryName(path));
+			File.WriteAllText(path, "");
+		}
+
 		[Fact]
 		public void EachTreatAsResolvesItsPath()
 		{
 			string root = Path.Combine(Path.GetTempPath(), "wfcu-paths-" + Guid.NewGuid().ToString("N"));
 			Directory.CreateDirectory(Path.Combine(root, "base"));
 			Environment.SetEnvironmentVariable("SHELL32_STANDIN_ROOT", root);
-			// The code joins with backslashes, which are plain name characters here.
-			File.WriteAllText(Path.Combine(root, "Program Files\\App\\shell.exe"), "");
-			File.WriteAllText(Path.Combine(root, "base\\rel.exe"), "");
-			File.WriteAllText(Path.Combine(root, "Windows\\sub.exe"), "");
+			// The code joins with backslashes: folders under MONO_IOMAP=all, plain name characters without it.
+			Touch(Path.Combine(root, "Program Files\\App\\shell.exe"));
+			Touch(Path.Combine(root, "base\\rel.exe"));
+			Touch(Path.Combine(root, "Windows\\sub.exe"));
 			File.WriteAllText(Path.Combine(root, "abs.exe"), "");
 			using (RegistryKey k = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\WFCUTests"))
 			{
