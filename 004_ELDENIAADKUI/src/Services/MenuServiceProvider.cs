@@ -19,6 +19,7 @@ namespace ELDENIA.ADK.UI.Services
 	{
 		private static MenuServiceProvider m_instance;
 		private ExpressionChecker m_checker = new MenuExpressionChecker();
+		private TextExpressionChecker m_textChecker;
 		private ToolBar m_toolBar;
 
 		/// <summary>
@@ -29,6 +30,7 @@ namespace ELDENIA.ADK.UI.Services
 		public MenuServiceProvider()
 		{
 			m_instance = this;
+			m_textChecker = new MenuTextExpressionChecker(m_checker);
 			ShellForm shell = CServiceManager.Instance.Parent as ShellForm;
 			if (shell != null)
 			{
@@ -55,8 +57,9 @@ namespace ELDENIA.ADK.UI.Services
 		/// <summary>
 		/// Fills the toolbar with a button for each toolbar item the packages register for the
 		/// application ([ToolbarItem], by order): it names a main menu item by its full path, whose
-		/// label, status bar text and action it takes; "-1" is a separator. The buttons' state
-		/// follows the item's expressions whenever the application is idle.
+		/// label, status bar text and action it takes; "-1" is a separator. The buttons' state, and
+		/// the tool tip of an item with a tool tip expression, follow the item's expressions whenever
+		/// the application is idle.
 		/// </summary>
 		public void BuildToolbar(ToolBar toolBar)
 		{
@@ -96,6 +99,9 @@ namespace ELDENIA.ADK.UI.Services
 				button.Visible = m_checker.EvaluateExpression(node.Attributes["visibilityState"], true, true);
 				button.Enabled = m_checker.EvaluateExpression(node.Attributes["enableState"], true, true);
 				button.Pushed = m_checker.EvaluateExpression(node.Attributes["checkState"], false, true);
+				string[] toolTip = m_textChecker.EvaluateText(node.Attributes["toolTipExpression"], true, true);
+				if (toolTip != null && toolTip.Length > 0)
+					button.ToolTipText = string.Join(" ", toolTip);
 			}
 		}
 
@@ -266,12 +272,87 @@ namespace ELDENIA.ADK.UI.Services
 		}
 
 		/// <summary>
-		/// Gives the SERVICE and COMMAND terms of menu expressions their values: "SERVICE.Name.Member"
-		/// is the member (property or field) of the running service Name, "COMMAND.name.Specified"
-		/// whether the switch /name is on the command line.
+		/// Tool tip texts of the items, by the same term values as their conditions.
+		/// </summary>
+		private class MenuTextExpressionChecker : TextExpressionChecker
+		{
+			public MenuTextExpressionChecker(ExpressionChecker checker)
+			{
+				_expressionEval = checker;
+			}
+		}
+
+		/// <summary>
+		/// Gives the terms of menu expressions their values: "SERVICE.Name.Member" is the member
+		/// (property or field) of the running service Name, "COMMAND.name.Specified" whether the
+		/// switch /name is on the command line, "STATE.Name[.Member...]" the current state Name of the
+		/// state service (its Value unless members follow), "TOOLWINDOW.Name.Member..." the member of
+		/// the tool window Name, "MANAGEMENT.Name.Member..." the member of the document management Name
+		/// of the open document and "RESOURCE.Key" (RESOURCE."Key" for a key with dots) the text Key of
+		/// the packages' text resources. A
+		/// state, window or management that is not there gives the expression its default value.
 		/// </summary>
 		private class MenuExpressionChecker : ExpressionChecker
 		{
+			protected override object EvaluateStateValue(string stateName, bool evaluate)
+			{
+				object res = base.EvaluateStateValue(stateName, evaluate);
+				if (!evaluate)
+					return res;
+				string[] prop = stateName.Split('.');
+				object service = CServiceManager.Instance.ServiceWrappers["CStateServiceProvider"].Service;
+				object state = service.GetType().GetMethod("GetState", new Type[] { typeof(string) }).Invoke(service, new object[] { prop[1] });
+				return MemberValue(state, prop.Length > 2 ? prop : new string[] { prop[0], prop[1], "Value" }, 2);
+			}
+
+			protected override object EvaluateToolWindowValue(string toolWinName, bool evaluate)
+			{
+				object res = base.EvaluateToolWindowValue(toolWinName, evaluate);
+				if (!evaluate)
+					return res;
+				string[] prop = toolWinName.Split('.');
+				object service = CServiceManager.Instance.ServiceWrappers["ToolWindowsServiceProvider"].Service;
+				return MemberValue(((System.Collections.IDictionary)MemberValue(service, new string[] { "ToolWindows" }, 0))[prop[1]], prop, 2);
+			}
+
+			protected override object EvaluateManagementValue(string managementName, bool evaluate)
+			{
+				object res = base.EvaluateManagementValue(managementName, evaluate);
+				if (!evaluate)
+					return res;
+				string[] prop = managementName.Split('.');
+				object service = CServiceManager.Instance.ServiceWrappers["CDataAccessServiceProvider"].Service;
+				object management = MemberValue(service, new string[] { "DocumentPort", "DocumentManagement" }, 0);
+				return MemberValue(management != null && management.GetType().Name == prop[1] ? management : null, prop, 2);
+			}
+
+			protected override object EvaluateResourceValue(string resourceName, bool evaluate)
+			{
+				object res = base.EvaluateResourceValue(resourceName, evaluate);
+				if (!evaluate)
+					return res;
+				object service = CServiceManager.Instance.ServiceWrappers["ResourcesServiceProvider"].Service;
+				return service.GetType().GetMethod("GetPackageString").Invoke(service, new object[] { TextExpressionChecker.Split(resourceName, '.')[1].Trim('"') });
+			}
+
+			/// <summary>
+			/// The value of the members parts[first], parts[first + 1] ... one after the other from
+			/// value: a property, a field or a method without parameters (as ToString). A missing
+			/// object on the way throws NullReferenceException, which gives the expression its default.
+			/// </summary>
+			private static object MemberValue(object value, string[] parts, int first)
+			{
+				for (int i = first; i < parts.Length; i++)
+				{
+					Type type = value.GetType();
+					PropertyInfo property = type.GetProperty(parts[i]);
+					FieldInfo field = type.GetField(parts[i]);
+					value = property != null ? property.GetValue(value, null)
+						: field != null ? field.GetValue(value) : type.GetMethod(parts[i], Type.EmptyTypes).Invoke(value, null);
+				}
+				return value;
+			}
+
 			protected override object EvaluateServiceValue(string serviceName, bool evaluate)
 			{
 				object res = base.EvaluateServiceValue(serviceName, evaluate);
