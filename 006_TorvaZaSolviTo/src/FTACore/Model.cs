@@ -249,8 +249,8 @@ namespace TorvaZa.SolviTo.FTACore
                     }
                 }
                 // return a copy of it (because the "searchPathCache" object will be modified by callers.)
-                // A write just made clears the cache; the list written is the current one then.
-                return (this.searchPathCache ?? this.searchPathToWrite).Clone();
+                // A write just made clears the cache; the helper's list is read again then.
+                return (this.searchPathCache ?? (this.searchPathCache = booster.ReadSearchPath())).Clone();
             }
         }   // End of GetSearchPathCopy
 

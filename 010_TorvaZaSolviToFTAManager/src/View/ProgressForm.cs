@@ -35,6 +35,14 @@ namespace TorvaZa.SolviTo.FTAManager.View
             get { return userCanceled; }
         }
 
+        /// <summary>
+        /// The task has finished; the results are on show.
+        /// </summary>
+        public bool Finished
+        {
+            get { return finished; }
+        }
+
         public ListBox.ObjectCollection Results
         {
             get { return this.listBoxResults.Items; }

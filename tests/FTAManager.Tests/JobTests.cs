@@ -1,0 +1,318 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using TorvaZa.SolviTo.FTACommon;
+using TorvaZa.SolviTo.FTACore;
+using TorvaZa.SolviTo.FTAManager.Presenter;
+using TorvaZa.SolviTo.FTAManager.View;
+using Xunit;
+
+namespace FTAManager.Tests
+{
+    /// <summary>
+    /// Jobs 4.1-4.15 of the activation manager, from its start: the Model, the Presenter and the main
+    /// window joined as Program.Main joins them, against the helper and the stand-ins.
+    /// </summary>
+    [Collection("manager")]
+    public class JobTests : IClassFixture<ManagerFixture>, IDisposable
+    {
+        private readonly ManagerFixture fixture;
+        private readonly Model model;
+        private readonly Presenter presenter;
+        private readonly MainForm form;
+        private readonly string work;
+
+        public JobTests(ManagerFixture fixture)
+        {
+            this.fixture = fixture;
+            model = new Model();
+            presenter = new Presenter();
+            presenter.SetModel(model);
+            form = new MainForm(presenter);
+            presenter.SetView(form);
+            form.Show();
+            Application.DoEvents();
+            work = Path.Combine(fixture.Folder, Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(work);
+        }
+
+        public void Dispose()
+        {
+            form.Close();
+            form.Dispose();
+            model.Shutdown();
+        }
+
+        private static ManualActivationInfo FillManualActivation(ManualActivationInfo info, string serial, string hostID)
+        {
+            info.SerialNumber = serial;
+            info.HostID = hostID;
+            info.ActivationName = "sim.pro";
+            info.ProductName = "Simulation Pro";
+            info.LicenseSerialNumber = "LS-" + serial;
+            info.Version = "14.0";
+            info.NumberOfActivations = 0;
+            info.Signature = new string('A', 60);
+            return info;
+        }
+
+        [Fact]
+        public void J01_StartsOnHomeAndNavigatesThePagesAndPassesOnDeviceChanges()
+        {
+            Assert.Equal(PageID.Home, form.CurrentPage.GetPageID);
+            foreach (PageID top in new[] { PageID.FindAvailableActivations, PageID.GetNewActivations, PageID.BorrowActivations,
+                PageID.ReturnActivations, PageID.Rehost, PageID.ManageServer, PageID.Advanced })
+            {
+                presenter.OnNavigationRequest(top);
+                Assert.Equal(top, form.CurrentPage.GetPageID);
+            }
+            presenter.OnNavigationRequest(PageID.BorrowSetTerm);
+            Assert.Equal(PageID.BorrowSetTerm, form.CurrentPage.GetLeafPage.GetPageID);
+
+            int notices = 0;
+            NotificationHandler observer = delegate { notices++; };
+            NotificationCenter.AddObserver(observer, "DeviceChange");
+            Message m = Message.Create(form.Handle, 0x0219, IntPtr.Zero, IntPtr.Zero);
+            object[] args = { m };
+            typeof(MainForm).GetMethod("WndProc", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, args);
+            NotificationCenter.RemoveObserver(observer.Target);
+            Assert.Equal(1, notices);
+        }
+
+        [Fact]
+        public void J02_QueryIsRefusedByTheServiceWithTheProgramsMessage()
+        {
+            ActRequestList requests = presenter.OnGetActivationRequestList();
+            requests.Clear();
+            requests.Add(new ActRequest("1234567890", "ABCD-EFGHJK", "001122334455"));
+            List<string> seen = Dialogs.Run(() => Assert.False(presenter.OnQueryWebService()));
+            Assert.Equal(eActReqSuccess.FailedQuery, requests[0].success);
+            Assert.Equal(CoreStrings.MSG_PASSWORDINVALID, requests[0].queryErrorMessage);
+            Assert.Contains(seen, s => s.Contains(CoreStrings.MSG_PASSWORDINVALID));
+        }
+
+        [Fact]
+        public void J03_NewActivationOnlineIsRefused()
+        {
+            ActRequestList requests = presenter.OnGetActivationRequestList();
+            requests.Clear();
+            requests.Add(new ActRequest("1234567890", "ABCD-EFGHJK", "001122334455"));
+            List<string> seen = Dialogs.Run(() => Assert.False(presenter.OnRequestActivationsFromWebService()));
+            // the fetch reports its failure; no licence file comes back
+            Assert.NotEmpty(seen);
+            Assert.Empty(presenter.OnGetActivationFileList() ?? new List<string>());
+        }
+
+        [Fact]
+        public void J04_HostIDFileIsWrittenAndReadAndLicenceFilesMoveToTheActivationFolder()
+        {
+            presenter.OnSetHostIDTransportFilePath(work);
+            presenter.OnSetHostIDTransportFileName("hostids.xml");
+            HostIDList local = model.GetHostIDs();
+            Assert.NotEmpty(local);
+            presenter.OnWriteHostIDFile(local);
+            HostIDList read = presenter.OnReadHostIDFile(true);
+            Assert.Equal(local.Select(h => h.HostID), read.Select(h => h.HostID));
+            Assert.Equal(Environment.MachineName, read[0].Name);
+
+            string brought = Path.Combine(work, "brought");
+            Directory.CreateDirectory(brought);
+            string name = "moved-" + Guid.NewGuid().ToString("N") + ".lic";
+            File.WriteAllText(Path.Combine(brought, name), "INCREMENT a.b flexsvr 1.0 permanent uncounted VENDOR_STRING=1234567890 HOSTID=ANY SIGN=\"0\"\r\n");
+            Dialogs.Run(() => presenter.OnMoveToDefaultFrom(brought));
+            string moved = Path.Combine(presenter.LocalActivationFolder, name);
+            Assert.True(File.Exists(moved), moved + " " + string.Join(" | ", presenter.MoveFileResults.Select(r => r.Key + "=" + r.Value)));
+            Assert.False(File.Exists(Path.Combine(brought, name)));
+            File.Delete(moved);
+        }
+
+        [Fact]
+        public void J05_ManualActivationWritesTheLicenceFile()
+        {
+            ManualActivationInfo info = FillManualActivation(presenter.OnCreateManualActivationRequest(), "MAN0000001", "0a1b2c3d4e5f");
+            string error = presenter.OnManualActivationCommit(info);
+            Assert.True(string.IsNullOrEmpty(error), error);
+            string file = Path.Combine(presenter.LocalActivationFolder, info.FileName);
+            string text = File.ReadAllText(file);
+            File.Delete(file);
+            Assert.Contains("INCREMENT sim.pro flexsvr 14.0 permanent uncounted", text);
+            Assert.Contains("VENDOR_STRING=MAN0000001", text);
+            Assert.Contains("SIGN=\"AAAA AAAA", text);
+        }
+
+        [Fact]
+        public void J06_RehostOfflineRemovesTheLinesAndOnlineIsRefused()
+        {
+            string licence = Path.Combine(work, "rehost.lic");
+            File.WriteAllText(licence,
+                "# kept\r\nINCREMENT sim.pro flexsvr 14.0 permanent uncounted \\\r\n\tVENDOR_STRING=REH0000001 HOSTID=0a1b2c3d4e5f vendor_info=PRODUCT_NAME:Sim SIGN=\"1\"\r\n" +
+                "INCREMENT sim.std flexsvr 14.0 permanent uncounted VENDOR_STRING=OTHER00001 HOSTID=0a1b2c3d4e5f SIGN=\"2\"\r\n");
+            RehostList list = RehostList.CreateFromActivationFiles(new List<string> { work });
+            Assert.Equal(2, list.Count);
+
+            RehostList one = new RehostList();
+            one.Add(list.Find(r => r.SerialNumber == "REH0000001"));
+            presenter.OnSetRehostConnectionType(ConnectionType.InternetOnThisComputer);
+            RehostResult online = null;
+            Dialogs.Run(() => online = presenter.OnRehost(form, one), typeof(DialogConfirmRehost));
+            Assert.Equal(RehostResultCode.FailButContinue, online.Code);
+            Assert.Contains(CoreStrings.MSG_PASSWORDINVALID, online.ErrorMessage);
+            Assert.Contains("REH0000001", File.ReadAllText(licence));
+
+            presenter.OnSetRehostConnectionType(ConnectionType.NoInternet);
+            SaveSearchPathWith(work);
+            RehostResult offline = null;
+            Dialogs.Run(() => offline = presenter.OnRehost(form, one), typeof(DialogConfirmRehost));
+            Assert.Equal(RehostResultCode.Success, offline.Code);
+            string left = File.ReadAllText(licence);
+            RehostInfo done = presenter.OnGetRehostResults()[0];
+            Assert.True(!left.Contains("REH0000001"), done.Error + " / " + string.Join(";", presenter.SearchPath.Select(e => e.Text)));
+            Assert.Contains("OTHER00001", left);
+            Assert.Equal(6, done.RehostCode.Length);
+        }
+
+        private void SaveSearchPathWith(string folder)
+        {
+            PathList path = presenter.SearchPath;
+            if (!path.Exists(e => e.Text == folder))
+            {
+                path.Add(new PathElementLocal(folder, "", true));
+                presenter.SaveSearchPath(path);
+            }
+        }
+
+        [Fact]
+        public void J07_FeatureListIsRefreshedEmptyWithoutALicenceServer()
+        {
+            bool ended = false;
+            NotificationHandler observer = delegate { ended = true; };
+            NotificationCenter.AddObserver(observer, "FeatureListRefreshEnd");
+            // the refresh reports back through the UI thread's context, as in the program
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+            List<string> seen = Dialogs.Run(delegate
+            {
+                presenter.OnFeatureRefreshRequested();
+                for (int i = 0; i < 100 && !ended; i++)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(100);
+                }
+            });
+            NotificationCenter.RemoveObserver(observer.Target);
+            Assert.True(ended, string.Join(" | ", seen));
+            presenter.OnNavigationRequest(PageID.FindAvailableActivations);
+            Assert.Equal(0, ((PageFindActivations)form.CurrentPage).DataGridActivations.Rows.Count);
+        }
+
+        [Fact]
+        public void J08_BorrowAndReturnAreRefused()
+        {
+            FeatureInfo feature = new FeatureInfo();
+            feature.FeatureName = "sim.pro";
+            feature.Version = "14.0";
+            feature.Server = "27000@licenceserver";
+            feature.AvailableCount = 5;
+            feature.MaxBorrowHours = 48;
+            presenter.OnSetBorrows(form, new List<FeatureInfo> { feature });
+            presenter.OnSetBorrowHours(24);
+            List<string> seen = Dialogs.Run(() => presenter.OnFeatureBorrowRequested());
+            Assert.Empty(presenter.OnGetSuccessfulBorrows());
+            Assert.Contains(seen, s => s.Contains("sim.pro"));
+
+            FeatureInfo borrowed = new FeatureInfo("sim.pro", DateTime.Now.AddHours(-1), DateTime.Now.AddHours(5), BorrowContext.User);
+            seen = Dialogs.Run(() => presenter.OnFeatureReturnRequested(new List<FeatureInfo> { borrowed }));
+            Assert.Empty(presenter.OnGetSuccessfulReturns());
+            Assert.Contains(seen, s => s.Contains(CoreStrings.LM_CANTCONNECT));
+        }
+
+        [Fact]
+        public void J09_HostIDsOfThisComputer()
+        {
+            HostIDList ids = null;
+            NotificationHandler observer = delegate(object s, NotificationEventArgs e) { ids = e["LocalHostIDs"] as HostIDList; };
+            NotificationCenter.AddObserver(observer, "HostIDsUpdated");
+            presenter.OnHostIDRefreshRequest();
+            NotificationCenter.RemoveObserver(observer.Target);
+            Assert.Contains(ids, h => h.Type == HostIDType.DiskVSN && h.HostID.StartsWith("DISK_SERIAL_NUM="));
+            Assert.DoesNotContain(ids, h => h.Type == HostIDType.USBDongle);
+        }
+
+        [Fact]
+        public void J10_LicenceServerStatusStartStopReread()
+        {
+            // no lmgrd and flexsvr here: never running (Unknown when the process list can't be read)
+            Assert.NotEqual(ServerStatus.Running, presenter.OnServerGetStatus());
+            presenter.OnServerStartRequested();
+            presenter.OnServerStopRequested();
+            presenter.OnServerRefreshRequested();
+            Assert.NotEqual(ServerStatus.Running, presenter.OnServerGetStatus());
+        }
+
+        [Fact]
+        public void J11_SearchPathEditGoesThroughTheHelper()
+        {
+            string folder = Path.Combine(work, "more");
+            Directory.CreateDirectory(folder);
+            PathList path = presenter.SearchPath;
+            path.Add(new PathElementLocal(folder, "more", true));
+            presenter.SaveSearchPath(path);
+            // the cache is dropped after the write, so this is what the helper stored
+            Assert.Contains(presenter.SearchPath, e => e.Text == folder && e.Alias == "more");
+        }
+
+        [Fact]
+        public void J12_HelperServiceStatusAndVersionCheck()
+        {
+            Assert.Equal(HelperServiceStatus.OK, model.GetHelperServiceStatus());
+            Assert.NotEqual("?", model.FTABoostVersion);
+            model.StartHelperService();
+            Assert.Equal(HelperServiceStatus.OK, model.GetHelperServiceStatus());
+        }
+
+        [Fact]
+        public void J13_LogLicenceFileAndFolderViewsReportWhatCantBeOpened()
+        {
+            Directory.CreateDirectory(presenter.LocalActivationFolder);
+            List<string> seen = Dialogs.Run(() => presenter.OnBrowseActivationDirectory(form));
+            seen.AddRange(Dialogs.Run(() => presenter.OnEditTextFile(form, null, "none.lic")));
+            seen.AddRange(Dialogs.Run(() => presenter.OnEditLogFile(form)));
+            Assert.Contains(TorvaZa.SolviTo.FTAManager.Strings.CaptionCantBrowse, seen);
+        }
+
+        [Fact]
+        public void J14_ScriptAccess()
+        {
+            global::FTACore.FTAScript script = new global::FTACore.FTAScript();
+            try
+            {
+                string folder = Path.Combine(work, "script");
+                Directory.CreateDirectory(folder);
+                Assert.Equal(model.LocalActivationFolder, script.DefaultActivationsFolder);
+                Assert.Contains(model.LocalActivationFolder, script.SearchPath);
+                // metered: written 2 s after the last change
+                script.AddSearchPathElement(folder);
+                Exception refused = Assert.ThrowsAny<Exception>(() => script.Borrow("sim.pro", "14.0", 1, 0));
+                Assert.Contains("-1", refused.Message);
+            }
+            finally
+            {
+                script.Dispose();
+            }
+        }
+
+        [Fact]
+        public void J15_AuditRecordsGoToTheDiagnosticsLog()
+        {
+            File.WriteAllText(Path.Combine(work, "audit.lic"),
+                "INCREMENT sim.pro flexsvr 14.0 permanent uncounted VENDOR_STRING=AUD0000001 HOSTID=0a1b2c3d4e5f SIGN=\"1\"\r\n");
+            SaveSearchPathWith(work);
+            RehostList list = RehostList.CreateFromActivationFiles(new List<string> { work });
+            presenter.OnSetRehostConnectionType(ConnectionType.NoInternet);
+            Dialogs.Run(() => presenter.OnRehost(form, list), typeof(DialogConfirmRehost));
+            Assert.Contains("AUD0000001", File.ReadAllText(fixture.AuditLog));
+        }
+    }
+}
