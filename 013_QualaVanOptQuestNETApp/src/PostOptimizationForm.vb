@@ -10,6 +10,7 @@ Public Class PostOptimizationForm
     Friend WithEvents BtnDetails As System.Windows.Forms.Button
     Friend WithEvents BtnUpdateModel As System.Windows.Forms.Button
     Friend WithEvents BtnMoreSolutions As System.Windows.Forms.Button
+    Friend WithEvents BtnRefine As System.Windows.Forms.Button
 
     Protected m_Problem As ProblemDefinition
     Protected m_Opt As Optimization
@@ -29,6 +30,7 @@ Public Class PostOptimizationForm
         Me.BtnDetails = New System.Windows.Forms.Button
         Me.BtnUpdateModel = New System.Windows.Forms.Button
         Me.BtnMoreSolutions = New System.Windows.Forms.Button
+        Me.BtnRefine = New System.Windows.Forms.Button
         Me.LabelTitle.Location = New System.Drawing.Point(8, 8)
         Me.LabelTitle.Size = New System.Drawing.Size(560, 20)
         Me.LabelTitle.Font = New System.Drawing.Font(Me.Font, System.Drawing.FontStyle.Bold)
@@ -43,6 +45,9 @@ Public Class PostOptimizationForm
         Me.BtnUpdateModel.Size = New System.Drawing.Size(130, 24)
         Me.BtnMoreSolutions.Location = New System.Drawing.Point(284, 320)
         Me.BtnMoreSolutions.Size = New System.Drawing.Size(130, 24)
+        Me.BtnRefine.Location = New System.Drawing.Point(422, 320)
+        Me.BtnRefine.Size = New System.Drawing.Size(130, 24)
+        Me.BtnRefine.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
         Me.BtnDetails.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
         Me.BtnUpdateModel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
         Me.BtnMoreSolutions.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
@@ -52,6 +57,7 @@ Public Class PostOptimizationForm
         Me.Controls.Add(Me.BtnDetails)
         Me.Controls.Add(Me.BtnUpdateModel)
         Me.Controls.Add(Me.BtnMoreSolutions)
+        Me.Controls.Add(Me.BtnRefine)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.ControlBox = False
     End Sub
@@ -68,6 +74,7 @@ Public Class PostOptimizationForm
         BtnDetails.Text = rm.GetString("STR_DETAILS")
         BtnUpdateModel.Text = rm.GetString("STR_UPDATEMODEL")
         BtnMoreSolutions.Text = rm.GetString("STR_MORESOLUTIONS")
+        BtnRefine.Text = rm.GetString("STR_ADVOPTIMIZATION")
     End Sub
 
     Private Sub PostOptimizationForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -139,6 +146,13 @@ Public Class PostOptimizationForm
     Private Sub BtnUpdateModel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnUpdateModel.Click
         Dim rank As Integer = SelectedRank()
         If rank > 0 Then m_Opt.WriteNthSolutionToModel(rank)
+    End Sub
+
+    ''' <summary>
+    ''' Opens the refine node, where more replications or a rank and select of these solutions run.
+    ''' </summary>
+    Private Sub BtnRefine_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnRefine.Click
+        CType(MdiParent, ExplorerForm).AddAdvancedOptimizationNode()
     End Sub
 
     Private Sub BtnMoreSolutions_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnMoreSolutions.Click
