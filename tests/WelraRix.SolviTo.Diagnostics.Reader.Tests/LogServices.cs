@@ -25,7 +25,9 @@ namespace WelraRix.SolviTo.Diagnostics.Reader.Tests
 			probe.Start();
 			int port = ((IPEndPoint)probe.LocalEndpoint).Port;
 			probe.Stop();
-			// The reader's port setting, and room for the connections Mono's Remoting HTTP client keeps open.
+			// The reader's port setting (in a registry of this run's own, which no other test project shares), and room
+			// for the connections Mono's Remoting HTTP client keeps open.
+			Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Dir, "registry"));
 			Registry.LocalMachine.CreateSubKey(@"Software\WelraRix\SolviTo Diagnostics").SetValue("ReadPort", port.ToString());
 			ServicePointManager.DefaultConnectionLimit = 100;
 
