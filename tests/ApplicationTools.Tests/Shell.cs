@@ -20,10 +20,11 @@ namespace ELDENIA.ADK.UI.Tests
 		public static readonly string Bin = Path.GetDirectoryName(typeof(ShellFixture).Assembly.Location);
 		public readonly CServiceManager Manager;
 		public readonly ShellForm Form;
+		private readonly string data;
 
 		public ShellFixture()
 		{
-			string data = Path.Combine(Path.GetTempPath(), "apptools-test-" + Process.GetCurrentProcess().Id);
+			data = Path.Combine(Path.GetTempPath(), "apptools-test-" + Process.GetCurrentProcess().Id);
 			Environment.SetEnvironmentVariable("ADK_COMMON_APPDATA", data);
 			Environment.SetEnvironmentVariable("ADK_APPDATA", data + "-user");
 			ProcessStartInfo psi = new ProcessStartInfo("mono", "\"" + Path.Combine(Bin, "Starter.exe") + "\" /register /silent");
@@ -43,6 +44,8 @@ namespace ELDENIA.ADK.UI.Tests
 		public void Dispose()
 		{
 			Manager.Dispose();
+			Directory.Delete(data, true);
+			Directory.Delete(data + "-user", true);
 		}
 
 		/// <summary>

@@ -94,7 +94,7 @@ namespace ELDENIA.ADK.UI.Tests
 		[Fact]
 		public void RegistryElementsWriteAndReadBackEncryptedWithChecksum()
 		{
-			string dir = Path.Combine(Path.GetTempPath(), "core-test-reg-" + Guid.NewGuid().ToString("N"));
+			string dir = Path.Combine(Shell.Data, "reg-" + Guid.NewGuid().ToString("N"));
 			Directory.CreateDirectory(dir);
 			string file = Path.Combine(dir, "Registry.erc");
 
@@ -206,7 +206,7 @@ namespace ELDENIA.ADK.UI.Tests
 		[Fact]
 		public void LogsShowInTheControlAndGoToFiles()
 		{
-			string dir = Path.Combine(Path.GetTempPath(), "core-test-log-" + Guid.NewGuid().ToString("N"));
+			string dir = Path.Combine(Shell.Data, "log-" + Guid.NewGuid().ToString("N"));
 			Directory.CreateDirectory(dir);
 
 			LogManager manager = new LogManager();

@@ -21,6 +21,13 @@ namespace ELDENIA.ADK.UI.Tests
 			Data = Path.Combine(Path.GetTempPath(), "core-test-" + Process.GetCurrentProcess().Id);
 			Environment.SetEnvironmentVariable("ADK_COMMON_APPDATA", Data);
 			Environment.SetEnvironmentVariable("ADK_APPDATA", Data + "-user");
+			// The tests' folders (this one, and the installs and files made under it) go when the tests end.
+			AppDomain.CurrentDomain.DomainUnload += (s, e) =>
+			{
+				foreach (string dir in new[] { Data, Data + "-user" })
+					if (Directory.Exists(dir))
+						Directory.Delete(dir, true);
+			};
 		}
 
 		/// <summary>
@@ -28,7 +35,7 @@ namespace ELDENIA.ADK.UI.Tests
 		/// </summary>
 		public static string Install()
 		{
-			string dir = Path.Combine(Path.GetTempPath(), "core-test-app-" + Guid.NewGuid().ToString("N"));
+			string dir = Path.Combine(Data, "app-" + Guid.NewGuid().ToString("N"));
 			Directory.CreateDirectory(dir);
 			foreach (string f in new[] { "Starter.exe", "Core.dll", "Core.dll.config", "libuser32.so", "libRSsim32.so",
 				"System.Resources.Extensions.dll", "System.Memory.dll", "System.Buffers.dll",
