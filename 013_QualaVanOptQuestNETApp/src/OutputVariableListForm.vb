@@ -61,6 +61,8 @@ Public Class OutputVariableListForm
         Me.Controls.Add(Me.Panel1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.ControlBox = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Location = New System.Drawing.Point(0, 0)
         Me.Text = rm.GetString("STR_RESPONSES")
         Me.ResumeLayout(False)
     End Sub

@@ -60,6 +60,8 @@ Public Class PostOptimizationForm
         Me.Controls.Add(Me.BtnRefine)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.ControlBox = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Location = New System.Drawing.Point(0, 0)
     End Sub
 
     Protected Overridable ReadOnly Property MyStrings() As String

@@ -53,6 +53,8 @@ Public Class SuggestedSolutionsForm
         Me.Controls.Add(Me.DeleteBtn)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.ControlBox = False
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+        Me.Location = New System.Drawing.Point(0, 0)
     End Sub
 
     Protected Overridable ReadOnly Property MyStrings() As String
