@@ -6,20 +6,13 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 	/// </summary>
 	public class DeleteInfo
 	{
-		private bool m_isComplexChildDeletion;
 		private BCExplorerBase m_parent;
 		private BCExplorerBase[] m_deleteList;
 
 		public DeleteInfo(bool isComplexChildDeletion, BCExplorerBase parent, BCExplorerBase[] deleteList)
 		{
-			m_isComplexChildDeletion = isComplexChildDeletion;
 			m_parent = parent;
 			m_deleteList = deleteList;
-		}
-
-		public bool IsComplexChildDeletion
-		{
-			get { return m_isComplexChildDeletion; }
 		}
 
 		public BCExplorerBase Parent

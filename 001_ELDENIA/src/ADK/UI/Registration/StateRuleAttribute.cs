@@ -22,16 +22,6 @@ namespace ELDENIA.ADK.UI.Registration
 			m_Priority = priority;
 		}
 
-		public string StateID
-		{
-			get { return m_StateID; }
-		}
-
-		public int Priority
-		{
-			get { return m_Priority; }
-		}
-
 		bool IRegisterable.Verify(Registry registry, string applicationPackageID, AttributeTargets customAttributeProviderType, ICustomAttributeProvider customAttributeProvider)
 		{
 			Type type = (Type)customAttributeProvider;

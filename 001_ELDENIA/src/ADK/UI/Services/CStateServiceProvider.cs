@@ -97,16 +97,6 @@ namespace ELDENIA.ADK.UI.Services
 			return rules;
 		}
 
-		/// <summary>
-		/// Adds a rule of a state by hand (rules are otherwise read from the registry).
-		/// </summary>
-		public void AddRule(string stateName, StateRuleBase rule, bool postRule)
-		{
-			List<StateRuleBase> rules = GetRules(postRule ? m_postRules : m_rules, stateName, postRule ? "statePostRule" : "stateRule");
-			rules.Add(rule);
-			rules.Sort(delegate(StateRuleBase a, StateRuleBase b) { return a.Priority.CompareTo(b.Priority); });
-		}
-
 		public StateBase GetState(Type stateType)
 		{
 			return GetState(stateType.Name);

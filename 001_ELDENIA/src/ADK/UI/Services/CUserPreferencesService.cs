@@ -57,11 +57,6 @@ namespace ELDENIA.ADK.UI.Services
 			return m_items.TryGetValue(path, out value) ? value : null;
 		}
 
-		public void SetOptionItem(string path, object value)
-		{
-			m_items[path] = value;
-		}
-
 		public void Dispose()
 		{
 			if (m_instance == this)

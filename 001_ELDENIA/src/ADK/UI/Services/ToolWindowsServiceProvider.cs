@@ -201,18 +201,6 @@ namespace ELDENIA.ADK.UI.Services
 				ShowToolWindow(tw, true);
 		}
 
-		/// <summary>
-		/// The View menu item of a tool window class (null when it has none).
-		/// </summary>
-		public MenuItem GetViewMenuItem(Type toolWindowType)
-		{
-			if (m_viewMenu != null)
-				foreach (MenuItem item in m_viewMenu.MenuItems)
-					if (item.Tag != null && item.Tag.GetType() == toolWindowType)
-						return item;
-			return null;
-		}
-
 		private void ToolWindow_CaptionChanged(object sender, EventArgs e)
 		{
 			TabPage page;

@@ -107,11 +107,6 @@ namespace ELDENIA.ADK.UI.ToolWindows
 			yield return this;
 		}
 
-		internal IEnumerable<Control> GetActiveControlSet()
-		{
-			return ProvideActiveControlSet();
-		}
-
 		/// <summary>
 		/// The layouts (sizes, splitters) that are kept from one session to the next.
 		/// </summary>
