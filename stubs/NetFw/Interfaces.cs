@@ -18,7 +18,6 @@ namespace NetFwPublicTypeLib
 	public interface INetFwPolicy2
 	{
 		int CurrentProfileTypes { get; }
-		bool get_FirewallEnabled(NET_FW_PROFILE_TYPE2_ profileType);
 		void set_FirewallEnabled(NET_FW_PROFILE_TYPE2_ profileType, bool enabled);
 	}
 

@@ -42,16 +42,6 @@ namespace NetFwPublicTypeLib
 
 		static readonly string[] s_names = { "Domain", "Standard", "Public" };
 
-		public bool get_FirewallEnabled(NET_FW_PROFILE_TYPE2_ profileType)
-		{
-			for (int i = 0; i < 3; i++)
-			{
-				if (((int)profileType & (1 << i)) != 0)
-					return m_store.Find(s_names[i]).Enabled;
-			}
-			throw new System.ArgumentException("Unknown profile type " + profileType);
-		}
-
 		public void set_FirewallEnabled(NET_FW_PROFILE_TYPE2_ profileType, bool enabled)
 		{
 			for (int i = 0; i < 3; i++)
