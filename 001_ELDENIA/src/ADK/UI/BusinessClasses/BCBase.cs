@@ -17,8 +17,6 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		public static class BCStates
 		{
 			public const BusinessClassStatus Dirty = BusinessClassStatus.Dirty;
-			public const BusinessClassStatus Deleted = BusinessClassStatus.Deleted;
-			public const BusinessClassStatus Invalid = BusinessClassStatus.Invalid;
 		}
 
 		private const BusinessClassStatus NOT_VALID = BusinessClassStatus.Deleted | BusinessClassStatus.Invalid | BusinessClassStatus.Removed
