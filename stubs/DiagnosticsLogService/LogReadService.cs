@@ -1,6 +1,7 @@
 // Stand-in for the diagnostics log service's reader endpoint: answers RetreiveRecords from the records file it was
 // started with. The file's name without extension is the log's name; records are taken in time order, kept when
 // their text holds the session's filter, their text formatted with their arguments in the session's locale.
+// Blank lines and lines starting with '#' are no records.
 // The session's cursor stands between records (a forward read returns the records after it, a backward read those
 // before it, newest first, and it moves past what was returned); a new session starts at the end of the log.
 using System;
@@ -34,7 +35,7 @@ namespace WelraRix.SolviTo.Diagnostics.Service
 			List<RNADiagnosticLogItemClass> records = new List<RNADiagnosticLogItemClass>();
 			foreach (string line in File.ReadAllLines(RecordsFile, Encoding.UTF8))
 			{
-				if (line.Trim().Length == 0)
+				if (line.Trim().Length == 0 || line.StartsWith("#"))
 					continue;
 				RNADiagnosticLogItemClass item = new RNADiagnosticLogItemClass();
 				item.FromLine(line);
