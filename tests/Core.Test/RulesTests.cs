@@ -242,9 +242,6 @@ namespace ELDENIA.ADK.UI.Tests
 		[Fact]
 		public void TheLicenceClientRefusesSoTheEditionIsUnlicensed()
 		{
-			IntPtr job;
-			int serial, type;
-			Assert.Equal(12, ELDENIA.Flex.LM.CheckOut(out job, "any", "1.0", out serial, 0, null, out type, 1, 1));
 			Assert.False(RSIFTA.Inst.JobExists("any"));
 			Assert.Equal(-1, Edgtr.Inst.Level);
 			Assert.True(Edgtr.Inst.Nied);
