@@ -364,15 +364,6 @@ namespace ELDENIA.ADK.UI.ToolWindows
         }
 
         /// <summary>
-        /// Turns the custom drawing of the rows (DoListCustomDrawing) on or off.
-        /// </summary>
-        public bool CustomDraw
-        {
-            get { return OwnerDraw; }
-            set { OwnerDraw = value; }
-        }
-
-        /// <summary>
         /// Indicates whether the option to add a new task on the first line has
         /// the priority 'None', 'Normal', or 'High'.
         /// </summary>
