@@ -175,10 +175,9 @@ namespace TorvaZa.SolviTo.FTACommon {
         /// Tests a path according to whether this is the Default Local path.
         /// </summary>
         public static bool IsLocalDefaultPath(string pathToTest) {
-            // Default ends with a separator, so it is trimmed before comparing. The tested path is
-            // only made absolute and lower-cased.
+            // Default ends with a separator (written as '\\'), so both paths are trimmed of it before comparing.
             string defaultPath = Path.GetFullPath(Default);
-            return (defaultPath.TrimEnd(Path.DirectorySeparatorChar).ToLower() == Path.GetFullPath(pathToTest).ToLower());
+            return (defaultPath.TrimEnd(Path.DirectorySeparatorChar, '\\').ToLower() == Path.GetFullPath(pathToTest).TrimEnd(Path.DirectorySeparatorChar, '\\').ToLower());
         }
 
         /// <summary>
