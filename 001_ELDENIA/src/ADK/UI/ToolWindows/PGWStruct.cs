@@ -16,11 +16,6 @@ namespace ELDENIA.ADK.UI.ToolWindows
 			m_wrapper = wrapper;
 		}
 
-		public PGWBase Wrapper
-		{
-			get { return m_wrapper; }
-		}
-
 		public override string ToString()
 		{
 			return m_wrapper == null ? "" : m_wrapper.ToString();
