@@ -42,6 +42,31 @@ namespace ELDENIA.Arena3D.Design
 			m_z = z;
 		}
 
+		public static Vector operator +(Vector a, Vector b) { return new Vector(a.X + b.X, a.Y + b.Y, a.Z + b.Z); }
+		public static Vector operator -(Vector a, Vector b) { return new Vector(a.X - b.X, a.Y - b.Y, a.Z - b.Z); }
+		public static Vector operator -(Vector a) { return new Vector(-a.X, -a.Y, -a.Z); }
+		public static Vector operator *(Vector a, double d) { return new Vector(a.X * d, a.Y * d, a.Z * d); }
+		public static Vector operator *(double d, Vector a) { return a * d; }
+		public static Vector operator *(Vector a, Vector b) { return new Vector(a.X * b.X, a.Y * b.Y, a.Z * b.Z); }
+		public static Vector operator /(Vector a, double d) { return new Vector(a.X / d, a.Y / d, a.Z / d); }
+		public static bool operator <(Vector a, Vector b) { return a.X < b.X && a.Y < b.Y && a.Z < b.Z; }
+		public static bool operator >(Vector a, Vector b) { return a.X > b.X && a.Y > b.Y && a.Z > b.Z; }
+		public static implicit operator Vector(double d) { return new Vector(d, d, d); }
+		public Vector(double d) : this(d, d, d) { }
+		public Vector(Vector v) : this(v.X, v.Y, v.Z) { }
+		public double LengthSQ { get { return X * X + Y * Y + Z * Z; } }
+		public void RotateXYBy(double a, Vector c) { X -= c.X; Y -= c.Y; RotateXYBy(a); X += c.X; Y += c.Y; }
+		public void RotateYZBy(double a, Vector c) { Y -= c.Y; Z -= c.Z; RotateYZBy(a); Y += c.Y; Z += c.Z; }
+		public void RotateXZBy(double a, Vector c) { X -= c.X; Z -= c.Z; RotateXZBy(a); X += c.X; Z += c.Z; }
+		public double Length { get { return Math.Sqrt(X * X + Y * Y + Z * Z); } }
+		public void SetLength(double l) { double c = Length; if (c > 0) { X *= l / c; Y *= l / c; Z *= l / c; } }
+		public void Normalize() { SetLength(1); }
+		public double HorizontalAngle { get { return Math.Atan2(Y, X) * 180 / Math.PI; } }
+		public Vector HorizontalAngle2 { get { return new Vector(0, 0, HorizontalAngle); } }
+		public void RotateXYBy(double a) { double r = a * Math.PI / 180, x = X, y = Y; X = x * Math.Cos(r) - y * Math.Sin(r); Y = x * Math.Sin(r) + y * Math.Cos(r); }
+		public void RotateYZBy(double a) { double r = a * Math.PI / 180, y = Y, z = Z; Y = y * Math.Cos(r) - z * Math.Sin(r); Z = y * Math.Sin(r) + z * Math.Cos(r); }
+		public void RotateXZBy(double a) { double r = a * Math.PI / 180, x = X, z = Z; X = x * Math.Cos(r) - z * Math.Sin(r); Z = x * Math.Sin(r) + z * Math.Cos(r); }
+		public Vector GetChangeVector(Vector v) { return v - this; }
 		public Vector Clone()
 		{
 			return new Vector(m_x, m_y, m_z);

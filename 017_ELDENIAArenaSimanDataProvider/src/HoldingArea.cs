@@ -26,9 +26,11 @@ namespace ELDENIA.Arena.SimanDataProvider
         /// <summary>
         /// True when the animations behind one that leaves move up (a queue line).
         /// </summary>
+        private bool _shift;
         public virtual bool Shift
         {
-            get { return false; }
+            get { return _shift; }
+            set { _shift = value; }
         }
 
         public int Count

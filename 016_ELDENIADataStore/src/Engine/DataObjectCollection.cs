@@ -56,6 +56,8 @@ namespace ELDENIA.DataStore.Engine
 		/// Removes a member: its hierarchy first (a cardinality check may refuse it there, with the
 		/// member untouched), then the member is disposed and leaves the list.
 		/// </summary>
+		public void Clear() { foreach (DataObject m in new System.Collections.ArrayList(m_list)) Remove(m); }
+		public bool ContainsID(string id) { foreach (object m in m_list) if (m is IMember && ((IMember)m).ID == id) return true; return false; }
 		public void Remove(DataObject member)
 		{
 			if (!m_list.Contains(member)) return;

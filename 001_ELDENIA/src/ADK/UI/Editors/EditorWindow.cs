@@ -167,5 +167,6 @@ namespace ELDENIA.ADK.UI.Editors
 			Close();
 			return true;
 		}
+		protected BusinessClasses.BCBase m_instance { get { return DataObject; } }
 	}
 }
