@@ -416,7 +416,7 @@ Partial Public Class ExplorerForm
 #End Region
 
 #Region "Copy/Paste/Cut/Undo"
-  Private Sub Cut()
+  Private Sub Cut() Handles MenuCut.Click
     Try
       Copy()
       Dim myForm As Form = Me.ActiveMdiChild
@@ -431,7 +431,7 @@ Partial Public Class ExplorerForm
       OptQuestEx.ShowException(ex)
     End Try
   End Sub
-  Private Sub Copy()
+  Private Sub Copy() Handles MenuCopy.Click
     Try
       Dim myForm As Form = Me.ActiveMdiChild
       If TypeOf myForm.ActiveControl Is C1TrueDBGrid Then
@@ -462,7 +462,7 @@ Partial Public Class ExplorerForm
       OptQuestEx.ShowException(ex)
     End Try
   End Sub
-  Private Sub Paste()
+  Private Sub Paste() Handles MenuPaste.Click
     Try
       Dim myForm As Form = Me.ActiveMdiChild
       Dim iData As IDataObject = Clipboard.GetDataObject()

@@ -189,6 +189,32 @@ Public Class StudyTests
     End Sub
 
     <Fact>
+    Public Sub MergeOnOpenAsksAboutAnotherModelAndMissingControls()
+        Dim simIF As SimulationIF = Nothing
+        Dim problem As ProblemDefinition = NewStudy(simIF)
+        ' The study was saved from another model, and one of its included controls is not in this one.
+        problem.ModelName = "Old.doe"
+        Dim clerk As DecisionVariable = problem.FindVariableByName("Teller")
+        clerk.Name = "Clerk"
+        clerk.SimulationVar.ControlName = "Clerk"
+        clerk.Included = True
+
+        Dim prompts As List(Of String) = Answering(System.Windows.Forms.DialogResult.No, Sub() simIF.UpdateProblemFromModel())
+        Assert.Equal(1, prompts.Count)
+        Assert.True(problem.LoadFailed)
+        Assert.Equal("Old.doe", problem.ModelName)
+
+        problem.LoadFailed = False
+        prompts = Answering(System.Windows.Forms.DialogResult.Yes, Sub() simIF.UpdateProblemFromModel())
+        Assert.Equal(New String() {"Warning", "Error"}, prompts.ToArray())
+        Assert.False(problem.LoadFailed)
+        Assert.Equal(simIF.ModelName, problem.ModelName)
+        Assert.Null(problem.FindVariableByName("Clerk"))
+        Assert.False(problem.FindVariableByName("Teller").Included)
+        simIF.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub Job213_UndoRestoresAModifiedControl()
         Dim stack As New UndoObjectCollection(New System.Windows.Forms.ContextMenu(New System.Windows.Forms.MenuItem() {New System.Windows.Forms.MenuItem()}))
         Dim var As New DecisionVariable()

@@ -1,0 +1,30 @@
+Imports System.Collections.Generic
+Imports System.Windows.Forms
+
+' Answers the message boxes that the program opens while a test runs (a timer of the test's thread
+' ticks inside the box's modal loop), so that a prompt or an error box can't hang the test.
+Public Module Dialogs
+
+    ''' <summary>Runs the action, answering each message box with the answer; gives the captions of the boxes.</summary>
+    Public Function Answering(ByVal answer As DialogResult, ByVal action As Action) As List(Of String)
+        Dim captions As New List(Of String)
+        Using timer As New Timer()
+            timer.Interval = 50
+            AddHandler timer.Tick, Sub()
+                                       Dim boxes As New List(Of Form)
+                                       For Each f As Form In Application.OpenForms
+                                           If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then boxes.Add(f)
+                                       Next
+                                       For Each box As Form In boxes
+                                           captions.Add(box.Text)
+                                           box.DialogResult = answer
+                                       Next
+                                   End Sub
+            timer.Start()
+            action()
+            timer.Stop()
+        End Using
+        Return captions
+    End Function
+
+End Module

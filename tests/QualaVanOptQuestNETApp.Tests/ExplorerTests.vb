@@ -1,0 +1,111 @@
+Imports System.Windows.Forms
+
+' Jobs of the explorer window, run through its menus on a new study of the stand-in's model.
+Public Class ExplorerTests
+
+    ' File > New: the study of the open model, in the explorer's tree.
+    Private Shared Function NewStudy() As StudyExplorer
+        Dim explorer As New StudyExplorer()
+        Assert.Empty(Answering(DialogResult.No, Sub()
+                                                    explorer.Show()
+                                                    explorer.MenuItem("File", "New").PerformClick()
+                                                End Sub))
+        Return explorer
+    End Function
+
+    Private Shared Sub Close(ByVal explorer As StudyExplorer)
+        Answering(DialogResult.No, Sub() explorer.Close())
+    End Sub
+
+    <Fact>
+    Public Sub Job213_EditMenuCutsCopiesAndPastesAGridCell()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            Dim con As Constraint = explorer.Problem.AddConstraint()
+            con.Expression = "[Teller] <= 2"
+            explorer.MenuItem("View", "Constraints").PerformClick()
+            Dim list As Form = explorer.ActiveMdiChild
+            Assert.IsType(Of ConstraintListForm)(list)
+            CType(list, ConstraintListForm).AddConstraintToList(con)
+            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(list)
+            list.ActiveControl = grid
+            Dim col As Integer = -1
+            For c As Integer = 0 To grid.Columns.Count - 1
+                If grid.Columns(c).CellText(0) = con.Expression Then col = c
+            Next
+            grid.Row = 0
+            grid.Col = col
+            Assert.Empty(Answering(DialogResult.OK, Sub()
+                                                        explorer.MenuItem("Edit", "Copy").PerformClick()
+                                                        Assert.Equal("[Teller] <= 2", Clipboard.GetText())
+                                                        explorer.MenuItem("Edit", "Cut").PerformClick()
+                                                        Assert.Equal("", grid.Columns(col).CellText(0))
+                                                        explorer.MenuItem("Edit", "Paste").PerformClick()
+                                                    End Sub))
+            Assert.Equal("[Teller] <= 2", grid.Columns(col).CellText(0))
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Job212_EfficientFrontierOfAVaryingBound()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            Dim problem As ProblemDefinition = explorer.Problem
+            ' The controls are ticked in the Include column of the controls list, the editor shown after New.
+            Dim controls As DataTable = CType(StudyExplorer.GridOf(explorer.ActiveMdiChild).DataSource, DataTable)
+            For Each row As DataRow In controls.Rows
+                For Each cell As Object In row.ItemArray
+                    If TypeOf cell Is DecisionVariable AndAlso CType(cell, DecisionVariable).Type = DecisionVariable.VariableType.VARDISCRETE Then row(0) = True
+                Next
+            Next
+            For Each o As OutputVariable In problem.OutputVars
+                o.Included = True
+            Next
+            Dim obj As Objective = problem.AddObjective()
+            obj.Expression = "[Total Cost]"
+            obj.Maximize = False
+            obj.Active = True
+            Dim con As Constraint = problem.AddConstraint()
+            con.Expression = "[Customer.WaitTime] <= 5..30"
+            con.Included = True
+            problem.Options.IterationCountStop = True
+            problem.Options.AutoStop = False
+            problem.Options.NumIterations = 10
+            problem.Options.ErrorControl = Options.ErrorControlType.NONE
+            problem.Options.SolutionLogFilePath = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N") & ".txt")
+            Assert.Empty(Answering(DialogResult.OK, Sub() explorer.MenuItem("Run", "Start Optimization").PerformClick()))
+            Assert.NotNull(problem.VaryingBoundsConstraint)
+            Assert.NotNull(explorer.Frontier)
+            Dim points As DataTable = CType(StudyExplorer.GridOf(explorer.Frontier).DataSource, DataTable)
+            Assert.True(points.Rows.Count >= 2, "frontier points: " & points.Rows.Count)
+            File.Delete(problem.Options.SolutionLogFilePath)
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Job216_ExitAsksToSaveAndRestoresTheModelsRunSettings()
+        Dim data As String = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N"))
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", data)
+        Dim model As Object = CType(GetObject("", "Arena.Application"), Arena.Application).ActiveModel
+        model.RunInFullScreenMode = True
+        Dim explorer As StudyExplorer = NewStudy()
+        Assert.False(model.RunInFullScreenMode)
+        Assert.True(model.QuietMode)
+        explorer.Problem.FindVariableByName("Teller").Included = True
+        explorer.Width = 900
+        Dim prompts As List(Of String) = Answering(DialogResult.No, Sub() explorer.Close())
+        Assert.Equal(1, prompts.Count)
+        Assert.True(model.RunInFullScreenMode)
+        Assert.False(model.QuietMode)
+        Dim settings As New ConfigSettings()
+        OptFile.ReadConfigFile(settings)
+        Assert.Equal(900, settings.WindowBounds.Width)
+        model.RunInFullScreenMode = False
+        Directory.Delete(data, True)
+    End Sub
+
+End Class
