@@ -1,11 +1,12 @@
 Imports System.Collections.Generic
 Imports System.Windows.Forms
 
-' Answers the message boxes that the program opens while a test runs (a timer of the test's thread
-' ticks inside the box's modal loop), so that a prompt or an error box can't hang the test.
+' Answers the message boxes and closes the other modal windows (print preview) that the program opens
+' while a test runs (a timer of the test's thread ticks inside their modal loop), so that a prompt or
+' an error box can't hang the test.
 Public Module Dialogs
 
-    ''' <summary>Runs the action, answering each message box with the answer; gives the captions of the boxes.</summary>
+    ''' <summary>Runs the action, answering each modal window with the answer; gives the captions of the windows.</summary>
     Public Function Answering(ByVal answer As DialogResult, ByVal action As Action) As List(Of String)
         Dim captions As New List(Of String)
         Using timer As New Timer()
@@ -13,7 +14,7 @@ Public Module Dialogs
             AddHandler timer.Tick, Sub()
                                        Dim boxes As New List(Of Form)
                                        For Each f As Form In Application.OpenForms
-                                           If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then boxes.Add(f)
+                                           If f.Modal AndAlso f.Visible Then boxes.Add(f)
                                        Next
                                        For Each box As Form In boxes
                                            captions.Add(box.Text)

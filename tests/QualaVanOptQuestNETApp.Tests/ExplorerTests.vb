@@ -49,6 +49,19 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub Job214_PrintShowsThePreviewOfTheGrid()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            Dim windows As List(Of String) = Answering(DialogResult.OK, Sub() explorer.MenuItem("File", "Print...").PerformClick())
+            ' The preview of the controls list, titled with the study's name (on a machine without a
+            ' printer, Mono also says that none is installed).
+            Assert.Contains(explorer.CurrentFile, windows)
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job212_EfficientFrontierOfAVaryingBound()
         Dim explorer As StudyExplorer = NewStudy()
         Try
