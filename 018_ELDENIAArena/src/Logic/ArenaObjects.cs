@@ -6,6 +6,7 @@ using ELDENIA.ADK.UI.VirtualDataClasses;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.Arena3D.Design;
 using VisualizationServices = ELDENIA.Arena.UI.Services.Visualization;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.Logic
 {

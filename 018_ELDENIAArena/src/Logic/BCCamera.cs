@@ -15,7 +15,7 @@ namespace ELDENIA.Arena.Logic
     using ELDENIA.Arena.UI.Visualization.Rendering;
     using ELDENIA.DataStore.Engine;
     using ELDENIA.DataStore.Common;
-    using ELDENIA.EngineLibrary;
+    using EngineLibrary;
     using ELDENIA.ADK.Utility;
     using ELDENIA.ADK.UI;
     using ELDENIA.ADK.UI.BusinessClasses;
@@ -287,7 +287,7 @@ namespace ELDENIA.Arena.Logic
         {
             get
             {
-                if (this.Data.Type == CameraType.Orthographic)
+                if (this.Data.Type == CameraType.Ortho)
                 {
                     return ICON_ORTHO_KEY;
                 }
@@ -305,7 +305,7 @@ namespace ELDENIA.Arena.Logic
         {
             get
             {
-                if (this.Data.Type == CameraType.Orthographic)
+                if (this.Data.Type == CameraType.Ortho)
                 {
                     return 9000;
                 }
@@ -330,7 +330,7 @@ namespace ELDENIA.Arena.Logic
                 // Base
                 base.RescaleObject(conversionRate);
 
-                if (this.Data.Type == CameraType.Orthographic)
+                if (this.Data.Type == CameraType.Ortho)
                 {
                     // Width is floored at 1.1. For example, width 2 at rate 0.5 gives max(1.1,
                     // 1.0) = 1.1.
@@ -514,7 +514,7 @@ namespace ELDENIA.Arena.Logic
                            
                             BCCamera bcObject;
 
-                            if (cam.Type == CameraType.Orthographic)
+                            if (cam.Type == CameraType.Ortho)
                             {
                                 bcObject = new BCCameraOrtho(cam);
                             }
@@ -585,7 +585,7 @@ namespace ELDENIA.Arena.Logic
 
                                 BCCamera bcObject;
 
-                                if (currentCam.Type == CameraType.Orthographic)
+                                if (currentCam.Type == CameraType.Ortho)
                                 {
                                     bcObject = new BCCameraOrtho(currentCam);
                                 }

@@ -9,7 +9,7 @@ namespace ELDENIA.Arena.Logic
     using ELDENIA.Arena.UI.Visualization.Rendering;
     using ELDENIA.DataStore.Engine;
     using ELDENIA.DataStore.Common;
-    using ELDENIA.EngineLibrary;
+    using EngineLibrary;
     using ELDENIA.ADK.Utility;
     using ELDENIA.ADK.UI;
     using ELDENIA.ADK.UI.Editors;

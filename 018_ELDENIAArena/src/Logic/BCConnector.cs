@@ -21,6 +21,7 @@ using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.DataStore.Engine;
 using ELDENIA.ADK.UI.Search.Explorer;
 using ELDENIA.ADK.UI.Services;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.Logic
 {
@@ -182,7 +183,7 @@ namespace ELDENIA.Arena.Logic
 			// the second location is clicked.
 			omConnector = scene.Routes.Add();
 			omConnector.Name = PGWConnector.GetUniqueName(
-				scene, DATA_CLASS, ConnectorType.Route);
+				scene, DATA_CLASS, (int)ConnectorType.route);
 			omConnector.Color = Color.FromArgb(
 				230, 0, 0).ToArgb(); // default color: red
 			omConnector.FromLocation = omLoc;
@@ -573,7 +574,7 @@ namespace ELDENIA.Arena.Logic
 			ELDENIA.Arena3D.Design.Scene omScene = bcScene.Data;
 			ELDENIA.Arena3D.Design.Library omLibrary = ((ELDENIA.Arena3D.Design.Visualization) omScene.Owner).Library;
 			string newName = PGWConnector.GetUniqueName(
-				omScene, DATA_CLASS, ConnectorType.Route);
+				omScene, DATA_CLASS, (int)ConnectorType.route);
 			string newObjectID = null;
 			// The current route count becomes the new route's index, and undo finds the route
 			// again through this path.
@@ -757,7 +758,7 @@ namespace ELDENIA.Arena.Logic
 					// stay valid.
 					if (index > -1 && index < omScene.Routes.Count)
 					{
-						omScene.Routes.Move(index, omObject2);
+						omScene.Routes.Move(index, (Route)omObject2);
 					}
 
 					omObject2.FromLocation = pgwStaF.Data;

@@ -152,7 +152,7 @@ namespace ELDENIA.Arena.Logic
 
 				switch (args.ChangeType)
 				{
-					case ObjectChangeType.Update:
+					case ObjectChangeType.Property:
 						switch (args.Property)
 						{
 							// Property 3 starts a travel animation; it is skipped until the node
@@ -171,7 +171,7 @@ namespace ELDENIA.Arena.Logic
 						}
 						break;
 
-					case ObjectChangeType.Delete:
+					case ObjectChangeType.Removed:
 						// Property -1 on delete removes the whole object; property 257 removes the
 						// entity from its container, and only from the one it is currently
 						// recorded in.
@@ -190,7 +190,7 @@ namespace ELDENIA.Arena.Logic
 						}
 						break;
 
-					case ObjectChangeType.Insert:
+					case ObjectChangeType.Added:
 						// Property 257 on insert moves the entity into a new place; the old
 						// container is kept so it can be emptied after the new one accepts the
 						// entity.
@@ -201,7 +201,7 @@ namespace ELDENIA.Arena.Logic
 							bool flag = false;
 							// Arriving at a station just hides the node; flag stays false, so the
 							// previous container is not cleaned here.
-							if (args.Value is Station)
+							if (args.Value is SimanDataProvider.Station)
 							{
 								if (m_vrlNode != null)
 								m_vrlNode.HideNodeAfterMilliseconds(0);

@@ -13,6 +13,7 @@ using ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic;
 using ELDENIA.Arena3D.Design;
 using ELDENIA.Arena3D.Design.Extensions;
 using ELDENIA.DataStore.Engine;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.Logic
 {
@@ -82,7 +83,7 @@ namespace ELDENIA.Arena.Logic
 
 		private void SetState(Batch batch, string stateName)
 		{
-			SceneNodeState state = Data.Template.States.GetByArenaName<SceneNodeState>(stateName);
+			ELDENIA.Arena3D.Design.SceneNodeState state = Data.Template.States.GetByArenaName<ELDENIA.Arena3D.Design.SceneNodeState>(stateName);
 			if(state != null && state.Mesh.Animation != null)
 			{
 				((EntityNode)m_vrlNode).StartAnimation(batch, state);
@@ -124,7 +125,7 @@ namespace ELDENIA.Arena.Logic
 			((EntityNode)m_vrlNode).SetState(batch, ent.Template.States[ent.PreviewStateIndex].Name);
 		}
 
-		private void UpdateBBox(SceneNodeState state)
+		private void UpdateBBox(ELDENIA.Arena3D.Design.SceneNodeState state)
 		{
 			int frame = 0;
 			// A one-shot animation is measured at its last frame, a looping one at its first; a
@@ -158,7 +159,7 @@ namespace ELDENIA.Arena.Logic
 		{
 			// Cleared first so a rebuild does not hit duplicate keys from an earlier pass.
 			m_boundigBoxes.Clear();
-			foreach (SceneNodeState state in Data.Template.States)
+			foreach (ELDENIA.Arena3D.Design.SceneNodeState state in Data.Template.States)
 			{
 				UpdateBBox(state);
 			}

@@ -9,7 +9,6 @@ using ELDENIA.ADK.UI.States;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.ADK.UI.Registration;
 
-using ELDENIA.Arena.Library;
 using ELDENIA.Arena.SimanDataProvider;
 
 using ELDENIA.Arena.UI;
@@ -149,7 +148,7 @@ namespace ELDENIA.Arena.Logic
                     case HoldingAreaType.SeizeArea:
                         // A seize area sits under its resource, while queues and storages sit
                         // under folders of the scene.
-                        return (Resource)Data.Owner;
+                        return (ELDENIA.Arena3D.Design.Resource)Data.Owner;
                     default:
                         return null;
                 }
@@ -212,7 +211,7 @@ namespace ELDENIA.Arena.Logic
             if (Data.Owner is SceneNode)
             {
                 SceneNode parentNode = (SceneNode)Data.Owner;
-                IBClass parent = m_sceneObjectManager.GetBClass(parentNode.ID);
+                BCSceneObjectBase parent = m_sceneObjectManager.GetBClass(parentNode.ID);
                 CreateVrlNode(batch, parent.GetEngID());
             }
             else
@@ -263,12 +262,12 @@ namespace ELDENIA.Arena.Logic
             get { return m_removedEntitySize; }
         }
 
-        protected Entity GetEntityBySimIndex(int simIndex)
+        protected ELDENIA.Arena3D.Design.Entity GetEntityBySimIndex(int simIndex)
         {            
             // A linear search over all the scene's entities. Returns null when no entity has that
             // index.
             Scene scene = ((Visualization)Data.Root).SceneDesign;
-            foreach (Entity ent in scene.Entities)
+            foreach (ELDENIA.Arena3D.Design.Entity ent in scene.Entities)
             {
                 if (ent.SimIndex == simIndex)
                     return ent;
@@ -358,7 +357,7 @@ namespace ELDENIA.Arena.Logic
             {
                 if (((ELDENIA.Arena.SimanDataProvider.Queue)smHoldingArea)[i] != null) // There's a NULL entity on the holding line
                 {
-                    Entity ent = GetEntityBySimIndex(((ELDENIA.Arena.SimanDataProvider.Queue)smHoldingArea)[i].Number);
+                    ELDENIA.Arena3D.Design.Entity ent = GetEntityBySimIndex(((ELDENIA.Arena.SimanDataProvider.Queue)smHoldingArea)[i].Number);
                     if (ent != null)
                     {
                         BCEntity ccEntity = (BCEntity)m_sceneObjectManager.GetBClass(ent.ID);
@@ -468,7 +467,7 @@ namespace ELDENIA.Arena.Logic
             {
                 if (smQueue[i] != null) // There's a NULL entity on the holding line
                 {
-                    Entity ent = GetEntityBySimIndex(smQueue[i].Number); // The SimIndex was set in CC when created
+                    ELDENIA.Arena3D.Design.Entity ent = GetEntityBySimIndex(smQueue[i].Number); // The SimIndex was set in CC when created
                     
                     if (ent != null)
                     {
@@ -554,7 +553,7 @@ namespace ELDENIA.Arena.Logic
                 delegate(ActionState s)
                 {
                     //If we made it this far, we are safe to go ahead and modify the library.
-                    Storage newStorage = scene.Storages.Add();
+                    ELDENIA.Arena3D.Design.Storage newStorage = scene.Storages.Add();
                     newStorage.Name = newName;
                     ((SceneNode)newStorage).Position = position.Clone();
                     ((SceneNode)newStorage).Rotation = rotation.Clone();
@@ -583,7 +582,7 @@ namespace ELDENIA.Arena.Logic
                         PGWStorage pgw = (PGWStorage)historyContext.GetContextByRootPath(path);
                         if (pgw != null)
                         {
-                            Storage storage = pgw.Data;
+                            ELDENIA.Arena3D.Design.Storage storage = pgw.Data;
                             // A fresh wrapper around the removed data is passed on with the
                             // removal messages.
                             BCStorage feStorage = new BCStorage(storage);
@@ -618,7 +617,7 @@ namespace ELDENIA.Arena.Logic
             if (Status != BusinessClassStatus.Ok) return false;
 
             #region get old values
-            Storage storage = Data;
+            ELDENIA.Arena3D.Design.Storage storage = Data;
             Scene scene = (Scene)storage.Owner;
             
             Arena3D.Design.Library library = ((Visualization)scene.Owner).Library;
@@ -653,7 +652,7 @@ namespace ELDENIA.Arena.Logic
                         PGWStorage pgw = (PGWStorage)GetContextByRootPath(path);
                         if (pgw != null)
                         {
-                            Storage stor = pgw.Data;
+                            ELDENIA.Arena3D.Design.Storage stor = pgw.Data;
 
                             // The object is taken out of the manager before its data is removed.
                             RemoveFromSceneObjectManager(stor);
@@ -686,7 +685,7 @@ namespace ELDENIA.Arena.Logic
                 {//"UNDO"
                     // Storages.Add puts the new storage at the end. It is then moved back to its
                     // old index so that paths built from that index find it again.
-                    Storage newStorage = scene.Storages.Add();
+                    ELDENIA.Arena3D.Design.Storage newStorage = scene.Storages.Add();
                     #region Remove Collision
 
                     int newObjectIndex = PGWEditorBase.ParseCollectionIndexFromPath(path);

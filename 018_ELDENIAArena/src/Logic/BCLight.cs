@@ -13,9 +13,9 @@ namespace ELDENIA.Arena.Logic
 	[BusinessClassAttribute("ELDENIA.Arena3D.Design.Light")]
 	public class BCLight : BCSceneObjectBase
 	{
-		public new Light Data
+		public new ELDENIA.Arena3D.Design.Light Data
 		{
-			get { return (Light) base.Data; }
+			get { return (ELDENIA.Arena3D.Design.Light) base.Data; }
 		}
 
 		public const string DATA_CLASS = "Light";
@@ -104,7 +104,7 @@ namespace ELDENIA.Arena.Logic
 			base.OnPropertyChanged(propertyName);
 		}
 
-		public BCLight(Light obj) : this(new DataMemberInfo(obj))
+		public BCLight(ELDENIA.Arena3D.Design.Light obj) : this(new DataMemberInfo(obj))
 		{
 		}
 

@@ -484,6 +484,15 @@ namespace ELDENIA.Arena.Logic
                 m_vrlNode.SetSelected(batch, true);
         }
 
+        /// <summary>
+        /// The node's name: the station's name, with its index in its group for a grouped station,
+        /// e.g. "Dock [2]".
+        /// </summary>
+        private string GetLocationName()
+        {
+            return this.GroupIndex > 0 ? string.Format("{0} [{1}]", Data.Name, this.GroupIndex) : Data.Name;
+        }
+
         private ApplicationGraphicResourceType GetLocationType()
         {
             // A Location that is not a Station is drawn as an intersection.

@@ -65,7 +65,7 @@ namespace ELDENIA.Arena.Logic
 		public static Dictionary<string, NetworkLink> GetNetworkLinks()
 		{
 			Dictionary<string, NetworkLink> links = new Dictionary<string, NetworkLink>();
-			IList<ISimanObject> modelLinks = ArenaServiceProvider.Instance.GetSimanObjectsList(SimanObjectSpace.Link);
+			IList<ISimanObject> modelLinks = ArenaServiceProvider.Instance.GetSimanObjectsList(SimanObjectSpace.LinksList);
 			foreach(ISimanObject iso in modelLinks)
 			{
 				NetworkLink link= new NetworkLink();

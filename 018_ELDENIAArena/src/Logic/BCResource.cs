@@ -12,8 +12,6 @@ using ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic.Render;
 using ELDENIA.Arena.SimanDataProvider;
 using ELDENIA.DataStore.Common;
 using ELDENIA.DataStore.Engine;
-using OMConnector = ELDENIA.Arena3D.DesignConversion.Conversion.DBConnector.OMConnector;
-using SmConnector = ELDENIA.Arena3D.DesignConversion.Conversion.DBConnector.SmConnector;
 using Resource = ELDENIA.Arena3D.Design.Resource;
 using ELDENIA.Arena.UI.ToolWindows.Visualization;
 
@@ -120,7 +118,7 @@ namespace ELDENIA.Arena.Logic
                 ResourceState state = m_smResource.State;
                 string stateName = state.Name;
 
-                if (args.ChangeType == ObjectChangeType.StateChanged && args.Property == 512)
+                if (args.ChangeType == ObjectChangeType.Property && args.Property == 512)
                     ((ResourceNode)m_vrlNode).SetState(stateName);
             }
             catch (Exception ex)
@@ -561,7 +559,7 @@ namespace ELDENIA.Arena.Logic
                         r.Seize.Position = oldSeizePosition;
                         r.Seize.Rotation = oldSeizeRotation;
                         r.Seize.IsLocked = oldSeizeIsLocked;
-                        ((HoldingArea)r.Seize).Color = oldSeizeColor;
+                        ((ELDENIA.Arena3D.Design.HoldingArea)r.Seize).Color = oldSeizeColor;
                     }
 
                     //create BCResource and VRL nodes
@@ -573,12 +571,12 @@ namespace ELDENIA.Arena.Logic
                         //seize 
                         if (oldSeizePoints != null)
                         {
-                            ((PGWHoldingArea)(new BCHoldingArea((HoldingArea)r.Seize).PGWObject)).Snapshot = oldSeizePoints;
+                            ((PGWHoldingArea)(new BCHoldingArea((ELDENIA.Arena3D.Design.HoldingArea)r.Seize).PGWObject)).Snapshot = oldSeizePoints;
                         }
                         else
                         {
                             //seize line
-                            ELDENIA.Arena3D.Design.Point point = ((HoldingArea)r.Seize).SetLinePoint(0);
+                            ELDENIA.Arena3D.Design.Point point = ((ELDENIA.Arena3D.Design.HoldingArea)r.Seize).SetLinePoint(0);
                             point.Position = oldSeizeLinePosition.Clone();
                             point.Rotation = oldSeizeLineRotation.Clone();
                         }

@@ -28,7 +28,7 @@ namespace ELDENIA.Arena.Logic {
         }
 
         public BCSceneFolderL2(DataMemberInfo data, SceneObjectManager sceneManager)
-            : base(data) {
+            : base(data.Data) {
             m_sceneObjectManager = sceneManager;
         }
 
@@ -52,7 +52,7 @@ namespace ELDENIA.Arena.Logic {
             if (m_sceneObjectManager != null) {
                 switch (Data.Type) {
                     case VDCSceneFolderL2Type.Entities:
-                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.Entity);
+                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.PicturesList);
                         BCSceneObjectBase[] bcObjs = m_sceneObjectManager.GetEntityTypes();
                         // This must run before CreateObjectsFromNames because it removes every
                         // matched name from simObjects, so proxies are made only for names with no
@@ -72,7 +72,7 @@ namespace ELDENIA.Arena.Logic {
                         children.AddRange(m_sceneObjectManager.GetGlobalVariables());
                         break;
                     case VDCSceneFolderL2Type.Queues:
-                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.Set);
+                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.QueuesList);
                         bcObjs = m_sceneObjectManager.GetQueues();
                         UpdateVisualizationObjectBinding(simObjects, bcObjs);
                         children.AddRange(bcObjs);
@@ -83,7 +83,7 @@ namespace ELDENIA.Arena.Logic {
                         break;
 
                     case VDCSceneFolderL2Type.Storages:
-                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.Storage);
+                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.StoragesList);
                         bcObjs = m_sceneObjectManager.GetStorages();
                         UpdateVisualizationObjectBinding(simObjects, bcObjs);
                         children.AddRange(bcObjs);
@@ -94,7 +94,7 @@ namespace ELDENIA.Arena.Logic {
                         break;
 
                     case VDCSceneFolderL2Type.Resources:
-                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.Resource);
+                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.ResourcesList);
                         bcObjs = m_sceneObjectManager.GetResources();
                         UpdateVisualizationObjectBinding(simObjects, bcObjs);
                         children.AddRange(bcObjs);
@@ -109,7 +109,7 @@ namespace ELDENIA.Arena.Logic {
                         break;
 
                     case VDCSceneFolderL2Type.Stations:
-                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.Station);
+                        simObjects = ArenaServiceProvider.Instance.GetSimanObjectNameList(SimanObjectSpace.StationsList);
                         var stationDisplayItems = new Dictionary<string, BCExplorerBase>();
                         bcObjs = m_sceneObjectManager.GetLocations();
                         // The cast throws if GetLocations returns anything other than a

@@ -37,7 +37,7 @@ namespace ELDENIA.Arena.Logic
         {
         }
 
-        public BCSceneNodeTemplate(DataMemberInfo data) : base(data) { }
+        public BCSceneNodeTemplate(DataMemberInfo data) : base(data.Data) { }
 
         #endregion C'tor
 
@@ -254,7 +254,7 @@ namespace ELDENIA.Arena.Logic
                     return VDCSimulationObjectType.Entity;
                 case ELDENIA.Arena3D.Design.SceneNodeType.Resource:
                     return VDCSimulationObjectType.Resource;
-                case ELDENIA.Arena3D.Design.SceneNodeType.Variable:
+                case ELDENIA.Arena3D.Design.SceneNodeType.GlobalVariable:
                     return VDCSimulationObjectType.GlobalVariable;
                 case ELDENIA.Arena3D.Design.SceneNodeType.Transporter:
                     return VDCSimulationObjectType.Transporter;
@@ -272,13 +272,13 @@ namespace ELDENIA.Arena.Logic
         private ELDENIA.ADK.UI.Navigation.NavigationInfo GetNavigationInfo(string stateID)
         {
             ELDENIA.ADK.UI.Navigation.NavigationInfo ninfo =
-                new ELDENIA.ADK.UI.Navigation.NavigationInfo(
+                new ELDENIA.ADK.UI.Navigation.NavigationInfo(new NavigationSegment[] {
                     new NavigationSegment(
                         EditorWindowsServiceProvider.Instance.ID,
                             new NavigationAttribute(NavigationAttributeType.ID, Data.ID)),
                     new NavigationSegment(
                             null,
-                                new NavigationAttribute(NavigationAttributeType.ID, stateID)),
+                                new NavigationAttribute(NavigationAttributeType.ID, stateID)) },
                     NavigationFailureRule.Cancel);
             return ninfo;
         }
@@ -314,7 +314,7 @@ namespace ELDENIA.Arena.Logic
         public DataItem CreateDataItem()
         {
             DataItem item = DtoHelper.CreateDataItem(this);
-            item.DataType = DataItemType.Reference;
+            item.DataType = DataItemType.String;
             item.DataID = Data.ID;
             // For example, this produces
             // "<sceneNodeTemplate><name>Busy</name><type>Resource</type></sceneNodeTemplate>"; the
@@ -437,7 +437,7 @@ namespace ELDENIA.Arena.Logic
                     // The list is created only for Variable templates, which are also the only
                     // ones that reach the overlap loop, so its Add never runs on null.
                     List<string> overlappingValues = null;
-                    if (Data.Type == ELDENIA.Arena3D.Design.SceneNodeType.Variable)
+                    if (Data.Type == ELDENIA.Arena3D.Design.SceneNodeType.GlobalVariable)
                     {
                         overlappingValues = new List<string>();
                     }
@@ -461,7 +461,7 @@ namespace ELDENIA.Arena.Logic
                         }
 
                         //validate trigger value
-                        if (Data.Type == Arena3D.Design.SceneNodeType.Variable)
+                        if (Data.Type == Arena3D.Design.SceneNodeType.GlobalVariable)
                         {
                             var trigValue = new TriggerValueCheck(sns.Name);
                             if (trigValue.IsUndefinedValue)

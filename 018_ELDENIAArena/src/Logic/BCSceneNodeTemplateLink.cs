@@ -55,7 +55,7 @@ namespace ELDENIA.Arena.Logic
 		/// </summary>
 		/// <param name="data">DataMember info</param>
 		public BCSceneNodeTemplateLink(ELDENIA.ADK.UI.DataMemberInfo data) : 
-			base(data)
+			base(data.Data)
 		{
 		}
 

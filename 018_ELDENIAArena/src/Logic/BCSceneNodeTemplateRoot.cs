@@ -4,6 +4,7 @@ using System.Linq;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.BusinessClasses;
+using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.Arena3D.Design;
 using ELDENIA.ADK.UI.States;
 using ELDENIA.ADK.UI.Services;
@@ -30,7 +31,7 @@ namespace ELDENIA.Arena.Logic
         /// loaded.
         /// </summary>
         public BCSceneNodeTemplateRoot(DataMemberInfo data)
-            : base(data)
+            : base(data.Data)
         {
             // Get model data storage
             _data = ((VDCStyleClassEditorRoot)data.Data).RelatedDataObject;
@@ -159,7 +160,7 @@ namespace ELDENIA.Arena.Logic
 
         public override IconDisplayFormat IconFormat
         {
-            get { return IconDisplayFormat.Icon16; }
+            get { return IconDisplayFormat.ImageList16; }
         }
 
         public override BCExplorerBase[] GetChildren()

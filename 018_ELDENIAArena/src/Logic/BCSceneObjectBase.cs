@@ -11,9 +11,7 @@ using ELDENIA.DataStore.Common;
 using ELDENIA.Arena.UI.ToolWindows.Visualization;
 using ELDENIA.Arena.UI.Visualization;
 using ELDENIA.Arena.UI.Services.Visualization;
-using ELDENIA.Arena.Logic.Visualization;
 using VRL=ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic;
-using HV=ELDENIA.Arena.Logic.Visualization.HistoryVrl;
 using ELDENIA.Arena3D.Design;
 using System.Drawing;
 using System.Drawing.Drawing2D;
@@ -51,7 +49,7 @@ namespace ELDENIA.Arena.Logic
 		/// <summary>
 		/// Constructor invoked when a BC is created via Layout Merge.
 		/// </summary>
-		public BCSceneObjectBase(DataMemberInfo data) :base(data) 
+		public BCSceneObjectBase(DataMemberInfo data) :base(data.Data) 
 		{
 			m_DataService = CDataAccessServiceProvider.Instance;
 			m_Vis3dService = Vis3dServiceProvider.Instance;

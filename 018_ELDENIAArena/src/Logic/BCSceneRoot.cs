@@ -53,7 +53,7 @@ namespace ELDENIA.Arena.Logic
 		/// </summary>
 		/// <param name="data"></param>
         public BCSceneRoot(DataMemberInfo data, SceneObjectManager sceneManager)
-            : base( data )
+            : base( data.Data )
 		{
             m_sceneObjectManager = sceneManager;
 		}
@@ -246,7 +246,7 @@ namespace ELDENIA.Arena.Logic
             Scene scene = this.Data;
 
             // With no base unit set, there is nothing to scale from.
-            if (scene.BaseUnit == UnitType.none)
+            if (scene.BaseUnit == UnitType.Undefined)
                 return;
 
             List<DSBase> listOfAppObjs = new List<DSBase>();
@@ -308,16 +308,16 @@ namespace ELDENIA.Arena.Logic
             CStreamObject backTex = null;
             switch (scene.BackType)
             {
-                case BackType.none:
+                case BackType.None:
                     backTex = null;
                     texturePercentage = 0;
                     break;
-                case BackType.image:
+                case BackType.UserTexture:
                     backTex = GraphicResourceProvider.GetResourceFileStream(scene.BackTexture);
                     texturePercentage = scene.BackTexturePercent;
                     halfSpherePercentage = scene.BackHalfSpherePercent;
                     break;
-                case BackType.nice:
+                case BackType.NiceDay:
                     // Theme skies replace the colour only when the caller allows it. The result is
                     // written back into the scene, so the saved colour matches what is shown.
                     if (changeColorWithTheme)
@@ -326,7 +326,7 @@ namespace ELDENIA.Arena.Logic
                     texturePercentage = 0.51f;
                     halfSpherePercentage = 1.0f;
                     break;
-                case BackType.sun:
+                case BackType.SunSet:
                     if (changeColorWithTheme)
                         color = Color.Black;
                     backTex = g.GetApplicationResource(ApplicationGraphicResourceType.SkySunSet);
@@ -614,11 +614,11 @@ public void SetBaseLights()
         {
             switch (scene.AutomaticLights.LightTheme)
             {
-                case LightTheme.classic:
+                case LightTheme.ThreeLights:
                     return threeLights;
-                case LightTheme.simple:
+                case LightTheme.TwoLights:
                     return twoLights;
-                case LightTheme.sun:
+                case LightTheme.Sun:
                     return sunLight;
                 default:
                     return threeLights;

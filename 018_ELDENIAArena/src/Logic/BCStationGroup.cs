@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using ELDENIA.DataStore.Common;
 using ELDENIA.DataStore.Engine;
-using ELDENIA.Visualization.VisualModel;
 
 namespace ELDENIA.Arena.Logic
 {
@@ -21,7 +20,7 @@ namespace ELDENIA.Arena.Logic
         }
 
         public BCStationGroup(ADK.UI.DataMemberInfo data)
-            : base(data)
+            : base(data.Data)
         {
             m_StationsList = new List<BCLocation>();
         }

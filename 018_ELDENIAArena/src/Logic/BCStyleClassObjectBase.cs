@@ -30,7 +30,7 @@ namespace ELDENIA.Arena.Logic
         protected bool m_isSelected;
 
         public BCStyleClassObjectBase(DataMemberInfo data)
-            : base(data)
+            : base(data.Data)
         {
             m_DataService = CDataAccessServiceProvider.Instance;
             m_ArenaService = ArenaServiceProvider.Instance;

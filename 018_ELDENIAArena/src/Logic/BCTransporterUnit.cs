@@ -3,7 +3,6 @@ using System.Linq;
 using ELDENIA.ADK.UI;
 using ELDENIA.Arena3D.Design;
 using ELDENIA.Arena3D.Design.Extensions;
-using ELDENIA.Arena.UI.DataProperties;
 using ELDENIA.Arena.UI.CommonFacilities;
 using ELDENIA.DataStore.Engine;
 using ELDENIA.Arena.SimanDataProvider;
@@ -73,27 +72,27 @@ namespace ELDENIA.Arena.Logic
                 m_smTransporterUnit = (SimanDataProvider.TransporterUnit)args.Object;
 
                 //Movement Between Elements
-                if (args.ChangeType == ObjectChangeType.Update
+                if (args.ChangeType == ObjectChangeType.Property
                     && args.Property == 3
                     && m_smTransporterUnit.Path != null)
                 {
                     TransferTransporter();
                 }
-                else if (args.ChangeType == ObjectChangeType.Update
+                else if (args.ChangeType == ObjectChangeType.Property
                     && args.Property == 2)
                 {
                     TransferGuidedTransporter();
                 }
 
                 //State changes
-                else if (args.ChangeType == ObjectChangeType.Update
+                else if (args.ChangeType == ObjectChangeType.Property
                     && args.Property == 512)
                 {
                     ChangeState();
                 }
 
                 //Movement within elements
-                else if (args.ChangeType == ObjectChangeType.Update
+                else if (args.ChangeType == ObjectChangeType.Property
                     && args.Property == 257)
                 {
                     ChangeContainer(m_smTransporterUnit.LastContainer);
@@ -120,14 +119,14 @@ namespace ELDENIA.Arena.Logic
             string stationNameStart = m_smTransporterUnit.Path.BeginStation.Name;
             string stationNameEnd = m_smTransporterUnit.Path.EndStation.Name;
 
-            Arena3D.Design.Station sourceStation = m_scene.Stations.GetByArenaName(stationNameStart);
-            Arena3D.Design.Station destinationStation = m_scene.Stations.GetByArenaName(stationNameEnd);
+            Arena3D.Design.Station sourceStation = m_scene.Stations.GetByArenaName<Arena3D.Design.Station>(stationNameStart);
+            Arena3D.Design.Station destinationStation = m_scene.Stations.GetByArenaName<Arena3D.Design.Station>(stationNameEnd);
 
             bool reverseConnector = false;
 
             // Without a matching distance set in the scene there is nothing to animate along, so
             // the event is ignored.
-            Distance distance = m_scene.Distances.GetByArenaName(distanceName);
+            ELDENIA.Arena3D.Design.Distance distance = m_scene.Distances.GetByArenaName<ELDENIA.Arena3D.Design.Distance>(distanceName);
             if (distance == null)
                 return;
             // A connector may be stored for either station order; if only the reversed one exists
@@ -158,7 +157,7 @@ namespace ELDENIA.Arena.Logic
 
                 // The carried item is hidden while the unit sits at a Station block and shown
                 // again for any other block.
-                if (m_smTransporterUnit.Block == SimanBlockType.Station)
+                if (m_smTransporterUnit.Block == SimanBlockType.STATION_BLK_TYPE)
                 {
                     if (bcEntity != null)
                         bcEntity.SetVisible(batch, false);
@@ -204,7 +203,7 @@ namespace ELDENIA.Arena.Logic
 
                 if (netlink != null)
                 {
-                    NetworkLink connector = m_scene.NetworkLinks.GetByArenaName(netlink.Name);
+                    NetworkLink connector = m_scene.NetworkLinks.GetByArenaName<NetworkLink>(netlink.Name);
                     if (connector != null)
                     {
                         #region Set Animation to new Container
@@ -255,7 +254,7 @@ namespace ELDENIA.Arena.Logic
                     ELDENIA.Arena3D.Design.Point point = null;
 
                     station = (SimanDataProvider.Station)(holdingArea.Parent);
-                    scStation = m_scene.Stations.GetByArenaName(station.Name);
+                    scStation = m_scene.Stations.GetByArenaName<Arena3D.Design.Station>(station.Name);
 
                     if (scStation == null || scStation.ParkingArea == null)
                         return;
@@ -284,7 +283,7 @@ namespace ELDENIA.Arena.Logic
             else if (container is NetLink)
             {
                 NetLink netlink = (NetLink)container;
-                NetworkLink connector = m_scene.NetworkLinks.GetByArenaName(netlink.Name);
+                NetworkLink connector = m_scene.NetworkLinks.GetByArenaName<NetworkLink>(netlink.Name);
                 // Element 0 of the result is the position on the link and element 1 the rotation.
                 Vector[] transformation = PosRotOnConnector(
                     connector.Position,

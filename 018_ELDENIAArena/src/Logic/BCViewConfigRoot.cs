@@ -3,6 +3,7 @@ namespace ELDENIA.Arena.Logic
     using ELDENIA.Arena.UI.Visualization;
     using ELDENIA.ADK.UI;
     using ELDENIA.ADK.UI.BusinessClasses;
+    using ELDENIA.ADK.UI.ToolWindows;
     using ELDENIA.ADK.UI.Registration;
     using ELDENIA.ADK.UI.Services;
     using ELDENIA.Arena3D.Design;
@@ -19,7 +20,7 @@ namespace ELDENIA.Arena.Logic
         {
         }
 
-        public BCViewConfigRoot(DataMemberInfo data) : base(data)
+        public BCViewConfigRoot(DataMemberInfo data) : base(data.Data)
         {
             // Caches the related ViewConfig once; the toolbox reads its Owner later, so the data
             // must be a VDCViewConfigRoot.
@@ -121,7 +122,7 @@ namespace ELDENIA.Arena.Logic
                 {
                     // Orthographic cameras get the ortho icon, all other types the perspective
                     // icon; the camera ID travels with the toolbox type.
-                    dictionary.Add(camera.Name, new ToolboxItem(camera.Name, (camera.Type == CameraType.Orthographic) ? pictureIndex : index, new ToolboxType("SceneCameraControl", 150, 20, camera.ID)));
+                    dictionary.Add(camera.Name, new ToolboxItem(camera.Name, (camera.Type == CameraType.Ortho) ? pictureIndex : index, new ToolboxType("SceneCameraControl", 150, 20, camera.ID)));
                 }
                 if (dictionary.Count > 0)
                 {

@@ -85,7 +85,7 @@ namespace ELDENIA.Arena.Logic
 				// time and the engine is running.
 				if(_InTransferMachineTime - _InTransferSimMachineTime > 0.5
 					&& ArenaServiceProvider.Instance.Engine != null
-					&& ArenaServiceProvider.Instance.Engine.RunMode == RunMode.RUN)
+					&& ArenaServiceProvider.Instance.Engine.RunMode == RunMode.Running)
 				{
 					ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
 						.Batch.Instance.EngineControl.ShowSlowInfo(

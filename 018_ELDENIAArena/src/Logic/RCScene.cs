@@ -1,4 +1,5 @@
 using ELDENIA.ADK.UI.RenderClasses;
+using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.BusinessClasses;
 
 namespace ELDENIA.Arena.Logic

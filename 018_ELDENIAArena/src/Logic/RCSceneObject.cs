@@ -1,5 +1,6 @@
 using ELDENIA.ADK.UI.BusinessClasses;
 using ELDENIA.ADK.UI.RenderClasses;
+using ELDENIA.ADK.UI;
 
 namespace ELDENIA.Arena.Logic
 {

@@ -2,6 +2,7 @@ namespace ELDENIA.Arena.Logic
 {
     using ELDENIA.ADK.UI.BusinessClasses;
     using ELDENIA.ADK.UI.RenderClasses;
+    using ELDENIA.ADK.UI;
 
     public class RCSceneRoot : RCBase
     {

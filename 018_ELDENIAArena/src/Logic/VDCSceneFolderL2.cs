@@ -3,16 +3,7 @@ using ELDENIA.ADK.UI.VirtualDataClasses;
 
 namespace ELDENIA.Arena.Logic
 {
-    public enum VDCSceneFolderL2Type
-    {
-        Entities,
-        Globals,
-        Resources,
-        Queues,
-        Path,
-        Stations,
-        Storages
-    }
+    // VDCSceneFolderL2Type: declared once, in Constants.cs.
 
     public class VDCSceneFolderL2 : VirtualDataClass
     {

@@ -121,7 +121,7 @@ namespace ELDENIA.Arena.UI.Visualization
                             trans.Y = -m_Mesh.Position.Y;
 
                             image = m_createCommand(stream, trans, m_Mesh.Rotation, sizeInPixel, sizeInPixel,
-                                CurrentFrame, m_Mesh.Scale, orientation, backColor, true);
+                                CurrentFrame, m_Mesh.Scale, (EnumSMCameraPosition)orientation, backColor, true);
                         }
                         catch (Exception ex)
                         {

@@ -6,6 +6,7 @@ using ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic;
 using ELDENIA.Arena.UI.Visualization.Properties;
 using ELDENIA.DataStore.Engine;
 using ELDENIA.Arena3D.Design;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.UI.Visualization
 {

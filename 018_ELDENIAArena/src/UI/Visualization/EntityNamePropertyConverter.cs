@@ -26,7 +26,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             // EntityTypes, not individual entities, is what this converter returns, so the list is
             // meant to hold entity type names; siblings differ only in this value.
-            return SimanObjectSpace.EntityTypes;
+            return SimanObjectSpace.PicturesList;
         }
     }
 }

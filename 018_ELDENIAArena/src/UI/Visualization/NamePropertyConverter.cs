@@ -31,7 +31,7 @@ namespace ELDENIA.Arena.UI.Visualization
         /// </summary>
         protected virtual SimanObjectSpace GetObjectType()
         {
-            return SimanObjectSpace.SELECTABLES;
+            return SimanObjectSpace.BeginList;
         }
 
         /// <summary>

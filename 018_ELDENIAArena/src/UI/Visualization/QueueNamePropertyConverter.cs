@@ -26,7 +26,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             // Only this returned space differs from the sibling name converters, so it alone makes
             // the list hold queue names rather than resources, stations or storages.
-            return SimanObjectSpace.Queues;
+            return SimanObjectSpace.QueuesList;
         }
     }
 }

@@ -26,7 +26,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             // The returned space is the only thing that sets this converter apart from the queue,
             // station, storage and entity converters; another member would list other names.
-            return SimanObjectSpace.Resources;
+            return SimanObjectSpace.ResourcesList;
         }
     }
 }

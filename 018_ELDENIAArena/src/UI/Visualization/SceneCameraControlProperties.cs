@@ -82,7 +82,7 @@ namespace ELDENIA.Arena.UI.Visualization
 						// The icon follows the camera type, with all non-orthogonal cameras shown
 						// with the same icon.
 						base.Parent.IconKey = 
-							 (m_camera.Data.Type == CameraType.Orthogonal) ? 
+							 (m_camera.Data.Type == CameraType.Ortho) ? 
 							"orthocamera" : "mayacamera";
 					}
 				}

@@ -119,6 +119,23 @@ namespace ELDENIA.Arena.UI.Visualization
         }
 
         /// <summary>
+        /// Walkthrough on: the single perspective view moves its camera as a first-person
+        /// (walkthrough) camera from where it is; BackToMayaMode turns it back.
+        /// </summary>
+        public void SetWalkthroughMode()
+        {
+            if (DisplayType == SceneWindowDisplayType.SinglePerspective)
+            {
+                CameraPositionInfo cam = GetCurrentCameraPosition(CameraType.Perspective);
+                if (cam != null)
+                {
+                    ActiveCameraCC.SetPositionAndTarget(
+                        CAMERA_TYPE.CAMERA_TYPE_FIRSTPERSON, cam.Position, cam.Target, cam.Index);
+                }
+            }
+        }
+
+        /// <summary>
         /// We would return to Maya Mode after turn OFF 'Lock Select' button
         /// without save last Maaya mode.
         /// <Fast solution for setting movement lock>
@@ -281,7 +298,7 @@ namespace ELDENIA.Arena.UI.Visualization
             }
             set
             {
-                Object obj = m_omScene.Root.GetObjectByID(value);
+                Object obj = ((ELDENIA.DataStore.Engine.IRootMember)m_omScene.Root).GetObjectByID(value);
                 if (obj is Camera)
                 {
                     ActiveCameraOM = (Camera)obj;
@@ -335,7 +352,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             AutoSaveActiveCamera();
 
-            if (cam.Type == CameraType.Orthogonal)
+            if (cam.Type == CameraType.Ortho)
             {
                 OrthoCameraOM = cam;
             }
@@ -361,7 +378,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             AutoSaveActiveCamera();
 
-            if (cameraType == CameraType.Orthogonal)
+            if (cameraType == CameraType.Ortho)
             {
                 m_activeOrthoCamera = m_omScene.ActiveOrthoCamera;
             }
@@ -380,7 +397,7 @@ namespace ELDENIA.Arena.UI.Visualization
             // Engine view index: in split view the perspective camera is drawn in view 1 and the
             // ortho camera in view 0. Every other case reads view 0. The result therefore depends
             // on DisplayType at the moment of the call.
-            if (type == CameraType.Orthogonal)
+            if (type == CameraType.Ortho)
             {
                 index = 0;
             }
@@ -476,7 +493,7 @@ namespace ELDENIA.Arena.UI.Visualization
             {
                 OrthoCamera.SaveCurentCameraSettings(
                     m_omScene.ActiveOrthoCamera,
-                    GetCurrentCameraPosition(CameraType.Orthogonal));
+                    GetCurrentCameraPosition(CameraType.Ortho));
             }
             else
             {
@@ -494,7 +511,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             OrthoCamera.SaveCurentCameraSettings(
                 m_omScene.ActiveOrthoCamera,
-                GetCurrentCameraPosition(CameraType.Orthogonal));
+                GetCurrentCameraPosition(CameraType.Ortho));
             ActiveCameraCC.SaveCurentCameraSettings(
                 m_omScene.ActivePerspectiveCamera,
                 GetCurrentCameraPosition(CameraType.Perspective));
@@ -530,7 +547,7 @@ namespace ELDENIA.Arena.UI.Visualization
                 // This mirrors ActiveCameraOM: settings are copied into the existing active ortho
                 // camera, and Width is copied instead of FOV.
                 if (value != null && 
-                    value.Type == CameraType.Orthogonal && 
+                    value.Type == CameraType.Ortho && 
                     value.ID != m_activeOrthoCamera.ID)
                 {
                     m_activeOrthoCamera.Position = value.Position.Clone();
@@ -572,7 +589,7 @@ namespace ELDENIA.Arena.UI.Visualization
                     m_omScene.ActiveOrthoCamera.Position = new ELDENIA.Arena3D.Design.Vector(0, 0, 800);
                     m_omScene.ActiveOrthoCamera.Target = new ELDENIA.Arena3D.Design.Vector(0, 0, 0);
                     m_omScene.ActiveOrthoCamera.Width = 80;
-                    m_omScene.ActiveOrthoCamera.Type = CameraType.Orthogonal;
+                    m_omScene.ActiveOrthoCamera.Type = CameraType.Ortho;
                     m_omScene.ActiveOrthoCamera.Near = 1;
                     m_omScene.ActiveOrthoCamera.Far = 99999;
                 }
@@ -582,7 +599,7 @@ namespace ELDENIA.Arena.UI.Visualization
                     // the new active camera keeps whatever AddActiveOrthoCamera gave it.
                     foreach (Camera camera in m_omScene.Cameras)
                     {
-                        if (camera.Type == CameraType.Orthogonal)
+                        if (camera.Type == CameraType.Ortho)
                         {
                             m_omScene.ActiveOrthoCamera.Position = camera.Position.Clone();
                             m_omScene.ActiveOrthoCamera.Target = camera.Target.Clone();
@@ -762,7 +779,7 @@ namespace ELDENIA.Arena.UI.Visualization
                 {
                     item.camera.SetCamera(batch, CAMERA_TYPE.FREE_PERSPECTIVE_CAMERA, item.index);
                 }
-                else if (item.camera.Data.Type == CameraType.Orthogonal)
+                else if (item.camera.Data.Type == CameraType.Ortho)
                 {
                     item.camera.SetCamera(batch, CAMERA_TYPE.FREE_ORTHO_CAMERA, item.index);
                 }
@@ -852,7 +869,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             if (DisplayType == SceneWindowDisplayType.Split)
             {
-                if (camera.Type == CameraType.Orthogonal)
+                if (camera.Type == CameraType.Ortho)
                 {
                     SetCamera(camera, CAMERA_TYPE.FREE_ORTHO_CAMERA, 0);
                 }
@@ -863,7 +880,7 @@ namespace ELDENIA.Arena.UI.Visualization
             }
             else
             {
-                if (camera.Type == CameraType.Orthogonal)
+                if (camera.Type == CameraType.Ortho)
                 {
                     SetCamera(camera, CAMERA_TYPE.FREE_ORTHO_CAMERA, 0);
                 }

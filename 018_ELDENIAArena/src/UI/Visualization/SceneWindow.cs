@@ -284,7 +284,7 @@ namespace ELDENIA.Arena.UI.Visualization
                         // item type moves the whole scene node.
                         if (item.ItemType == EDT_GO_TYPE.EDT_GO_TYPE_2D)
                         {
-                            pct = item.IsStartPoint ? PositionChangeType.StartPoint : PositionChangeType.EndPoint;
+                            pct = item.IsStartPoint ? PositionChangeType.FirstElement : PositionChangeType.LastElement;
                         }
                         else
                         {
@@ -707,7 +707,7 @@ namespace ELDENIA.Arena.UI.Visualization
                 if (arrayIndexes.Count > 0)
                     ((PGWAnimatedObject)b.PGWObject).ActionRescaleElements(arrayIndexes.ToArray(), sizes.ToArray());
             }
-            else if (args.action == Action.EDT_ACTION_ROTATION_CHANGED && b.Data is HoldingArea)
+            else if (args.action == Action.EDT_ACTION_ROTATION_CHANGED && b.Data is ELDENIA.Arena3D.Design.HoldingArea)
             {
                 List<int> arrayIndexes = new List<int>();
                 List<Double> angles = new List<Double>();
@@ -968,14 +968,14 @@ namespace ELDENIA.Arena.UI.Visualization
             Visualization_SimulationMode mode = (Visualization_SimulationMode)state;
             switch (mode.RunMode)
             {
-                case RunMode.Batch:
+                case RunMode.PreRun:
                     m_engineControl.SetSpeed(0);
                     break;
-                case RunMode.Verify:
+                case RunMode.Running:
                     EntityTransferInfo.Reset();
                     SetAnimationSpeed();
                     break;
-                case RunMode.NotRunning:
+                case RunMode.Stopped:
                     break;
             }
         }
@@ -1006,7 +1006,7 @@ namespace ELDENIA.Arena.UI.Visualization
             // Teardown order: history, then the immediate info handler, edit mode and simulation
             // handlers, then state subscriptions, the object manager and finally the control's
             // drag and focus handlers.
-            if (disposing)
+            if (disposing && m_engineControl != null)
             {
                 if (m_history != null)
                 {
@@ -1049,7 +1049,7 @@ namespace ELDENIA.Arena.UI.Visualization
 
         public NavigationServicePriority Priority
         {
-            get { return NavigationServicePriority.GlobalContainers; }
+            get { return NavigationServicePriority.High; }
         }
         public SceneObjectManager SceneObjectManager
         {
@@ -1221,11 +1221,11 @@ namespace ELDENIA.Arena.UI.Visualization
                     switch (tbType.Type)
                     {   
                         case "2dImage":
-                            newObjectID = BCStaticGraphicsObject.ActionAdd(this, BCScene, "2D Image", ResourceType.TwoD,
+                            newObjectID = BCStaticGraphicsObject.ActionAdd(this, BCScene, "2D Image", ResourceType.Bitmap,
                                 posVect, Vector.Empty, 1, null);
                             break;
                         case "3dImage":
-                            newObjectID = BCStaticGraphicsObject.ActionAdd(this, BCScene, "3D Image", ResourceType.ThreeD,
+                            newObjectID = BCStaticGraphicsObject.ActionAdd(this, BCScene, "3D Image", ResourceType.Mesh,
                                 posVect, Vector.Empty, 1, null);
                             break;
                         case "Station":
@@ -2075,7 +2075,7 @@ namespace ELDENIA.Arena.UI.Visualization
         private void Properties_TimeUnitsPerFrameChanged(object sender, EventArgs e)
         {	
 			// Only verify runs follow frame rate changes. Batch mode keeps speed 0.
-			if (m_asp.Engine != null && m_asp.Engine.RunMode == RunMode.Verify)
+			if (m_asp.Engine != null && m_asp.Engine.RunMode == RunMode.Running)
                 SetAnimationSpeed();
         }
 
@@ -2212,7 +2212,7 @@ namespace ELDENIA.Arena.UI.Visualization
             {
                 switch (args.ChangeType)
                 {
-                    case ObjectChangeType.Create:
+                    case ObjectChangeType.Added:
                         AddResource((ELDENIA.Arena.SimanDataProvider.Resource)args.Object);
                         break;
                 }
@@ -2238,7 +2238,7 @@ namespace ELDENIA.Arena.UI.Visualization
             {
                 switch (args.ChangeType)
                 {
-                    case ObjectChangeType.Create:
+                    case ObjectChangeType.Added:
                         AddEntity((ELDENIA.Arena.SimanDataProvider.Entity)args.Object);
                         break;
                 }
@@ -2264,7 +2264,7 @@ namespace ELDENIA.Arena.UI.Visualization
             {
                 switch (args.ChangeType)
                 {
-                    case ObjectChangeType.Create:
+                    case ObjectChangeType.Added:
                         CreateTransporterUnits((ELDENIA.Arena.SimanDataProvider.Transporter)args.Object);
                         break;
                 }
@@ -2304,7 +2304,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             // InvalidIndex marks the end of the whole run, and the last open transaction is closed
             // there.
-            if (state == RunReplication.InvalidIndex)
+            if (state == RunReplication.Completed)
             {
                 // Close(end) transaction after all the simulation is completed
                 Batch.Instance.EndTransaction();
@@ -2375,7 +2375,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             // Scene resources are matched to simulation resources by Arena name. Unmatched
             // resources are left without a handler.
-            Resource res = Scene.Data.Resources.GetByArenaName(r.Name);
+            Resource res = Scene.Data.Resources.GetByArenaName<Resource>(r.Name);
             if (res != null && this.SceneObjectManager.Contains(res.ID) )
             {
                 ((BCResource)GetBClass(res.ID)).AssignEventHandler(r);
@@ -2384,7 +2384,7 @@ namespace ELDENIA.Arena.UI.Visualization
         }
         private void CreateTransporterUnits(Arena.SimanDataProvider.Transporter t)
         {
-            Transporter trans = Scene.Data.Transporters.GetByArenaName(t.Name);
+            Transporter trans = Scene.Data.Transporters.GetByArenaName<Transporter>(t.Name);
             if (trans == null)
             {
                 return;
@@ -2488,7 +2488,7 @@ namespace ELDENIA.Arena.UI.Visualization
                     string to = r.ToLocation.Name.ToLower();
 					if ( smStLookup.ContainsKey( from ) && smStLookup.ContainsKey( to ) )
 					{
-						Arena.SimanDataProvider.Path path = new Arena.SimanDataProvider.Path( smStLookup[ from ], smStLookup[ to ], PathType.Normal );
+						Arena.SimanDataProvider.Path path = new Arena.SimanDataProvider.Path( smStLookup[ from ], smStLookup[ to ], PathType.Route );
 						path.Filtered = false;
 						smPaths.Add( path );
 					}
@@ -2586,7 +2586,7 @@ namespace ELDENIA.Arena.UI.Visualization
             // Entities get their names from the simulation number, and SimIndex links them back to
             // the simulation. The scene object is added before the handler so it exists when the
             // first update arrives.
-            Entity entity = Scene.Data.Entities.Add("Entity " + smEntity.Number);
+            Entity entity = Scene.Data.Entities.Add("Entity " + smEntity.Number, BCSceneNodeTemplate.GetDefaultTemplate(Scene.Data, VDCSimulationObjectType.Entity));
             entity.SimIndex = smEntity.Number;
             BCEntity bcEntity = new BCEntity(entity);
             this.SceneObjectManager.Add_OM_VRL_Object(bcEntity);
@@ -2613,7 +2613,7 @@ namespace ELDENIA.Arena.UI.Visualization
         /// <returns>Current time / time base.</returns>
         public static double GetTimeUnitConversionRate(EngineTimeUnits referenceUnit, TimeUnits currentUnit)
         {
-            return  GetReferenceTimeUnitRate(currentUnit) / GetReferenceTimeUnitRate(referenceUnit);
+            return  GetReferenceTimeUnitRate((EngineTimeUnits)currentUnit) / GetReferenceTimeUnitRate(referenceUnit);
         }
         /// <summary>
         /// Get rate (seconds) of time unit.

@@ -26,7 +26,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             // This value is all that separates the station converter from its siblings; returning
             // a different SimanObjectSpace member would offer names of another kind of object.
-            return SimanObjectSpace.Stations;
+            return SimanObjectSpace.StationsList;
         }
     }
 }

@@ -27,7 +27,7 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             // The storage converter differs from the other name converters in this returned space
             // alone; changing it would make the property's list show other model objects.
-            return SimanObjectSpace.Storages;
+            return SimanObjectSpace.StoragesList;
         }
     }
 }

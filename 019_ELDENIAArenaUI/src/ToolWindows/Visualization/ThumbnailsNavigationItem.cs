@@ -753,7 +753,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 				case SceneNodeType.Transporter:
 					folder = FOLDER_Transporters;
 					break;
-				case SceneNodeType.Global:
+				case SceneNodeType.GlobalVariable:
 					folder = FOLDER_GLOBALS;
 					break;
 			}
@@ -861,7 +861,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 			{
 				case ResourceType.Mesh:
 					return MESHES;
-				case ResourceType.Texture:
+				case ResourceType.Bitmap:
 					return TEXTURES;
 			}
 

@@ -165,5 +165,15 @@ namespace ELDENIA.Arena.UI.Visualization.Properties {
                 return ((System.Drawing.Bitmap)(obj));
             }
         }
+        
+        /// <summary>
+        ///   Looks up a localized resource of type System.Drawing.Bitmap (the placeholder of a camera view with no camera).
+        /// </summary>
+        internal static System.Drawing.Bitmap movie_camera_text {
+            get {
+                object obj = ResourceManager.GetObject("movie_camera_text", resourceCulture);
+                return ((System.Drawing.Bitmap)(obj));
+            }
+        }
     }
 }

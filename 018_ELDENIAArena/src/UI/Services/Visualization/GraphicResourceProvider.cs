@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Collections.Generic;
 using System.Drawing.Imaging;
 using System.IO;
@@ -20,7 +21,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
     /// Started eagerly and declares CDataAccessServiceProvider as a dependency. Initialize and
     /// every library lookup go through that provider's DocumentPort.
     /// </summary>
-    [ServiceProvider(ServiceStartup.Eager, new string[] { "CDataAccessServiceProvider" })]
+    [ServiceProvider(ServiceStartup.Auto, new string[] { "CDataAccessServiceProvider" })]
     public class GraphicResourceProvider :
         IPackageService,
         IDisposable
@@ -99,12 +100,12 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             LoadApplicationResourceAttributes();
         }
 
-        // Does nothing when the document has no SceneDesign, which leaves the static rates at
+        // Does nothing when no document or one without SceneDesign is open, which leaves the static rates at
         // their current values (1 at start).
         public void Initialize()
         {
-            var data = (ELDENIA.ADK.UI.Services.CDataAccessServiceProvider.Instance.DocumentPort as ELDENIA.ADK.UI.Services.DataAccessPort).DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
-            if (data.Data.SceneDesign != null)
+            var data = (ELDENIA.ADK.UI.Services.CDataAccessServiceProvider.Instance.DocumentPort as ELDENIA.ADK.UI.DataAccessPort).DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
+            if (data != null && data.Data.SceneDesign != null)
             {
                 // The display unit is the reference and the base unit is the current one. So the
                 // rate is display units per base unit, for example 12 when the display unit is
@@ -226,7 +227,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         // Throws when SceneDesign is null, even though it returns the Library and not the scene.
         private Library GetLibraryObject()
         {
-            var data = (ELDENIA.ADK.UI.Services.CDataAccessServiceProvider.Instance.DocumentPort as ELDENIA.ADK.UI.Services.DataAccessPort).DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
+            var data = (ELDENIA.ADK.UI.Services.CDataAccessServiceProvider.Instance.DocumentPort as ELDENIA.ADK.UI.DataAccessPort).DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
             if (data.Data.SceneDesign != null)
             {
                 return data.Data.Library;
@@ -243,9 +244,9 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             if (!string.IsNullOrEmpty(filePath) && File.Exists(filePath))
             {
                 if (BITMAP_EXTENSIONS_SUPPORTED.Any<string>(s => Path.GetExtension(filePath).ToLower() == s))
-                    return ResourceType.Static2D;
+                    return ResourceType.Bitmap;
                 else if (MESH_EXTENSIONS_SUPPORTED.Any<string>(s => Path.GetExtension(filePath).ToLower() == s))
-                    return ResourceType.Static3D;
+                    return ResourceType.Mesh;
             }
             return ResourceType.None;
         }
@@ -306,7 +307,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                         ResourceType resType = GetResourceTypeByFileExtension(filePath);
                         resFile = libResources.Add(fileName, resType);
 						// snapshot for thumbnail and size info
-						if (resType == ResourceType.Static3D)
+						if (resType == ResourceType.Mesh)
 						{
                             var snapshotThreadObj = SnapshotMaker; // doesn't allow creating instance from differente threads
 							try
@@ -360,7 +361,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                                 string resName = fPath.Replace(Path.GetDirectoryName(filePath).Replace('\\', '/') + "/", "");
                                 try
                                 {
-                                    ResourceFile resDepFile = resFile.Dependencies.Add(resName, ResourceType.Static2D);
+                                    ResourceFile resDepFile = resFile.Dependencies.Add(resName, ResourceType.Bitmap);
                                     FileStream inputDepStream = new FileStream(fPath, FileMode.Open, FileAccess.Read, FileShare.Read);
                                     resDepFile.ResourceStream = inputDepStream;
                                 }
@@ -417,7 +418,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 					catch 
 					{	// resource file must be in a raw state create just stream and data info
 						resFile.ResourceStream = null;
-						if (libResource.Type == ResourceType.Static3D)
+						if (libResource.Type == ResourceType.Mesh)
 						{
 							resFile.NumberOfFrames = libResource.NumberOfFrames;
 							resFile.PolygonCount = libResource.PolygonCount;
@@ -430,7 +431,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                 {
                     ResourceType resType = libResource.Type;
                     resFile = libResources.Add(fileName, resType);
-                    if (resType == ResourceType.Static3D)
+                    if (resType == ResourceType.Mesh)
                     {
                         resFile.NumberOfFrames = libResource.NumberOfFrames;
                         resFile.PolygonCount = libResource.PolygonCount;
@@ -455,13 +456,13 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                     libResource.Data.CopyTo(resFile.ResourceStream);
                     if (libResource.Dependencies.Count > 0)
                     {
-                        foreach (var dep in libResource.Dependencies)
+                        foreach (ResourceDependency dep in libResource.Dependencies)
                         {
 							// A dependency that fails to add or copy is ignored, and the rest are
 							// still processed.
 							try
 							{
-                            ResourceFile depRes = resFile.Dependencies.Add(dep.Name, ResourceType.Static2D);
+                            ResourceFile depRes = resFile.Dependencies.Add(dep.Name, ResourceType.Bitmap);
                             depRes.ResourceStream = new MemoryStream();
 							if ( dep.Data.CanSeek )
 							{
@@ -480,8 +481,8 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         // Only 3D resources are asked for their unit. Everything else reports Other.
         public UnitType GetUnitType(ResourceFile resFile)
         {
-			UnitType ut = UnitType.Other;
-			if ( ResourceType.Static3D == resFile.Type )
+			UnitType ut = UnitType.Undefined;
+			if ( ResourceType.Mesh == resFile.Type )
 			{
 				ut = SnapshotMaker.GetMeshUnitType(GetResourceFileStream(resFile));
 			}
@@ -495,7 +496,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             Design.Vector result = new Design.Vector(0, 0, 0);
             switch (resFile.Type)
             {
-                case ResourceType.Static3D:
+                case ResourceType.Mesh:
                     {
                         var streamObj = GetResourceFileStream(resFile);
 						result = SnapshotMaker.GetMeshSize(streamObj, scale, rotation, animFrame);
@@ -507,7 +508,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 						}
 						break;
                     }
-                case ResourceType.Static2D:
+                case ResourceType.Bitmap:
                     {
 						var bmp = new System.Drawing.Bitmap(resFile.ResourceStream);
                         result.X = bmp.Width * scale;
@@ -528,13 +529,13 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             double result = 1f;
             switch (resFile.Type)
             {
-                case ResourceType.Static3D:
+                case ResourceType.Mesh:
                     {
                         var streamObj = GetResourceFileStream(resFile);
                         result = SnapshotMaker.GetMeshScale(streamObj, size, rotation, animFrame);
                         break;
                     }
-                case ResourceType.Static2D:
+                case ResourceType.Bitmap:
                     {
 						var bmp = new System.Drawing.Bitmap(resFile.ResourceStream);
                         if (size.Y == 0)
@@ -573,7 +574,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 
                     switch (result.ResourceType)
                     {
-                        case ResourceType.Static3D:
+                        case ResourceType.Mesh:
                             {
                                 var snapshotThreadObj = SnapshotMaker; // doesn't allow creating instance from differente threads
                                 try
@@ -599,7 +600,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                                     parameters.scaleForThumbnail = 1f;
                                     parameters.frameForSize = 0;
                                     parameters.frameForThumbnail = 0;
-                                    parameters.cameraPosition = view;
+                                    parameters.cameraPosition = (EnumSMCameraPosition)view;
                                     parameters.backColor = PreviewBackColor;
 									parameters.bShowReferenceCross = false;
                                     MultiactionResults results = snapshotThreadObj.Multiaction(parameters);
@@ -623,7 +624,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                                 }
                                 break;
                             }
-                        case ResourceType.Static2D:
+                        case ResourceType.Bitmap:
                             {
                                 // The image is read twice: once scaled to a square thumbnail,
                                 // which stretches non-square images, and once for its true pixel
@@ -665,7 +666,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 
                 switch (result.ResourceType)
                 {
-                    case ResourceType.Static3D:
+                    case ResourceType.Mesh:
                         {
                             try
                             {
@@ -681,7 +682,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                                 parameters.scaleForThumbnail = 1f;
                                 parameters.frameForSize = 0;
                                 parameters.frameForThumbnail = 0;
-                                parameters.cameraPosition = view;
+                                parameters.cameraPosition = (EnumSMCameraPosition)view;
                                 parameters.backColor = PreviewBackColor;
 								parameters.bShowReferenceCross = false;
                                 MultiactionResults results = SnapshotMaker.Multiaction(parameters);
@@ -705,7 +706,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                             }
                             break;
                         }
-                    case ResourceType.Static2D:
+                    case ResourceType.Bitmap:
                         {
                             using (System.Drawing.Image originalImage = System.Drawing.Image.FromStream(resFile.ResourceStream))
                             {
@@ -835,9 +836,9 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             string fExtension = Path.GetExtension(fileName).ToLower();
 
             if (MESH_EXTENSIONS_SUPPORTED.Any<string>(s => fExtension == s))
-                return ResourceType.Static3D;
+                return ResourceType.Mesh;
             if (BITMAP_EXTENSIONS_SUPPORTED.Any<string>(s => fExtension == s))
-                return ResourceType.Static2D;
+                return ResourceType.Bitmap;
             throw new Exception(string.Format("Data format of graphic resource file '{0}' isn't supported", fileName));
         }
 
@@ -852,7 +853,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                     return "47_DEF_ENT";
                 case SceneNodeType.Station:
                     return "47_DEF_RES";
-                case SceneNodeType.Variable:
+                case SceneNodeType.GlobalVariable:
                     return "47_DEF_GLO";
             }
             throw new Exception(string.Format("Graphic resource '{0}' unavailable", sceneNodeType.ToString()));
@@ -904,7 +905,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         // SceneDesign for null.
         public static void UpdateApplicationMeshesScale()
         {
-            var data = (ELDENIA.ADK.UI.Services.CDataAccessServiceProvider.Instance.DocumentPort as ELDENIA.ADK.UI.Services.DataAccessPort).DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
+            var data = (ELDENIA.ADK.UI.Services.CDataAccessServiceProvider.Instance.DocumentPort as ELDENIA.ADK.UI.DataAccessPort).DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
             ApplicationMeshesScale = data.Data.SceneDesign.GridSize / (DisplayUnitConversionRate * 10);
         }
 
@@ -982,7 +983,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         // Returns how many centimeters one unit spans. The goto cases chain the steps, so their
         // order matters: Kilometer gives 1000 * 100 = 100000, Mile gives 5280 * 12 * 2.54 =
         // 160934.4, Foot gives 12 * 2.54 = 30.48, Inch gives 2.54, Meter 100 and Millimeter 0.1.
-        // Any other unit, UnitType.Other included, falls to the default and yields 1, so it is
+        // Any other unit, UnitType.Undefined included, falls to the default and yields 1, so it is
         // treated as one centimeter.
         private static double GetReferenceUnitRate( UnitType unit )
         {
@@ -1004,8 +1005,8 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                 // rate instead of resetting it.
                 case UnitType.Mile:
                     rate = MILE_TO_FEET; // to Ft
-                    goto case UnitType.Foot;
-                case UnitType.Foot:
+                    goto case UnitType.Feet;
+                case UnitType.Feet:
                     rate *= FOOT_TO_INCH; // to Inch
                     goto case UnitType.Inch;
                 case UnitType.Inch:

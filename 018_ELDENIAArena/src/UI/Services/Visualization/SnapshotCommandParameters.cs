@@ -20,7 +20,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         /// <summary>
         /// Result for Action == SnapshotAction.Snapshot
         /// </summary>
-        public Bitmap Bitmap;
+        public System.Drawing.Bitmap Bitmap;
         /// <summary>
         /// Файл модели (input)
         /// </summary>

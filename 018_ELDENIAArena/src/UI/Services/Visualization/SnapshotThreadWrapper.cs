@@ -35,7 +35,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         /// <summary>
         /// Результат получаемый из потока
         /// </summary>
-        protected Bitmap m_bmp;
+        protected System.Drawing.Bitmap m_bmp;
 
         /// <summary>
         /// сигнал начала выполнения операции

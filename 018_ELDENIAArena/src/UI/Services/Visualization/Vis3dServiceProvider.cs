@@ -26,7 +26,7 @@ using ELDENIA.Arena.UI.Visualization.Resizers;
 
 namespace ELDENIA.Arena.UI.Services.Visualization
 {
-    [ServiceProvider(ServiceStartup.Default, "ArenaServiceProvider")]
+    [ServiceProvider(ServiceStartup.Auto, new string[] { "ArenaServiceProvider" })]
     public class Vis3dServiceProvider : IPackageService, IDisposable
     {
         private ToolWindowsServiceProvider m_twsp;
@@ -220,7 +220,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             catch (Exception ex) { CReports.ReportError(ex); }
         }
 
-        [MenuItemServiceProviderMethod("View/ViewAll", "View &All Scene", 22000, "ZoomAll", "View All Scene", Shortcut.None, "service.Vis3dServiceProvider.IsApplicationEditMode", "service.Vis3dServiceProvider.IsSceneWindowActive", null, MenuItemMergeType.Merge)]
+        [MenuItemServiceProviderMethod("View/ViewAll", "View &All Scene", 22000, "ZoomAll", "View All Scene", Shortcut.None, "service.Vis3dServiceProvider.IsApplicationEditMode", "service.Vis3dServiceProvider.IsSceneWindowActive", null, MenuItemMergeType.Merge, null, null)]
         public void ViewAllScene(object sender, EventArgs e)
         {
             // This has no window check or try block. Any exception from GetSceneWindowInstance or
@@ -228,7 +228,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             GetSceneWindowInstance().SceneViewManager.ViewAllScene();
         }
 
-        [MenuItemServiceProviderMethod("View/HomeView", "Ho&me View", 23000, "HomeView", "Home View", Shortcut.None, "service.Vis3dServiceProvider.IsWalkThroughEnabled", "service.Vis3dServiceProvider.IsSceneWindowActive", null, MenuItemMergeType.Merge)]
+        [MenuItemServiceProviderMethod("View/HomeView", "Ho&me View", 23000, "HomeView", "Home View", Shortcut.None, "service.Vis3dServiceProvider.IsWalkThroughEnabled", "service.Vis3dServiceProvider.IsSceneWindowActive", null, MenuItemMergeType.Merge, null, null)]
         public void HomeViewHandler(object sender, EventArgs e)
         {
             GetSceneWindowInstance().SceneViewManager.SetHomeViewForPerspectiveCamera();
@@ -251,12 +251,12 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                 // own defaults in place.
                 if (viewManager.DisplayType == SceneWindowDisplayType.Split)
                 {
-                    dlg.SelectedCameraType = CameraType.Orthogonal;
+                    dlg.SelectedCameraType = CameraType.Ortho;
                     dlg.CameraTypeEnabled = true;
                 }
                 else if (viewManager.DisplayType == SceneWindowDisplayType.SingleOrtho)
                 {
-                    dlg.SelectedCameraType = CameraType.Orthogonal;
+                    dlg.SelectedCameraType = CameraType.Ortho;
                     dlg.CameraTypeEnabled = false;
                 }
                 else if (viewManager.DisplayType == SceneWindowDisplayType.SinglePerspective)
@@ -371,7 +371,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         }
 
         [MenuItemServiceProviderMethod("Edit/Delete", "&Delete", 50000, "Delete", "Delete currently selected object", Shortcut.None,
-            "state.Application_CurrentObject.ExplorerValue.IsDeleteEnabled", null, null, MenuItemMergeType.Replace)]
+            "state.Application_CurrentObject.ExplorerValue.IsDeleteEnabled", null, null, MenuItemMergeType.Replace, null, null)]
         public void DeleteObject(object sender, EventArgs e)
         {
             try
@@ -406,7 +406,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         }
 
         [MenuItemServiceProviderMethod("Edit/Rename", "Re&name", 52000, null, "Rename currently selected object", Shortcut.None,
-            "state.Application_CurrentObject.ExplorerValue.IsRenameEnabled", null, null, MenuItemMergeType.Replace)]
+            "state.Application_CurrentObject.ExplorerValue.IsRenameEnabled", null, null, MenuItemMergeType.Replace, null, null)]
         public void RenameObject(object sender, EventArgs e)
         {
             try
@@ -584,7 +584,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                         // A camera qualifies only when it is not orthogonal, and lights never
                         // qualify. Other scene objects qualify only when selected in the editor
                         // explorer.
-                        if (!(sceneObject.Data is ELDENIA.Arena3D.Design.Camera) || ((ELDENIA.Arena3D.Design.Camera)sceneObject.Data).Type != CameraType.Orthogonal)
+                        if (!(sceneObject.Data is ELDENIA.Arena3D.Design.Camera) || ((ELDENIA.Arena3D.Design.Camera)sceneObject.Data).Type != CameraType.Ortho)
                         {
                             if (!(sceneObject.Data is ELDENIA.Arena3D.Design.Light))
                                 enabled = true;
@@ -597,7 +597,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 
         [MenuItemSeparator("View", 24999)]
         [MenuItemServiceProviderMethod("View/FindInScene", "&Find Object in Scene", 25000, null, "Find selected object in Scene window", Shortcut.None, "service.Vis3dServiceProvider.IsFindInSceneCmdEnabled", "service.Vis3dServiceProvider.IsSceneWindowActive", null,
-            MenuItemMergeType.Merge)]
+            MenuItemMergeType.Merge, null, null)]
         public void FindInSceneHandler(object sender, EventArgs e)
         {
             Application_CurrentObject currentObjectState = m_stateService.GetState("Application_CurrentObject") as Application_CurrentObject;
@@ -647,7 +647,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 
 
         [MenuItemServiceProviderMethod("View/OpenLink", "Open &Link", 2001, null, "Open linked object", Shortcut.None, "service.Vis3dServiceProvider.IsOpenLinkObjectEnabled", "service.Vis3dServiceProvider.IsSceneWindowActive", null,
-           MenuItemMergeType.Merge)]
+           MenuItemMergeType.Merge, null, null)]
         public void OpenLinkedObject(object sender, EventArgs e)
         {
             Application_CurrentObject currentObjectState = m_stateService.GetState(typeof(Application_CurrentObject)) as Application_CurrentObject;
@@ -725,7 +725,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         }
 
         [MenuItemServiceProviderMethod("View/SetActiveCamera", "Set Active &View", 26000, null, "Select active camera for perspective view in Scene window",
-        Shortcut.None, "service.Vis3dServiceProvider.IsCamera", "service.Vis3dServiceProvider.IsSceneWindowActive", null, MenuItemMergeType.Merge)]
+        Shortcut.None, "service.Vis3dServiceProvider.IsCamera", "service.Vis3dServiceProvider.IsSceneWindowActive", null, MenuItemMergeType.Merge, null, null)]
         public void SetActiveCamera(object sender, EventArgs e)
         {
             Application_CurrentObject currentObjectState = m_stateService.GetState("Application_CurrentObject") as Application_CurrentObject;
@@ -776,7 +776,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                     switch (win.DisplayType)
                     {
                         case SceneWindowDisplayType.SingleOrtho:
-                            type = CameraType.Orthogonal;
+                            type = CameraType.Ortho;
                             break;
                         case SceneWindowDisplayType.SinglePerspective:
                             type = CameraType.Perspective;

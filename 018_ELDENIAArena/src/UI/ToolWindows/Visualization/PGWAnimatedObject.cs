@@ -14,8 +14,6 @@ using ELDENIA.ADK.UI.States;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.ADK.UI.BusinessClasses;
 using ELDENIA.ADK.UI.Registration;
-using ELDENIA.Arena.UI.Logic;
-using ELDENIA.Arena.UI.ActionHistory;
 
 namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 {

@@ -27,7 +27,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization {
         public PGWCamera(ELDENIA.Arena.Logic.BCCamera bcObj, bool readOnly) : base(bcObj, readOnly) {
             // Orthographic cameras show only Width and the 2D target. Perspective cameras show
             // clipping, FOV and the 3D target. Rotation is hidden for both.
-            if (this.Data.Type == CameraType.Orthographic) {
+            if (this.Data.Type == CameraType.Ortho) {
                 this.PropertyDescriptors[PROPERTY_FAR].HideFlag = true;
                 this.PropertyDescriptors[PROPERTY_NEAR].HideFlag = true;
                 this.PropertyDescriptors[PROPERTY_FOV].HideFlag = true;

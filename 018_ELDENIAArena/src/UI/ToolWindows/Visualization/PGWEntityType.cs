@@ -6,7 +6,6 @@ using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.ADK.UI.BusinessClasses;
 using ELDENIA.ADK.UI.Registration;
-using ELDENIA.Arena.UI.ActionHistory;
 using ELDENIA.Arena.Logic;
 
 namespace ELDENIA.Arena.UI.ToolWindows.Visualization

@@ -8,7 +8,6 @@ using ELDENIA.ADK.UI.Services;
 using ELDENIA.ADK.UI.States;
 using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.Arena.Logic;
-using ELDENIA.Arena.Logic.Visualization;
 using ELDENIA.Arena.UI.Services.Visualization;
 using ELDENIA.Arena.UI.TypeConverters;
 using ELDENIA.Arena.UI.Visualization;

@@ -1,5 +1,4 @@
 using System.ComponentModel;
-using ELDENIA.Arena.UI.Resources;
 using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.BusinessClasses;

@@ -72,7 +72,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
       EnableBackSettings( this.Data.BackType );
 
       // A Unitless base unit makes DisplayUnits read-only, because no conversion rate applies.
-      if( this.Data.BaseUnit == UnitType.Unitless )
+      if( this.Data.BaseUnit == UnitType.Undefined )
         this.PropertyDescriptors[ PROPERTY_DISPLAY_UNITS ].ReadOnlyFlag = true;
     }
 
@@ -132,13 +132,13 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
       {
         case BackType.None:
         case BackType.Gradient:
-        case BackType.SolidColor:
+        case BackType.UserColor:
           this.PropertyDescriptors[ PROPERTY_BACK_FILE_IMAGE ].HideFlag = true;
           this.PropertyDescriptors[ PROPERTY_BACK_SPHERE_PERCENT ].HideFlag = true;
           this.PropertyDescriptors[ PROPERTY_BACK_TEXTURE_PERCENT ].HideFlag = true;
           break;
 
-        case BackType.Texture:
+        case BackType.UserTexture:
           this.PropertyDescriptors[ PROPERTY_BACK_FILE_IMAGE ].HideFlag = false;
           this.PropertyDescriptors[ PROPERTY_BACK_SPHERE_PERCENT ].HideFlag = false;
           this.PropertyDescriptors[ PROPERTY_BACK_TEXTURE_PERCENT ].HideFlag = false;
@@ -324,7 +324,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 
     [Category( "Background" )]
     [LibraryFileConverterParameters(
-      ELDENIA.Arena3D.Design.ResourceType.Image, true, ".png", ".bmp", ".jpg", ".jpeg" )]
+      ELDENIA.Arena3D.Design.ResourceType.Bitmap, true, ".png", ".bmp", ".jpg", ".jpeg" )]
     [TypeConverter( typeof( LibraryFileConverter ) )]
 
     public String BackImageFile
@@ -383,7 +383,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         else if( value == "<Browse library...>" )
         {
           LibraryBrowserDialog libraryBrowserDlg =
-            new LibraryBrowserDialog( ELDENIA.Arena3D.Design.ResourceType.Image );
+            new LibraryBrowserDialog( ELDENIA.Arena3D.Design.ResourceType.Bitmap );
 
           if( libraryBrowserDlg.ShowDialog() == DialogResult.OK )
           {
@@ -488,8 +488,8 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 
     [Category( "Measurement" )]
     [TypeConverter( typeof( CustomEnumConverter ) )]
-    [TypeConverterItems( UnitType.Unitless, UnitType.Millimeters, UnitType.Centimeters,
-      UnitType.Meters, UnitType.Inches, UnitType.Feet, UnitType.Yards )]
+    [TypeConverterItems( UnitType.Undefined, UnitType.Millimeter, UnitType.Centimeter,
+      UnitType.Meter, UnitType.Inch, UnitType.Feet )]
     [TypeConverterResource( "ELDENIA.Arena.UI.Visualization.BusinessClasses.SceneUnitTypeEnumValues", typeof( PGWScene ) )]
 
     public UnitType BaseUnits
@@ -502,10 +502,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
       {
         bool cancel = false;
 
-        if( value != UnitType.Unitless && Data.BaseUnit != UnitType.Unitless )
+        if( value != UnitType.Undefined && Data.BaseUnit != UnitType.Undefined )
         {
           // All this hoopla is not required if no previous scene entities were not added
-          // (The Scene.BaseUnit default value is UnitType.Unitless)
+          // (The Scene.BaseUnit default value is UnitType.Undefined)
           var infoString =
             "Changing the 3D Engine Units can be performed" +
             " with or without (recommended) re-scaling existing scene objects. The" +
@@ -513,7 +513,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
             " press OK or press Cancel to abort conversion.";
 
           DialogResult result = InfoFormWithCheckBox.ReportInfo( infoString,
-            "Re-scale all user defined scene objects", InfoFormButtons.OkCancel,
+            "Re-scale all user defined scene objects", InfoFormButtons.bOkCancel,
             ReportIcon.Question, ref cancel );
 
           if( result == DialogResult.Cancel )
@@ -546,7 +546,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 
               // DisplayUnits stays editable only while a real base unit is set. Its list offers no
               // Unitless entry.
-              this.PropertyDescriptors[ PROPERTY_DISPLAY_UNITS ].ReadOnlyFlag = ( value == UnitType.Unitless );
+              this.PropertyDescriptors[ PROPERTY_DISPLAY_UNITS ].ReadOnlyFlag = ( value == UnitType.Undefined );
 
               try {
                 StatusBarServiceProvider.Instance.BeginBusyStatus();
@@ -578,7 +578,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
               scene.BaseUnit = oldVal;
               scene.DisplayUnit = oldVal;
 
-              this.PropertyDescriptors[ PROPERTY_DISPLAY_UNITS ].ReadOnlyFlag = ( oldVal == UnitType.Unitless );
+              this.PropertyDescriptors[ PROPERTY_DISPLAY_UNITS ].ReadOnlyFlag = ( oldVal == UnitType.Undefined );
 
               try {
                 StatusBarServiceProvider.Instance.BeginBusyStatus();
@@ -647,8 +647,8 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
     [Category( "Measurement" )]
     [TypeConverter( typeof( CustomEnumConverter ) )]
     // the default is undefined
-    [TypeConverterItems( UnitType.Millimeters, UnitType.Centimeters,
-      UnitType.Meters, UnitType.Inches, UnitType.Feet, UnitType.Yards )]
+    [TypeConverterItems( UnitType.Millimeter, UnitType.Centimeter,
+      UnitType.Meter, UnitType.Inch, UnitType.Feet )]
     [TypeConverterResource( "ELDENIA.Arena.UI.Visualization.BusinessClasses.SceneUnitTypeEnumValues", typeof( PGWScene ) )]
     public UnitType DisplayUnits
     {

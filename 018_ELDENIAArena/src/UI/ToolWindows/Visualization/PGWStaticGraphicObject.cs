@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.IO;
 using System.ComponentModel;
 using System.Windows.Forms.Design;
@@ -12,6 +13,7 @@ using ELDENIA.Arena.UI.Dialogs.Visualization;
 using ELDENIA.Arena.UI.Services.Visualization;
 using ELDENIA.Arena.UI.Visualization;
 using ELDENIA.Arena.UI.Visualization.Dialogs;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 {
@@ -35,7 +37,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         {
             // Only one file property and one size property is visible at a time. A 2D image gets
             // TwoDFile and Size2D, and a 3D image gets ThreeDFile and Size.
-            var is2D = (Data.Type == ResourceType.StaticGraphics2D);
+            var is2D = (Data.Type == ResourceType.Bitmap);
             PropertyDescriptors[PROPERTY_2DFILE].HideFlag = !is2D;
             PropertyDescriptors[PROPERTY_3DFILE].HideFlag = is2D;
             PropertyDescriptors[PROPERTY_SIZE_2D].HideFlag = !is2D;
@@ -52,7 +54,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         {
             get
             {
-                return (Data.Type != ResourceType.StaticGraphics2D ? "3D_Image.htm" : "2D_Image.htm");
+                return (Data.Type != ResourceType.Bitmap ? "3D_Image.htm" : "2D_Image.htm");
             }
         }
         #endregion
@@ -144,7 +146,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         protected override MeshSizeInfo GetMeshSizeInfo()
         {
             MeshSizeInfo msi = null;
-            if (Data.Type == ResourceType.StaticGraphics3D && Data.Element is ELDENIA.Arena3D.Design.Mesh)
+            if (Data.Type == ResourceType.Mesh && Data.Element is ELDENIA.Arena3D.Design.Mesh)
             {
                 Mesh m = Data.Element as Mesh;
                 if (m != null)
@@ -162,7 +164,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         protected Vector2D GetTextureSize(double scale)
         {
             Vector2D textureSize = Vector2D.Empty;
-            if (Data.Type == ResourceType.StaticGraphics2D && Data.Element is ELDENIA.Arena3D.Design.Bitmap)
+            if (Data.Type == ResourceType.Bitmap && Data.Element is ELDENIA.Arena3D.Design.Bitmap)
             {
                 Bitmap bitmap = Data.Element as Bitmap;
                 if (bitmap != null)
@@ -391,14 +393,14 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                 {
                     switch (Data.Type)
                     {
-                        case ResourceType.StaticGraphics2D:
+                        case ResourceType.Bitmap:
                             Bitmap bitmap = (Bitmap)Data.Element;
                             if (bitmap.ResourceFile != null)
                             {
                                 return bitmap.ResourceFile.Name;
                             }
                             break;
-                        case ResourceType.StaticGraphics3D:
+                        case ResourceType.Mesh:
                             Mesh mesh = (Mesh)Data.Element;
                             if (mesh.ResourceFile != null)
                             {
@@ -421,10 +423,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                     {
                         switch (Data.Type)
                         {
-                            case ResourceType.StaticGraphics2D:
+                            case ResourceType.Bitmap:
                                 fd = new TwoDimensionalImageFileNameEditor();
                                 break;
-                            case ResourceType.StaticGraphics3D:
+                            case ResourceType.Mesh:
                                 fd = new ThreeDimensionalImageFileNameEditor();
                                 break;
                         }
@@ -440,7 +442,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                     // type, at scale 1.
                     if (String.IsNullOrEmpty(value))
                     {
-                        ActionFileSet(GraphicResourceProvider.GetApplicationResourceFileIdByType(Data.Type == ResourceType.StaticGraphics3D ?
+                        ActionFileSet(GraphicResourceProvider.GetApplicationResourceFileIdByType(Data.Type == ResourceType.Mesh ?
                             ApplicationGraphicResourceType.Static3D : ApplicationGraphicResourceType.Static2D), 1);
                     }
                     else
@@ -453,7 +455,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                         string fileExtesion = f.Extension.ToLower();
                         // 3D objects accept mesh or bitmap extensions, and 2D objects accept only
                         // bitmap extensions.
-                        if (Data.Type != ResourceType.StaticGraphics3D || !GraphicResourceProvider.MESH_EXTENSIONS_SUPPORTED.Any<string>(s => (fileExtesion == s)))
+                        if (Data.Type != ResourceType.Mesh || !GraphicResourceProvider.MESH_EXTENSIONS_SUPPORTED.Any<string>(s => (fileExtesion == s)))
                         {
                             if (!GraphicResourceProvider.BITMAP_EXTENSIONS_SUPPORTED.Any<string>(s => (fileExtesion == s)))
                             {
@@ -538,9 +540,9 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         /// </summary>
         public void ActionFileSet(string newResFileID, double newScale)
         {
-            string oldResFileID = (Data.Type == ResourceType.StaticGraphics3D ? ((Mesh)Data.Element).ResourceFileID : ((Bitmap)Data.Element).ResourceFileID);
+            string oldResFileID = (Data.Type == ResourceType.Mesh ? ((Mesh)Data.Element).ResourceFileID : ((Bitmap)Data.Element).ResourceFileID);
             double oldScale = Data.Scale;
-            double oldElementScale = (Data.Type == ResourceType.StaticGraphics3D ? ((Mesh)Data.Element).Scale : 0);
+            double oldElementScale = (Data.Type == ResourceType.Mesh ? ((Mesh)Data.Element).Scale : 0);
 			ActionHistoryPath path = GetRootPath();
             History.DoAction(
                 delegate(ActionState s)
@@ -560,7 +562,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                         catch { }                        
                         if (resFile != null)
                         {
-                            if (sgo.Type == ResourceType.StaticGraphics3D)
+                            if (sgo.Type == ResourceType.Mesh)
                             {
                                 ((Mesh)sgo.Element).ResourceFile = resFile;
                                 ((Mesh)sgo.Element).Scale = 1;
@@ -591,7 +593,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                         catch { }
                         if (resFile != null)
                         {
-                            if (sgo.Type == ResourceType.StaticGraphics3D)
+                            if (sgo.Type == ResourceType.Mesh)
                             {
                                 ((Mesh)sgo.Element).ResourceFile = resFile;
                                 ((Mesh)sgo.Element).Scale = oldElementScale;
@@ -617,7 +619,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         /// </summary>
         [TypeConverter(typeof(LibraryFileConverter))]
 		[Category("Basic")]
-        [LibraryFileConverterParameters(Arena3D.Design.ResourceType.StaticGraphics2D, true, new string[] { ".png", ".bmp", ".jpg", ".jpeg" })]
+        [LibraryFileConverterParameters(Arena3D.Design.ResourceType.Bitmap, true, new string[] { ".png", ".bmp", ".jpg", ".jpeg" })]
         public string TwoDFile
         {
             get { return this.File; }
@@ -626,7 +628,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 
         [TypeConverter(typeof(LibraryFileConverter))]
 		[Category("Basic")]
-        [LibraryFileConverterParameters(Arena3D.Design.ResourceType.StaticGraphics3D, true, new string[0])]
+        [LibraryFileConverterParameters(Arena3D.Design.ResourceType.Mesh, true, new string[0])]
         public string ThreeDFile
         {
             get { return this.File; }

@@ -3,7 +3,6 @@ using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.BusinessClasses;
 using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.ADK.UI.Registration;
-using ELDENIA.Arena.UI.DataProperties;
 using ELDENIA.Arena.Logic;
 using ELDENIA.Arena3D.Design;
 

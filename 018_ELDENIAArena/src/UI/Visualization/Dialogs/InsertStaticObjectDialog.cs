@@ -125,13 +125,13 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
                                 m_file = new FileInfo(resId);
                                 break;
                             case "R":
-                                var scenebc = (ELDENIA.ADK.UI.Services.DataAccessPort)
+                                var scenebc = (ELDENIA.ADK.UI.DataAccessPort)
                                                CDataAccessServiceProvider.Instance.DocumentPort;
                                 var scenePath = scenebc.DocumentRoot;
                                 m_ResourceFileTemporary = (ResourceFile)scenePath.GetObjectByID(resId);
                                 break;
                             case "S":
-                                var spbc = (ELDENIA.ADK.UI.Services.DataAccessPort) CDataAccessServiceProvider.Instance.DocumentPort;
+                                var spbc = (ELDENIA.ADK.UI.DataAccessPort) CDataAccessServiceProvider.Instance.DocumentPort;
                                 var sharedPath = spbc.DocumentRoot;
                                 var ss = (SceneNodeState)sharedPath.GetObjectByID(resId);
                                 m_ResourceFileTemporary = ss.Mesh.ResourceFile;
@@ -193,7 +193,7 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
                 }
                 if (action.HasFlag(SnapshotAction.Dependecies))
                 {
-                    resInfo.Dependencies = EnumerableExtensions.Transform<ResourceDependency, String>(m_libraryRes.Dependencies, item => item.Name);
+                    resInfo.Dependencies = EnumerableExtensions.Transform<ResourceDependency, String>(m_libraryRes.Dependencies.Cast<ResourceDependency>(), item => item.Name);
                 }
             }
 
@@ -256,9 +256,9 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
             String unitName;
             // With unknown base units, the only entry is a disabled "None". m_UnitsDict stays
             // empty, so SelectedUnit returns None.
-            if (this.BaseUnits == UnitType.None)
+            if (this.BaseUnits == UnitType.Undefined)
             {
-                String unitEnumName = UnitType.None.ToString();
+                String unitEnumName = UnitType.Undefined.ToString();
                 if (rmgr != null)
                 {
                     try
@@ -284,7 +284,7 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
                 var values = System.Enum.GetValues(typeof (UnitType));
                 foreach (UnitType unit in values)
                 {
-                    if (unit == UnitType.None) continue;
+                    if (unit == UnitType.Undefined) continue;
 
                     String unitEnumName = unit.ToString();
                     if (rmgr != null)
@@ -315,10 +315,10 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
 
             txtName.Text = m_previewInfo.FileName;
 
-            if (m_previewInfo.ResourceType == ResourceType.Model)
+            if (m_previewInfo.ResourceType == ResourceType.Mesh)
             {
                 var units = m_previewInfo.Units;
-                if (units != ELDENIA.Arena3D.Design.UnitType.None)
+                if (units != ELDENIA.Arena3D.Design.UnitType.Undefined)
                 {
                     var unitTag = units.ToString();
                     // The preview's own units override the base units. The first item whose
@@ -358,7 +358,7 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
                 pictureBox.Image = m_previewInfo.Thumbnail;
             
             }
-            else if (m_previewInfo.ResourceType == ResourceType.Image)
+            else if (m_previewInfo.ResourceType == ResourceType.Bitmap)
             {
                 var thumbnail = m_previewInfo.Thumbnail;
 
@@ -406,14 +406,14 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
                     UnitType seledcedValue = this.SelectedUnit;
                     // The unit conversion applies only when the base units are known and the user
                     // picked different ones.
-                    if (this.BaseUnits != UnitType.None && this.BaseUnits != seledcedValue)
+                    if (this.BaseUnits != UnitType.Undefined && this.BaseUnits != seledcedValue)
                     {
                         scale = GraphicResourceProvider.GetUnitConversionRate(this.BaseUnits, seledcedValue);
                     }
 
                     // Images get an extra factor of 10. With m_Scale 2 and a conversion rate of
                     // 0.01, a model gets 0.02 and an image 0.2.
-                    if (ResourceFile.Type == ResourceType.Image)
+                    if (ResourceFile.Type == ResourceType.Bitmap)
                     {
                         return m_Scale*scale*10;
                     }
@@ -437,7 +437,7 @@ namespace ELDENIA.Arena.UI.Visualization.Dialogs
                 // The unit is looked up by its display text. Text missing from m_UnitsDict yields
                 // None.
                 String value = comboUnits.Text;
-                UnitType unit = UnitType.None;
+                UnitType unit = UnitType.Undefined;
 
                 if (m_UnitsDict.ContainsKey(value))
                 {

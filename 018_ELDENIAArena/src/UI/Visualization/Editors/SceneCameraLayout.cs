@@ -107,7 +107,7 @@ namespace ELDENIA.Arena.UI.Visualization.Editors
                 {
                     keyPrefix = (m_control.Name + ("_" + ORTHO_CAMERA));
                     m_sceneDataObject.AddActiveOrthoCamera();
-                    m_sceneDataObject.ActiveOrthoCamera.Type = CameraType.Orthographic;
+                    m_sceneDataObject.ActiveOrthoCamera.Type = CameraType.Ortho;
                     // The camera name is the prefix without the trailing underscore, for example
                     // "Scene1_ORTHO".
                     m_sceneDataObject.ActiveOrthoCamera.Name = keyPrefix;

@@ -151,7 +151,7 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
         {
             // The mesh's Owner must be a SceneNodeState. Its Name becomes the state key, so two
             // meshes with the same state name make Dictionary.Add throw.
-            SceneNodeState state = (SceneNodeState)(meshElem.Owner);
+            ELDENIA.Arena3D.Design.SceneNodeState state = (ELDENIA.Arena3D.Design.SceneNodeState)(meshElem.Owner);
             // The index returned by AddMeshWithRestriction is written back to the mesh, so
             // StartAnimation(batch, SceneNodeState) can find the same mesh later.
             meshElem.Index = AddMeshWithRestriction(meshElem, isOnlyInEditModeVisible, batch);
@@ -433,7 +433,7 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
             batch.AddCommand(this, cCommandSetMeshAnimation);
         }
 
-        public void StartAnimation(Batch batch, SceneNodeState animationState)
+        public void StartAnimation(Batch batch, ELDENIA.Arena3D.Design.SceneNodeState animationState)
         {
             StartAnimation(batch, animationState.Mesh.Index, animationState.Mesh.Animation);
         }

@@ -11,6 +11,7 @@ using ELDENIA.Arena.Platform.Definitions;
 using ELDENIA.Arena.UI.Common.Constants;
 using System.Windows.Forms;
 using ELDENIA.Arena.UI.Services.Visualization;
+using EngineLibrary;
 #endregion
 
 namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic

@@ -182,7 +182,7 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
         }
 
 
-        protected int AddMesh(CStreamObject streamObject, Vector position, Vector rotation, Vector scale, bool isOnlyEditStateVisible, bool ignoreInBoundingBox = false)
+        protected int AddMesh(CStreamObject streamObject, Vector position, Vector rotation, Vector scale, bool isOnlyEditStateVisible = false, bool ignoreInBoundingBox = false)
         {
             // A fully transparent black color is sent when no color is given.
             return AddMesh(streamObject, position, rotation, scale, Color.FromArgb(0, 0, 0, 0), isOnlyEditStateVisible, ignoreInBoundingBox);
@@ -1318,7 +1318,7 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
             {
                 CCommandHideNodeAfterMilliseconds command = new CCommandHideNodeAfterMilliseconds();
                 command.nodeID = this.m_nodeID;
-                command.nOfMilliseconds = numberOfMilliseconds;
+                command.nOfMilliseconds = (int)numberOfMilliseconds;
                 batch.AddCommand(this, command);
             }
 

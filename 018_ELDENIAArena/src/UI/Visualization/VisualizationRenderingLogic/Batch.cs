@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using ELDENIA.Visualization.VisualModel;
 using VisCore.XMLSerializer;
 using EngineLibrary;
 
@@ -76,6 +75,30 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
                     return null;
 
                 return m_result;
+            }
+        }
+
+        /// <summary>
+        /// The value of the one query command of the last batch: two vectors as a Vector array, a
+        /// bitmap, or an int; null when the batch returned none.
+        /// </summary>
+        public object SingleResult
+        {
+            get
+            {
+                List<CCommandResult> results = Result;
+                if (results == null)
+                    return null;
+                foreach (CCommandResult result in results)
+                {
+                    if (result is CCommandResultTwoVectors)
+                        return new ELDENIA.Arena3D.Design.Vector[] { ((CCommandResultTwoVectors)result).Vect1, ((CCommandResultTwoVectors)result).Vect2 };
+                    if (result is CCommandResultBitmapData)
+                        return ((CCommandResultBitmapData)result).Bitmap;
+                    if (result is CCommandResultInt)
+                        return ((CCommandResultInt)result).Value;
+                }
+                return null;
             }
         }
 

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using verDeviceType = Arena.VisImp.verDeviceType;
 using ELDENIA.Arena3D.Design;
 using ELDENIA.Arena.UI.Services.Visualization;
 using System.Drawing.Design;
@@ -11,6 +10,7 @@ using ELDENIA.Arena.UI.CommandsAndActions;
 using ELDENIA.DataStore.Common.AccessLayer;
 using ELDENIA.DataStore.Common.DataStorage;
 using ELDENIA.DataStore.Common.Base;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
 {

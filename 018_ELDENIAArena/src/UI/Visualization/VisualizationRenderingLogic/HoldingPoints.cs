@@ -10,6 +10,7 @@ using ELDENIA.Arena.UI.ToolWindows.Visualization;
 using ELDENIA.Logging;
 using ELDENIA.ADK.UI.States;
 using ELDENIA.Arena.UI.Editors;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
 {

@@ -11,6 +11,7 @@ using System.Windows.Forms;
 using ELDENIA.Arena.UI;
 using ELDENIA.Arena.UI.Properties;
 using ELDENIA.Arena.UI.Native3D;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
 {

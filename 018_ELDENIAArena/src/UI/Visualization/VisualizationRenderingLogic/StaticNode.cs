@@ -1,6 +1,7 @@
 using ELDENIA.Arena.UI.Services.Visualization;
 using ELDENIA.Arena3D.Design;
 using System;
+using EngineLibrary;
 
 namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
 {
@@ -50,7 +51,7 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
 
         }
 
-        public override void Create(Services.Visualization.Batch batch)
+        public override void Create(Batch batch)
         {
             CreateNode(batch);
 

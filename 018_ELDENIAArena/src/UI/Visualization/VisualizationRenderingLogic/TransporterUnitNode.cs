@@ -1,6 +1,7 @@
 namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
 {
     using TorvaZa.VisManaged;
+    using EngineLibrary;
 
     /// <summary>
     /// Marks the class with the RLClass attribute, so the rendering logic can pick up this node

@@ -1,0 +1,49 @@
+using System;
+using ELDENIA.ADK.UI;
+using ELDENIA.ADK.UI.BusinessClasses;
+using ELDENIA.ADK.UI.Registration;
+using ELDENIA.Arena3D.Design;
+using ELDENIA.DataStore.Engine;
+
+namespace ELDENIA.Arena.Logic
+{
+    /// <summary>
+    /// The scene of a visualization in the explorer; the scene window is its editor.
+    /// </summary>
+    [BusinessClass("ELDENIA.Arena3D.Design.Scene")]
+    public class BCScene : BCExplorerBase
+    {
+        public BCScene(Scene obj)
+            : this(new DataMemberInfo(obj))
+        {
+        }
+
+        public BCScene(DataMemberInfo data)
+            : base(data.Data)
+        {
+        }
+
+        public new Scene Data
+        {
+            get { return (Scene)UnderlyingData; }
+        }
+
+        /// <summary>
+        /// The scene's name in the explorer: that of its explorer root (the scene data has no name).
+        /// </summary>
+        public override string Name
+        {
+            get { return BCSceneRoot.UI_NAME; }
+        }
+
+        public override string IconKey
+        {
+            get { return "scene"; }
+        }
+
+        public override IMember ParentData
+        {
+            get { return Data.Owner as IMember; }
+        }
+    }
+}

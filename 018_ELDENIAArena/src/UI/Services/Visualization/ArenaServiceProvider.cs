@@ -1,0 +1,181 @@
+using System;
+using System.Collections.Generic;
+using ELDENIA.ADK.UI.Registration;
+using ELDENIA.Arena.SimanDataProvider;
+
+namespace ELDENIA.Arena.UI.Services.Visualization
+{
+	/// <summary>
+	/// The simulation service of the package: the engine that feeds the animation (a live run on the
+	/// simulation program or a playback file), whether a run is going on, and the names of the model's
+	/// objects that scene objects bind to. The model's lists come from the simulation program's
+	/// visualization object (list ids are SimanObjectSpace values); for a playback file, from the
+	/// tables the file declares.
+	/// </summary>
+	[ServiceProvider(ServiceStartup.Auto)]
+	public class ArenaServiceProvider : IDisposable
+	{
+		private static ArenaServiceProvider m_instance;
+
+		private SimulationEngine m_engine;
+		private RunReplication m_replicationState = RunReplication.Initialized;
+		private bool m_stopInProgress;
+
+		public ArenaServiceProvider()
+		{
+			m_instance = this;
+		}
+
+		public static ArenaServiceProvider Instance
+		{
+			get { return m_instance; }
+		}
+
+		/// <summary>
+		/// The engine of the current run; null when nothing runs. Setting a new engine closes none:
+		/// the caller that started it closes it.
+		/// </summary>
+		public SimulationEngine Engine
+		{
+			get { return m_engine; }
+			set
+			{
+				if (m_engine != null)
+					m_engine.RunReplicationChanged -= Engine_RunReplicationChanged;
+				m_engine = value;
+				m_replicationState = RunReplication.Initialized;
+				if (m_engine != null)
+					m_engine.RunReplicationChanged += Engine_RunReplicationChanged;
+			}
+		}
+
+		/// <summary>
+		/// The model of a live run; null for a playback file or when nothing runs.
+		/// </summary>
+		public IModel Model
+		{
+			get
+			{
+				ArenaEngine engine = m_engine as ArenaEngine;
+				return engine != null ? engine.Model : null;
+			}
+		}
+
+		public bool IsSimulationStopInProgress
+		{
+			get { return m_stopInProgress; }
+		}
+
+		public bool IsSimulationStopped()
+		{
+			return m_engine == null || m_engine.RunMode == RunMode.Stopped;
+		}
+
+		public bool IsSimulationCompleted()
+		{
+			return m_engine != null && m_replicationState == RunReplication.Completed;
+		}
+
+		/// <summary>
+		/// The Run/End menu handler: stops the run and lets the engine go.
+		/// </summary>
+		public void StopSimulationWithMenuHandler(object sender, EventArgs e)
+		{
+			StopEngine();
+		}
+
+		/// <summary>
+		/// Ends the run without asking, when the scene window closes.
+		/// </summary>
+		public void KillSimulatioOnClosing()
+		{
+			StopEngine();
+		}
+
+		private void StopEngine()
+		{
+			if (m_engine == null)
+				return;
+			m_stopInProgress = true;
+			try
+			{
+				SimulationEngine engine = m_engine;
+				engine.Stop();
+				engine.Close();
+				Engine = null;
+			}
+			finally
+			{
+				m_stopInProgress = false;
+			}
+		}
+
+		/// <summary>
+		/// Names of the model's objects of one kind; empty when there is no model.
+		/// </summary>
+		public List<string> GetSimanObjectNameList(SimanObjectSpace space)
+		{
+			List<string> names = new List<string>();
+			ArenaEngine arenaEngine = m_engine as ArenaEngine;
+			if (arenaEngine != null)
+			{
+				VisualizationObject vis = arenaEngine.ArenaObject.GetVisualization(arenaEngine.Model);
+				string[] list = vis.GetSimanObjects((int)space);
+				if (list != null)
+					names.AddRange(list);
+				return names;
+			}
+			if (m_engine != null)
+			{
+				RuntimeState state = m_engine.State;
+				switch (space)
+				{
+					case SimanObjectSpace.PicturesList:
+						names.AddRange(state.Pictures.Values);
+						break;
+					case SimanObjectSpace.QueuesList:
+						foreach (Queue q in state.Queues.Values) names.Add(q.Name);
+						break;
+					case SimanObjectSpace.StoragesList:
+						foreach (Storage s in state.Storages.Values) names.Add(s.Name);
+						break;
+					case SimanObjectSpace.ResourcesList:
+						foreach (Resource r in state.Resources.Values) names.Add(r.Name);
+						break;
+					case SimanObjectSpace.StationsList:
+						foreach (Station s in state.Stations.Values) names.Add(s.Name);
+						break;
+				}
+			}
+			return names;
+		}
+
+		/// <summary>
+		/// The model's objects of one kind, with their properties; empty when there is no live model.
+		/// </summary>
+		public IList<ISimanObject> GetSimanObjectsList(SimanObjectSpace space)
+		{
+			List<ISimanObject> list = new List<ISimanObject>();
+			ArenaEngine arenaEngine = m_engine as ArenaEngine;
+			if (arenaEngine != null)
+			{
+				ISimanObjects objects = arenaEngine.ArenaObject.GetVisualization(arenaEngine.Model).SimanObjects;
+				int count = objects.Count((int)space);
+				for (int i = 0; i < count; i++)
+					list.Add(objects[(int)space, i]);
+			}
+			return list;
+		}
+
+		private void Engine_RunReplicationChanged(SimulationEngine sender, RunReplication state)
+		{
+			m_replicationState = state;
+		}
+
+		public void Dispose()
+		{
+			if (m_instance == this)
+				m_instance = null;
+		}
+	}
+}

@@ -1,0 +1,86 @@
+using System.Drawing;
+using System.Linq;
+using System.Windows.Forms;
+using ELDENIA.ADK.UI;
+using ELDENIA.ADK.UI.Editors;
+using ELDENIA.ADK.UI.Registration;
+using ELDENIA.ADK.UI.Services;
+using ELDENIA.Arena.Logic;
+using ELDENIA.Arena.UI.Visualization;
+using ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic;
+using ELDENIA.Arena3D.Design;
+using EngineLibrary;
+using Xunit;
+
+namespace ELDENIA.Arena.UI.Tests
+{
+	[Collection("Shell")]
+	public class SceneWindowTests
+	{
+		private readonly ShellFixture m_shell;
+
+		public SceneWindowTests(ShellFixture shell)
+		{
+			m_shell = shell;
+		}
+
+		/// <summary>Jobs 1.17 and 1.18: a new "3D" document gets a scene with its lights, and the scene window's object
+		/// manager builds that scene on the engine control.</summary>
+		[Fact]
+		public void ANew3DDocumentsSceneIsBuiltOnTheEngine()
+		{
+		    BCVisualization bc = BCVisualization2.CreateDocument("3D");
+		    Scene scene = bc.Data.SceneDesign;
+		    Assert.NotNull(scene);
+		    Assert.Equal(3, scene.Lights.Count);
+		    scene.Stations.Add().Name = "Entrance";
+
+		    using (EngineLibraryControl engine = new EngineLibraryControl())
+		    {
+		        Batch.InitBatch(engine);
+		        Assert.True(engine.InitializeEngine(Color.White));
+		        SceneObjectManager som = new SceneObjectManager(engine, scene);
+		        som.PreBuildEditorScene();
+		        som.BuildEditorScene();
+
+		        Assert.Equal(4, som.GetBClasses().Length);
+		        Assert.Equal(3, som.GetLights().Length);
+		        BCSceneObjectBase station = som.GetLocations().Single();
+		        Assert.Same(station, som.GetBClass(scene.Stations[0].ID));
+		        Assert.Same(station, som.GetBClass(station.GetEngID()));
+		        Assert.True(engine.Scene.Nodes.ContainsKey(station.GetEngID()));
+
+		        som.RemoveObject(scene.Stations[0].ID);
+		        Assert.False(som.Contains(scene.Stations[0].ID));
+		        Assert.False(engine.Scene.Nodes.ContainsKey(station.GetEngID()));
+		    }
+		}
+
+		/// <summary>Jobs 1.17 and 1.18: a new "3D" visualization opens its scene in the scene window, which builds the
+		/// scene (lights, a station) on the engine control.</summary>
+		[Fact]
+		public void ANew3DVisualizationOpensItsSceneWindow()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			bc.Data.SceneDesign.Stations.Add().Name = "Entrance";
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Bank.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			try
+			{
+				SceneWindow window = EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign) as SceneWindow;
+				Assert.NotNull(window);
+				for (int i = 0; i < 20; i++)
+					Application.DoEvents();
+				// The three lights, the station, and the active perspective and top cameras of the views.
+				Assert.Equal(6, window.SceneObjectManager.GetBClasses().Length);
+				EngineLibraryControl engine = window.GetEngineLibraryControl();
+				Assert.True(engine.Scene.Nodes.Count >= 4, "nodes " + engine.Scene.Nodes.Count + ", batches " + engine.BatchCount + ", visible " + window.Visible);
+				window.Close();
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+	}
+}
