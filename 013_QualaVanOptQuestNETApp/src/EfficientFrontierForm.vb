@@ -20,6 +20,11 @@ Public Class EfficientFrontierForm
         MdiParent = parent
         m_Problem = problem
         m_Opt = opt
+        ' The explorer's ResizeForms has no case for this form, so it takes the size of the work area here
+        ' and covers the node forms shown before it.
+        For Each c As Control In parent.Controls
+            If TypeOf c Is MdiClient Then Me.Size = c.ClientSize
+        Next
     End Sub
 
     Private Sub InitializeComponent()
