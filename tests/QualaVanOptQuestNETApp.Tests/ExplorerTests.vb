@@ -3,8 +3,12 @@ Imports System.Windows.Forms
 ' Jobs of the explorer window, run through its menus on a new study of the stand-in's model.
 Public Class ExplorerTests
 
+    ' The explorer's config file goes to the local application data folder, here a folder of the test.
+    Private Shared ReadOnly s_data As String = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N"))
+
     ' File > New: the study of the open model, in the explorer's tree.
     Private Shared Function NewStudy() As StudyExplorer
+        Environment.SetEnvironmentVariable("XDG_DATA_HOME", s_data)
         Dim explorer As New StudyExplorer()
         Assert.Empty(Answering(DialogResult.No, Sub()
                                                     explorer.Show()
@@ -15,6 +19,7 @@ Public Class ExplorerTests
 
     Private Shared Sub Close(ByVal explorer As StudyExplorer)
         Answering(DialogResult.No, Sub() explorer.Close())
+        If Directory.Exists(s_data) Then Directory.Delete(s_data, True)
     End Sub
 
     <Fact>
@@ -101,8 +106,6 @@ Public Class ExplorerTests
 
     <Fact>
     Public Sub Job216_ExitAsksToSaveAndRestoresTheModelsRunSettings()
-        Dim data As String = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N"))
-        Environment.SetEnvironmentVariable("XDG_DATA_HOME", data)
         Dim model As Object = CType(GetObject("", "Arena.Application"), Arena.Application).ActiveModel
         model.RunInFullScreenMode = True
         Dim explorer As StudyExplorer = NewStudy()
@@ -118,7 +121,7 @@ Public Class ExplorerTests
         OptFile.ReadConfigFile(settings)
         Assert.Equal(900, settings.WindowBounds.Width)
         model.RunInFullScreenMode = False
-        Directory.Delete(data, True)
+        Directory.Delete(s_data, True)
     End Sub
 
 End Class
