@@ -211,7 +211,7 @@ namespace EngineLibrary
         protected override CCommandResult Apply(EngineScene scene, SceneNodeState node)
         {
             node.OnTop = true;
-            return new CCommandResult();
+            return new CCommandResultVector(node.Position);
         }
     }
 

@@ -56,8 +56,8 @@ namespace ELDENIA.Arena.UI.Tests
 		    }
 		}
 
-		/// <summary>Jobs 1.17 and 1.18: a new "3D" visualization opens its scene in the scene window, which builds the
-		/// scene (lights, a station) on the engine control.</summary>
+		/// <summary>Jobs 1.17, 1.18 and 1.19: a new "3D" visualization opens its scene in the scene window, which builds the
+		/// scene (lights, a station) on the engine control; an object added from the toolbox is built on the engine.</summary>
 		[Fact]
 		public void ANew3DVisualizationOpensItsSceneWindow()
 		{
@@ -75,6 +75,15 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Equal(6, window.SceneObjectManager.GetBClasses().Length);
 				EngineLibraryControl engine = window.GetEngineLibraryControl();
 				Assert.True(engine.Scene.Nodes.Count >= 4, "nodes " + engine.Scene.Nodes.Count + ", batches " + engine.BatchCount + ", visible " + window.Visible);
+
+				// Job 1.19: a 3D image dropped from the toolbox is added to the scene, built on the engine, and kept
+				// as one undoable action.
+				string id = BCStaticGraphicsObject.ActionAdd(window, window.BCScene, "3D Image", ResourceType.Mesh,
+					Vector.Empty.Clone(), Vector.Empty, 1, null);
+				Assert.True(window.SceneObjectManager.Contains(id));
+				Assert.Equal(1, bc.Data.SceneDesign.StaticGraphicObjects.Count);
+				Assert.True(engine.Scene.Nodes.ContainsKey(window.SceneObjectManager.GetBClass(id).GetEngID()));
+				Assert.True(window.History.CanUndo);
 				window.Close();
 			}
 			finally

@@ -93,6 +93,8 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
                 {
                     if (result is CCommandResultTwoVectors)
                         return new ELDENIA.Arena3D.Design.Vector[] { ((CCommandResultTwoVectors)result).Vect1, ((CCommandResultTwoVectors)result).Vect2 };
+                    if (result is CCommandResultVector)
+                        return ((CCommandResultVector)result).Vect;
                     if (result is CCommandResultBitmapData)
                         return ((CCommandResultBitmapData)result).Bitmap;
                     if (result is CCommandResultInt)
