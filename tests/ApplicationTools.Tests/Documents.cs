@@ -96,7 +96,7 @@ namespace ELDENIA.ADK.UI.Tests
 	[PGWResourceFile("ELDENIA.ADK.UI.Tests.PGWTestItem")]
 	public class PGWTestItem : PGWBase
 	{
-		public PGWTestItem(BCBase bc) : base(bc) { }
+		public PGWTestItem(BCBase bc, bool readOnly) : base(bc, readOnly) { }
 
 		public string Name
 		{

@@ -68,7 +68,8 @@ namespace ELDENIA.ADK.UI.Services
 
 		/// <summary>
 		/// The property editor of a business object: the property wrapper class registered for its
-		/// data class, made with the business object; null when none is registered.
+		/// data class, made with the business object (and not read-only, as the wrappers take it);
+		/// null when none is registered.
 		/// </summary>
 		public IPropertyEditor CreatePropertyEditor(BCBase bc)
 		{
@@ -77,7 +78,7 @@ namespace ELDENIA.ADK.UI.Services
 			if (node == null || node.Attributes["propertyWrapperClass"] == null)
 				return null;
 			Type type = ReflectionHelper.GetTypeFromAssembly(node.Attributes["propertyWrapperAssembly"], node.Attributes["propertyWrapperClass"]);
-			return (IPropertyEditor)Activator.CreateInstance(type, new object[] { bc });
+			return (IPropertyEditor)Activator.CreateInstance(type, new object[] { bc, false });
 		}
 
 		public void Dispose()
