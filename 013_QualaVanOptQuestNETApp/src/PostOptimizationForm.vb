@@ -11,6 +11,7 @@ Public Class PostOptimizationForm
     Friend WithEvents BtnUpdateModel As System.Windows.Forms.Button
     Friend WithEvents BtnMoreSolutions As System.Windows.Forms.Button
     Friend WithEvents BtnRefine As System.Windows.Forms.Button
+    Friend WithEvents BtnExport As System.Windows.Forms.Button
 
     Protected m_Problem As ProblemDefinition
     Protected m_Opt As Optimization
@@ -31,11 +32,12 @@ Public Class PostOptimizationForm
         Me.BtnUpdateModel = New System.Windows.Forms.Button
         Me.BtnMoreSolutions = New System.Windows.Forms.Button
         Me.BtnRefine = New System.Windows.Forms.Button
+        Me.BtnExport = New System.Windows.Forms.Button
         Me.LabelTitle.Location = New System.Drawing.Point(8, 8)
         Me.LabelTitle.Size = New System.Drawing.Size(560, 20)
         Me.LabelTitle.Font = New System.Drawing.Font(Me.Font, System.Drawing.FontStyle.Bold)
         Me.BestGrid.Location = New System.Drawing.Point(8, 32)
-        Me.BestGrid.Size = New System.Drawing.Size(560, 280)
+        Me.BestGrid.Size = New System.Drawing.Size(698, 280)
         Me.BestGrid.AllowUpdate = False
         Me.BestGrid.MultiSelect = C1.Win.C1TrueDBGrid.MultiSelectEnum.None
         Me.BestGrid.Anchor = AnchorStyles.Top Or AnchorStyles.Left Or AnchorStyles.Right Or AnchorStyles.Bottom
@@ -48,16 +50,20 @@ Public Class PostOptimizationForm
         Me.BtnRefine.Location = New System.Drawing.Point(422, 320)
         Me.BtnRefine.Size = New System.Drawing.Size(130, 24)
         Me.BtnRefine.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
+        Me.BtnExport.Location = New System.Drawing.Point(560, 320)
+        Me.BtnExport.Size = New System.Drawing.Size(130, 24)
+        Me.BtnExport.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
         Me.BtnDetails.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
         Me.BtnUpdateModel.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
         Me.BtnMoreSolutions.Anchor = AnchorStyles.Bottom Or AnchorStyles.Left
-        Me.ClientSize = New System.Drawing.Size(580, 352)
+        Me.ClientSize = New System.Drawing.Size(718, 352)
         Me.Controls.Add(Me.BestGrid)
         Me.Controls.Add(Me.LabelTitle)
         Me.Controls.Add(Me.BtnDetails)
         Me.Controls.Add(Me.BtnUpdateModel)
         Me.Controls.Add(Me.BtnMoreSolutions)
         Me.Controls.Add(Me.BtnRefine)
+        Me.Controls.Add(Me.BtnExport)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.ControlBox = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.Manual
@@ -77,6 +83,7 @@ Public Class PostOptimizationForm
         BtnUpdateModel.Text = rm.GetString("STR_UPDATEMODEL")
         BtnMoreSolutions.Text = rm.GetString("STR_MORESOLUTIONS")
         BtnRefine.Text = rm.GetString("STR_ADVOPTIMIZATION")
+        BtnExport.Text = rm.GetString("STR_EXPORT")
     End Sub
 
     Private Sub PostOptimizationForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -178,7 +185,7 @@ Public Class PostOptimizationForm
         Grid.PrintGrid(BestGrid, theMgr.CurrentFile)
     End Sub
 
-    Public Sub Export()
+    Public Sub Export() Handles BtnExport.Click
         Grid.ExportGrid(BestGrid, "")
     End Sub
 End Class

@@ -1,4 +1,6 @@
+Imports System.Linq
 Imports System.Windows.Forms
+Imports System.Xml.Linq
 
 ' Jobs of the explorer window, run through its menus on a new study of the stand-in's model.
 Public Class ExplorerTests
@@ -66,34 +68,66 @@ Public Class ExplorerTests
         End Try
     End Sub
 
+    ' A short run of the study through Run > Start Optimization: Total Cost minimized over the discrete controls.
+    Private Shared Function StartRun(ByVal explorer As StudyExplorer, ByVal constraint As String) As ProblemDefinition
+        Dim problem As ProblemDefinition = explorer.Problem
+        ' The controls are ticked in the Include column of the controls list, the editor shown after New.
+        Dim controls As DataTable = CType(StudyExplorer.GridOf(explorer.ActiveMdiChild).DataSource, DataTable)
+        For Each row As DataRow In controls.Rows
+            For Each cell As Object In row.ItemArray
+                If TypeOf cell Is DecisionVariable AndAlso CType(cell, DecisionVariable).Type = DecisionVariable.VariableType.VARDISCRETE Then row(0) = True
+            Next
+        Next
+        For Each o As OutputVariable In problem.OutputVars
+            o.Included = True
+        Next
+        Dim obj As Objective = problem.AddObjective()
+        obj.Expression = "[Total Cost]"
+        obj.Maximize = False
+        obj.Active = True
+        Dim con As Constraint = problem.AddConstraint()
+        con.Expression = constraint
+        con.Included = True
+        problem.Options.IterationCountStop = True
+        problem.Options.AutoStop = False
+        problem.Options.NumIterations = 10
+        problem.Options.ErrorControl = Options.ErrorControlType.NONE
+        problem.Options.SolutionLogFilePath = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N") & ".txt")
+        Assert.Empty(Answering(DialogResult.OK, Sub() explorer.MenuItem("Run", "Start Optimization").PerformClick()))
+        Return problem
+    End Function
+
+    <Fact>
+    Public Sub Job214_ExportButtonWritesTheBestSolutions()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            Dim problem As ProblemDefinition = StartRun(explorer, "[Customer.WaitTime] <= 30")
+            Dim best As PostOptimizationForm = explorer.MdiChildren.OfType(Of PostOptimizationForm)().Single()
+            best.Show()
+            best.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Export").PerformClick()
+            ' best.xls in the working folder: the header, then the grid's rows, best first.
+            Dim rows As DataTable = CType(StudyExplorer.GridOf(best).DataSource, DataTable)
+            Dim sheet As XElement = XElement.Load("best.xls")
+            Dim ss As XNamespace = "urn:schemas-microsoft-com:office:spreadsheet"
+            Dim written As List(Of String()) = sheet.Descendants(ss + "Row").Select(Function(r) r.Elements(ss + "Cell").Select(Function(c) c.Value).ToArray()).ToList()
+            Assert.True(rows.Rows.Count >= 2, "best solutions: " & rows.Rows.Count)
+            Assert.Equal(rows.Rows.Count + 1, written.Count)
+            Assert.Equal("Rank", written(0)(0))
+            For r As Integer = 0 To rows.Rows.Count - 1
+                Assert.Equal(rows.Rows(r).ItemArray.Select(Function(v) Convert.ToString(v, Globalization.CultureInfo.InvariantCulture)).ToArray(), written(r + 1))
+            Next
+            File.Delete("best.xls")
+            File.Delete(problem.Options.SolutionLogFilePath)
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub Job212_EfficientFrontierOfAVaryingBound()
         Dim explorer As StudyExplorer = NewStudy()
         Try
-            Dim problem As ProblemDefinition = explorer.Problem
-            ' The controls are ticked in the Include column of the controls list, the editor shown after New.
-            Dim controls As DataTable = CType(StudyExplorer.GridOf(explorer.ActiveMdiChild).DataSource, DataTable)
-            For Each row As DataRow In controls.Rows
-                For Each cell As Object In row.ItemArray
-                    If TypeOf cell Is DecisionVariable AndAlso CType(cell, DecisionVariable).Type = DecisionVariable.VariableType.VARDISCRETE Then row(0) = True
-                Next
-            Next
-            For Each o As OutputVariable In problem.OutputVars
-                o.Included = True
-            Next
-            Dim obj As Objective = problem.AddObjective()
-            obj.Expression = "[Total Cost]"
-            obj.Maximize = False
-            obj.Active = True
-            Dim con As Constraint = problem.AddConstraint()
-            con.Expression = "[Customer.WaitTime] <= 5..30"
-            con.Included = True
-            problem.Options.IterationCountStop = True
-            problem.Options.AutoStop = False
-            problem.Options.NumIterations = 10
-            problem.Options.ErrorControl = Options.ErrorControlType.NONE
-            problem.Options.SolutionLogFilePath = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N") & ".txt")
-            Assert.Empty(Answering(DialogResult.OK, Sub() explorer.MenuItem("Run", "Start Optimization").PerformClick()))
+            Dim problem As ProblemDefinition = StartRun(explorer, "[Customer.WaitTime] <= 5..30")
             Assert.NotNull(problem.VaryingBoundsConstraint)
             Assert.NotNull(explorer.Frontier)
             Dim points As DataTable = CType(StudyExplorer.GridOf(explorer.Frontier).DataSource, DataTable)
