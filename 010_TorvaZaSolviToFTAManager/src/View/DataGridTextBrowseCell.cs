@@ -24,6 +24,28 @@ namespace TorvaZa.SolviTo.FTAManager.View
             return cell;
         }
 
+        // The grid edits on enter, so a current cell is always covered by the editing text box:
+        // F4 there browses too, while this cell owns it.
+        public override void InitializeEditingControl(int rowIndex, object initialFormattedValue, DataGridViewCellStyle dataGridViewCellStyle)
+        {
+            base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle);
+            this.DataGridView.EditingControl.KeyDown += OnEditorKeyDown;
+        }
+
+        public override void DetachEditingControl()
+        {
+            this.DataGridView.EditingControl.KeyDown -= OnEditorKeyDown;
+            base.DetachEditingControl();
+        }
+
+        private void OnEditorKeyDown(object sender, KeyEventArgs e)
+        {
+            if (e.KeyCode == Keys.F4)
+            {
+                Browse();
+            }
+        }
+
         protected override void OnDoubleClick(DataGridViewCellEventArgs e)
         {
             base.OnDoubleClick(e);
