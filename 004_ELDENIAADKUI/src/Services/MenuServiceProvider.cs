@@ -52,6 +52,10 @@ namespace ELDENIA.ADK.UI.Services
 			CRegistryServiceProvider rsp = (CRegistryServiceProvider)CServiceManager.Instance.Services[typeof(CRegistryServiceProvider)];
 			foreach (CRegistryNode menu in rsp.SelectNodes("//applicationPackages/package/mainMenu"))
 				AddItems(items, menu);
+			// The top-level items open in no parent menu, so their state is set here (the shared
+			// "#virtual#" parent of the context menu items is registered with visibility "False").
+			foreach (MenuItem item in items)
+				UpdateItemState(item);
 		}
 
 		/// <summary>
@@ -284,7 +288,7 @@ namespace ELDENIA.ADK.UI.Services
 
 		/// <summary>
 		/// Gives the terms of menu expressions their values: "SERVICE.Name.Member" is the member
-		/// (property or field) of the running service Name, "COMMAND.name.Specified" whether the
+		/// (property, field or parameterless method) of the running service Name, "COMMAND.name.Specified" whether the
 		/// switch /name is on the command line, "STATE.Name[.Member...]" the current state Name of the
 		/// state service (its Value unless members follow), "TOOLWINDOW.Name.Member..." the member of
 		/// the tool window Name, "MANAGEMENT.Name.Member..." the member of the document management Name
@@ -365,8 +369,8 @@ namespace ELDENIA.ADK.UI.Services
 				object service = wrapper.Service;
 				if (service == null)
 					return false;
-				object value = ReflectionHelper.GetPropertyValue(servProp[servProp.Length - 1], service, service.GetType());
-				return value != null ? value : ReflectionHelper.GetFieldValue(servProp[servProp.Length - 1], service, service.GetType());
+				// A property, field or parameterless method (e.g. Vis3dServiceProvider.IsSceneWindowActive()).
+				return MemberValue(service, servProp, servProp.Length - 1);
 			}
 
 			protected override object EvaluateCommandValue(string commandName, bool evaluate)
