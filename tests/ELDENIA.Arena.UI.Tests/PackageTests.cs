@@ -41,7 +41,7 @@ namespace ELDENIA.Arena.UI.Tests
                     Assert.Equal(new[] { "Entrance", "Exit" }, asp.GetSimanObjectNameList(SimanObjectSpace.StationsList).OrderBy(n => n));
                     // The playback file has no model: no objects with properties.
                     Assert.Empty(asp.GetSimanObjectsList(SimanObjectSpace.LinksList));
-                    engine.Stop();
+                    asp.StopSimulationWithMenuHandler(null, EventArgs.Empty);
                     Assert.True(asp.IsSimulationStopped());
                 }
             }

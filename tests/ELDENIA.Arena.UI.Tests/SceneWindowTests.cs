@@ -84,6 +84,26 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Equal(1, bc.Data.SceneDesign.StaticGraphicObjects.Count);
 				Assert.True(engine.Scene.Nodes.ContainsKey(window.SceneObjectManager.GetBClass(id).GetEngID()));
 				Assert.True(window.History.CanUndo);
+
+				// The object is moved in the engine (the engine reports the node's new place): the move is one more
+				// action; undo puts it back, undo again removes the object, and redo brings both back.
+				StaticGraphicsObject data = bc.Data.SceneDesign.StaticGraphicObjects[0];
+				int node = window.SceneObjectManager.GetBClass(id).GetEngID();
+				CCommandBatch drag = new CCommandBatch();
+				drag.AddCommandToList(new CCommandSetNodePosition { nodeID = node, position = new Vector(5, 0, 7), EnabledBackNotification = true });
+				engine.RunCommandBatch(drag);
+				Assert.Equal(2, window.History.Count);
+				Assert.Equal(5, data.Position.X);
+				Assert.True(window.History.Undo());
+				Assert.Equal(0, data.Position.X);
+				Assert.Equal(0, engine.Scene.GetNode(node).Position.X);
+				Assert.True(window.History.Undo(), "undo of the drop");
+				Assert.False(window.SceneObjectManager.Contains(id));
+				Assert.Equal(0, bc.Data.SceneDesign.StaticGraphicObjects.Count);
+				Assert.True(window.History.Redo(), "redo of the drop");
+				Assert.True(window.SceneObjectManager.Contains(bc.Data.SceneDesign.StaticGraphicObjects[0].ID), "dropped again");
+				Assert.True(window.History.Redo(), "redo of the move");
+				Assert.Equal(5, bc.Data.SceneDesign.StaticGraphicObjects[0].Position.X);
 				window.Close();
 			}
 			finally

@@ -8,6 +8,8 @@ namespace ELDENIA.ADK.UI
 		Update, Insert, Delete, Rename, ChangeData, RemoveData,
 		Add, Added, Remove, ObjectRemoved, ChildrenChanged, Synchronize, RefreshProperty, Active,
 		NewObject, New, NEW, Save, Create, OwnData, Deleted, Inserted, Display, Edit, Explorer,
-		Modified, Modify, Property, Recalculate, ReloadTreeView, SHALLOW, VrlAndPropertyGrid, Update_Descendants, SHALLOW_REMOVE
+		Modify, Property, Recalculate, ReloadTreeView, SHALLOW, VrlAndPropertyGrid, Update_Descendants, SHALLOW_REMOVE,
+		// The name the 3D package's scene window reads for a changed property.
+		Modified = Update
 	}
 }

@@ -963,6 +963,22 @@ namespace ELDENIA.Arena.UI.Visualization
         {
             get { return Scene.Data; }
         }
+        /// <summary>
+        /// The package's "Edit" mode attaches the editing handlers; a run (any other mode) the animation.
+        /// </summary>
+        protected override void ModeChangeHandler(StateBase state)
+        {
+            if (state.ToString() == "Edit")
+            {
+                FinishSimulationMode();
+                InitEditMode();
+            }
+            else
+            {
+                FinishEditMode();
+                InitSimulationMode();
+            }
+        }
         private void SimulationModeChangeHandler(StateBase state)
         {
             Visualization_SimulationMode mode = (Visualization_SimulationMode)state;

@@ -29,7 +29,10 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		protected BCBase(object data)
 		{
 			m_data = data;
+			// Kept for the notice of a removal, sent once the data object is gone.
+			m_dataID = data is DataObject ? ((DataObject)data).ID : null;
 		}
+		private string m_dataID;
 
 		/// <summary>
 		/// The data object as a document member (null when it is none).
@@ -62,7 +65,7 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 
 		protected virtual string InitBCBaseID()
 		{
-			return Data != null ? Data.ID : null;
+			return m_dataID ?? (Data != null ? Data.ID : null);
 		}
 
 		public virtual string Name

@@ -1,6 +1,8 @@
 using System;
 using System.Collections.Generic;
 using ELDENIA.ADK.UI.Registration;
+using ELDENIA.ADK.UI.Services;
+using ELDENIA.Arena.UI.Visualization.States;
 using ELDENIA.Arena.SimanDataProvider;
 
 namespace ELDENIA.Arena.UI.Services.Visualization
@@ -12,7 +14,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 	/// visualization object (list ids are SimanObjectSpace values); for a playback file, from the
 	/// tables the file declares.
 	/// </summary>
-	[ServiceProvider(ServiceStartup.Auto)]
+	[ServiceProvider(ServiceStartup.Auto, new string[] { "CStateServiceProvider" })]
 	public class ArenaServiceProvider : IDisposable
 	{
 		private static ArenaServiceProvider m_instance;
@@ -24,6 +26,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 		public ArenaServiceProvider()
 		{
 			m_instance = this;
+			SetPackageMode("Edit");
 		}
 
 		public static ArenaServiceProvider Instance
@@ -40,13 +43,26 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 			get { return m_engine; }
 			set
 			{
+				// The package goes back to "Edit" while the old engine is still reachable (its animation is
+				// taken down), and to "Run" once the new one is in place.
+				if (m_engine != null && value == null)
+					SetPackageMode("Edit");
 				if (m_engine != null)
 					m_engine.RunReplicationChanged -= Engine_RunReplicationChanged;
 				m_engine = value;
 				m_replicationState = RunReplication.Initialized;
 				if (m_engine != null)
+				{
 					m_engine.RunReplicationChanged += Engine_RunReplicationChanged;
+					SetPackageMode("Run");
+				}
 			}
+		}
+
+		private static void SetPackageMode(string mode)
+		{
+			if (CStateServiceProvider.Instance != null)
+				CStateServiceProvider.Instance.SetState(new Application_PackageMode(mode));
 		}
 
 		/// <summary>
