@@ -6,6 +6,7 @@ using ELDENIA.ADK.UI.Editors;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.Arena.Logic;
+using ELDENIA.Arena.UI.ToolWindows.Visualization;
 using ELDENIA.Arena.UI.Visualization;
 using ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic;
 using ELDENIA.Arena3D.Design;
@@ -104,12 +105,36 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.True(window.SceneObjectManager.Contains(bc.Data.SceneDesign.StaticGraphicObjects[0].ID), "dropped again");
 				Assert.True(window.History.Redo(), "redo of the move");
 				Assert.Equal(5, bc.Data.SceneDesign.StaticGraphicObjects[0].Position.X);
+
+				// Job 1.20: the current object shows its wrapper in the Properties window; a name typed there
+				// renames the object, as one more undoable action.
+				StaticGraphicsObject shown = bc.Data.SceneDesign.StaticGraphicObjects[0];
+				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(ELDENIA.ADK.UI.ToolWindows.PropertyToolWindow));
+				CStateServiceProvider.Instance.SetState(new ELDENIA.ADK.UI.States.Application_CurrentObject(window.SceneObjectManager.GetBClass(shown.ID)));
+				Application.DoEvents();
+				PropertyGrid grid = FindGrid(ELDENIA.ADK.UI.ToolWindows.PropertyToolWindow.Instance);
+				PGWStaticGraphicObject wrapper = Assert.IsType<PGWStaticGraphicObject>(grid.SelectedObject);
+				System.ComponentModel.TypeDescriptor.GetProperties(wrapper)["Name"].SetValue(wrapper, "Crate");
+				Assert.Equal("Crate", shown.Name);
+				Assert.True(window.History.Undo());
+				Assert.NotEqual("Crate", shown.Name);
 				window.Close();
 			}
 			finally
 			{
 				CDataAccessServiceProvider.Instance.DocumentPort.Close();
 			}
+		}
+
+		private static PropertyGrid FindGrid(System.Windows.Forms.Control parent)
+		{
+			foreach (System.Windows.Forms.Control c in parent.Controls)
+			{
+				PropertyGrid grid = c as PropertyGrid ?? FindGrid(c);
+				if (grid != null)
+					return grid;
+			}
+			return null;
 		}
 	}
 }
