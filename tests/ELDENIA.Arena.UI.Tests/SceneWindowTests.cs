@@ -126,6 +126,31 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
+		/// <summary>Job 1.17 from the shell's menu: File/New/3D makes the document of the "3D" template the open document
+		/// and opens its scene window; a second New closes the first document's window; File/Close closes both.</summary>
+		[Fact]
+		public void FileNew3DOpensTheSceneWindowAndFileCloseClosesIt()
+		{
+			MenuItem file = m_shell.Form.MainMenu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "File");
+			MenuItem newMenu = file.MenuItems.Cast<MenuItem>().Single(m => m.Text == "New");
+			Assert.Equal(0, file.MenuItems.IndexOf(newMenu));
+			DataAccessPort port = CDataAccessServiceProvider.Instance.DocumentPort;
+			Scene scene = null;
+			for (int i = 0; i < 2; i++)
+			{
+				newMenu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&3D").PerformClick();
+				// The scene window opens when the application is next idle, once the document is open.
+				ApplicationServerServiceProvider.Instance.RunReadyTasks();
+				Assert.NotSame(scene, scene = ((BCVisualization)port.DocumentRoot).Data.SceneDesign);
+			}
+			SceneWindow window = Assert.IsType<SceneWindow>(EditorWindowsServiceProvider.Instance.EditorWindows.Single());
+			Assert.Same(scene, window.BCScene.Data);
+
+			file.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Close").PerformClick();
+			Assert.False(port.IsLoaded);
+			Assert.Empty(EditorWindowsServiceProvider.Instance.EditorWindows);
+		}
+
 		private static PropertyGrid FindGrid(System.Windows.Forms.Control parent)
 		{
 			foreach (System.Windows.Forms.Control c in parent.Controls)

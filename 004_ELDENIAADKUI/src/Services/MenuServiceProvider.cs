@@ -52,6 +52,9 @@ namespace ELDENIA.ADK.UI.Services
 			CRegistryServiceProvider rsp = (CRegistryServiceProvider)CServiceManager.Instance.Services[typeof(CRegistryServiceProvider)];
 			foreach (CRegistryNode menu in rsp.SelectNodes("//applicationPackages/package/mainMenu"))
 				AddItems(items, menu);
+			// The File menu items of the document managements ([MenuItemDocumentManagementMethod]).
+			foreach (CRegistryNode menu in rsp.SelectNodes("//applicationPackages/package/documentManagement/documentManager/menuItems"))
+				AddItems(items, menu);
 			// The top-level items open in no parent menu, so their state is set here (the shared
 			// "#virtual#" parent of the context menu items is registered with visibility "False").
 			foreach (MenuItem item in items)
@@ -138,16 +141,29 @@ namespace ELDENIA.ADK.UI.Services
 					item.Click += new EventHandler(MenuItem_Click);
 					item.Popup += new EventHandler(MenuItem_Popup);
 					item.Select += new EventHandler(MenuItem_Select);
-					items.Add(item);
+					// Before the first item of a higher merge order (a document management's File/New
+					// goes before the shell's File/Exit).
+					int index = items.Count;
+					while (index > 0 && items[index - 1].Tag is CRegistryNode && MergeOrder((CRegistryNode)items[index - 1].Tag) > MergeOrder(node))
+						index--;
+					items.Add(index, item);
 				}
 				AddItems(item.MenuItems, node);
 			}
 		}
 
+		/// <summary>
+		/// The item's merge order; a submenu made for its items (File/New), below a top-level item,
+		/// has the least of theirs.
+		/// </summary>
 		private static int MergeOrder(CRegistryNode node)
 		{
 			string order = node.Attributes["mergeOrder"];
-			return order == null ? int.MaxValue : Convert.ToInt32(order);
+			int least = int.MaxValue;
+			if (order == null && node.ParentNode.Attributes["id"] != null)
+				foreach (CRegistryNode child in node.SelectNodes("menuItem"))
+					least = Math.Min(least, MergeOrder(child));
+			return order == null ? least : Convert.ToInt32(order);
 		}
 
 		/// <summary>
@@ -192,16 +208,39 @@ namespace ELDENIA.ADK.UI.Services
 		}
 
 		/// <summary>
-		/// Runs the action of a menu item node, as the item or button sender.
+		/// The document managements made for their menu items, one of each class.
+		/// </summary>
+		private static Dictionary<string, object> m_managements = new Dictionary<string, object>();
+
+		/// <summary>
+		/// Runs the action of a menu item node, as the item or button sender: a method of a service
+		/// provider, or of the document management class whose menu item it is.
 		/// </summary>
 		private static void RunAction(CRegistryNode node, object sender, EventArgs e)
 		{
-			if (node.Attributes["actionType"] != "ServiceProvider" || node.Attributes["actionClass"] == null)
+			string actionClass = node.Attributes["actionClass"];
+			object service;
+			if (actionClass == null)
 				return;
-			IServiceWrapper wrapper = CServiceManager.Instance.ServiceWrappers[node.Attributes["actionClass"]];
-			if (!wrapper.IsStarted)
-				wrapper.StartService();
-			object service = wrapper.Service;
+			if (node.Attributes["actionType"] == "DocumentManagement")
+			{
+				if (!m_managements.TryGetValue(actionClass, out service))
+				{
+					CRegistryNode manager = node;
+					while (manager.Attributes["assembly"] == null)
+						manager = manager.ParentNode;
+					service = m_managements[actionClass] = Activator.CreateInstance(ReflectionHelper.GetTypeFromAssembly(manager.Attributes["assembly"], DocumentExtensionAttribute.DOCUMENT_MANAGEMENT_BASE_CLASS, actionClass));
+				}
+			}
+			else if (node.Attributes["actionType"] != "ServiceProvider")
+				return;
+			else
+			{
+				IServiceWrapper wrapper = CServiceManager.Instance.ServiceWrappers[actionClass];
+				if (!wrapper.IsStarted)
+					wrapper.StartService();
+				service = wrapper.Service;
+			}
 			MethodInfo method = service.GetType().GetMethod(node.Attributes["actionMember"], new Type[] { typeof(object), typeof(EventArgs) });
 			try
 			{

@@ -108,6 +108,7 @@ namespace ELDENIA.ADK.UI
 			ssp.SetState(new Application_CurrentObject(null));
 			ssp.SetState(new DataAccess_DocumentLoaded(false));
 			ssp.SetState(new DataAccess_Dirty(false));
+			ssp.SetState(new DataAccess_DocumentOpened(false));
 		}
 
 		public void SetEditMode(EditMode editMode)
