@@ -98,7 +98,8 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.True(window.History.Undo());
 				Assert.Equal(0, data.Position.X);
 				Assert.Equal(0, engine.Scene.GetNode(node).Position.X);
-				Assert.True(window.History.Undo(), "undo of the drop");
+				// Edit/Undo of the shell's menu undoes in the active editor.
+				m_shell.Form.MainMenu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "Edit").MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Undo").PerformClick();
 				Assert.False(window.SceneObjectManager.Contains(id));
 				Assert.Equal(0, bc.Data.SceneDesign.StaticGraphicObjects.Count);
 				Assert.True(window.History.Redo(), "redo of the drop");

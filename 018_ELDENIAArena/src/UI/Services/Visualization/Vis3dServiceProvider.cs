@@ -370,6 +370,22 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             CStateServiceProvider.Instance.SetState(new StyleClassEditor_View(CameraViewType.Top));
         }
 
+        [MenuItemServiceProviderMethod("Edit/Undo", "&Undo", 40000, null, "Undo the last action of the active editor", Shortcut.CtrlZ)]
+        public void UndoHandler(object sender, EventArgs e)
+        {
+            IActionHistoryContext context = EditorWindowsServiceProvider.Instance.ActiveEditorWindow as IActionHistoryContext;
+            if (context != null && context.History.CanUndo)
+                context.History.Undo();
+        }
+
+        [MenuItemServiceProviderMethod("Edit/Redo", "&Redo", 41000, null, "Redo the last undone action of the active editor", Shortcut.CtrlY)]
+        public void RedoHandler(object sender, EventArgs e)
+        {
+            IActionHistoryContext context = EditorWindowsServiceProvider.Instance.ActiveEditorWindow as IActionHistoryContext;
+            if (context != null && context.History.CanRedo)
+                context.History.Redo();
+        }
+
         [MenuItemServiceProviderMethod("Edit/Delete", "&Delete", 50000, "Delete", "Delete currently selected object", Shortcut.None,
             "state.Application_CurrentObject.ExplorerValue.IsDeleteEnabled", null, null, MenuItemMergeType.Replace, null, null)]
         public void DeleteObject(object sender, EventArgs e)
