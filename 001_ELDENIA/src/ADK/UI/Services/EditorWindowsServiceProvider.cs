@@ -88,6 +88,8 @@ namespace ELDENIA.ADK.UI.Services
 			ew.FormClosed += new FormClosedEventHandler(EditorWindow_FormClosed);
 			m_activeEditorWindow = ew;
 			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.OpenDocument, ew));
+			// The packages follow which editor is open by EditorOpened and EditorClosed.
+			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.EditorOpened, ew));
 		}
 
 		private void EditorWindow_Activated(object sender, EventArgs e)
@@ -103,6 +105,7 @@ namespace ELDENIA.ADK.UI.Services
 			if (m_activeEditorWindow == ew)
 				m_activeEditorWindow = m_editorWindows.Count > 0 ? m_editorWindows[m_editorWindows.Count - 1] : null;
 			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.ClosedDocument, ew));
+			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.EditorClosed, ew));
 		}
 
 		public INavigationService ParentService
