@@ -146,6 +146,10 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 			SceneWindow window = Assert.IsType<SceneWindow>(EditorWindowsServiceProvider.Instance.EditorWindows.Single());
 			Assert.Same(scene, window.BCScene.Data);
+			// The scene window's View commands show while it is open.
+			MenuItem split = m_shell.Form.MainMenu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "View").MenuItems.Cast<MenuItem>().Single(m => m.Text == "Spl&it View");
+			MenuServiceProvider.Instance.UpdateItemState(split);
+			Assert.True(split.Visible);
 
 			file.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Close").PerformClick();
 			Assert.False(port.IsLoaded);
