@@ -150,6 +150,11 @@ namespace ELDENIA.Arena.UI.Tests
 			MenuItem split = m_shell.Form.MainMenu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "View").MenuItems.Cast<MenuItem>().Single(m => m.Text == "Spl&it View");
 			MenuServiceProvider.Instance.UpdateItemState(split);
 			Assert.True(split.Visible);
+			// The editor explorer shows the scene window's scene root, with its folders.
+			ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(EditorExplorerToolWindow));
+			Application.DoEvents();
+			Assert.Same(window.BCScene, EditorExplorerToolWindow.Instance.RootNode.SCReference);
+			Assert.NotEmpty(EditorExplorerToolWindow.Instance.RootNode.Nodes);
 
 			file.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Close").PerformClick();
 			Assert.False(port.IsLoaded);

@@ -45,5 +45,17 @@ namespace ELDENIA.Arena.Logic
         {
             get { return Data.Owner as IMember; }
         }
+
+        /// <summary>
+        /// The scene root of the scene window that edits the scene (the root of the editor explorer and of the
+        /// toolbox), as a style class's context is its editor's root.
+        /// </summary>
+        public override BCExplorerRootBase GetContextRoot()
+        {
+            foreach (ADK.UI.Editors.EditorWindow editor in ADK.UI.Services.EditorWindowsServiceProvider.Instance.EditorWindows.GetEditorsByDataObject(this))
+                if (editor is ELDENIA.Arena.UI.Visualization.SceneWindow && ((ELDENIA.Arena.UI.Visualization.SceneWindow)editor).SceneObjectManager != null)
+                    return ((ELDENIA.Arena.UI.Visualization.SceneWindow)editor).BCScene;
+            return base.GetContextRoot();
+        }
     }
 }

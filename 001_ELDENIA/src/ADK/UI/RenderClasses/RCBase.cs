@@ -149,7 +149,8 @@ namespace ELDENIA.ADK.UI.RenderClasses
 
 		private List<BCExplorerBase> SortedChildren()
 		{
-			List<BCExplorerBase> children = new List<BCExplorerBase>(m_scReference.GetChildren());
+			// A business class without children may give null (the scene objects do).
+			List<BCExplorerBase> children = new List<BCExplorerBase>(m_scReference.GetChildren() ?? new BCExplorerBase[0]);
 			children.Sort(CompareChildren);
 			return children;
 		}
