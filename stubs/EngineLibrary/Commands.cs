@@ -774,6 +774,16 @@ namespace EngineLibrary
                 scene.SplitterThickness = splitterThickness;
             scene.IgnoreDoubleClick = bIgnoreDoubleClick;
             scene.ViewRects.Clear();
+            // The second view opens with a copy of the first view's camera until one is set for it.
+            CameraState first;
+            if (bSetSplit && !scene.Cameras.ContainsKey(1) && scene.Cameras.TryGetValue(0, out first))
+            {
+                CameraState second = (CameraState)first.MemberwiseCopy();
+                second.Index = 1;
+                second.Position = first.Position.Clone();
+                second.Target = first.Target.Clone();
+                scene.Cameras[1] = second;
+            }
             return new CCommandResult();
         }
     }

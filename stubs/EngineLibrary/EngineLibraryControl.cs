@@ -84,6 +84,7 @@ namespace EngineLibrary
         {
             LastBatch = batch;
             BatchCount++;
+            bool walking = Walking;
             List<CCommandResult> results = new List<CCommandResult>();
             foreach (CCommand command in batch.Commands)
             {
@@ -99,8 +100,35 @@ namespace EngineLibrary
                     FireNodePositionChanged(this, new List<MNodeItemInfo> { info });
                 }
             }
+            if (walking != Walking)
+                NotifyWalkthrough();
             Invalidate();
             return results;
+        }
+
+        /// <summary>True while view 0 has a first-person (walkthrough) camera.</summary>
+        private bool Walking
+        {
+            get
+            {
+                CameraState camera;
+                return m_scene.Cameras.TryGetValue(0, out camera) && camera.Type == CAMERA_TYPE.CAMERA_TYPE_FIRSTPERSON;
+            }
+        }
+
+        /// <summary>Tells of the walkthrough turned on or off once the current call is over, as the engine does from its loop.</summary>
+        private void NotifyWalkthrough()
+        {
+            bool on = Walking;
+            MethodInvoker fire = delegate
+            {
+                if (FireWalkthroughChanged != null)
+                    FireWalkthroughChanged(this, new WalkthroughEventArgs(on));
+            };
+            if (IsHandleCreated)
+                BeginInvoke(fire);
+            else
+                fire();
         }
 
         public void SetMode(IrrlichtMode mode)
@@ -161,17 +189,18 @@ namespace EngineLibrary
             m_scene.CamerasSynchronized = synchronize;
         }
 
-        /// <summary>Aims the perspective camera (view 0) at the middle of the given edge points.</summary>
+        /// <summary>Aims the perspective camera (view 0) at the middle of the box around the given edge points.</summary>
         public void FindInScenePerspective(Vector[] edges)
         {
             if (edges == null || edges.Length == 0)
                 return;
-            double x = 0, y = 0, z = 0;
+            Vector min = edges[0].Clone(), max = edges[0].Clone();
             foreach (Vector v in edges)
             {
-                x += v.X; y += v.Y; z += v.Z;
+                min.Set(Math.Min(min.X, v.X), Math.Min(min.Y, v.Y), Math.Min(min.Z, v.Z));
+                max.Set(Math.Max(max.X, v.X), Math.Max(max.Y, v.Y), Math.Max(max.Z, v.Z));
             }
-            LookAt(new Vector(x / edges.Length, y / edges.Length, z / edges.Length));
+            LookAt(new Vector((min.X + max.X) / 2, (min.Y + max.Y) / 2, (min.Z + max.Z) / 2));
         }
 
         /// <summary>Aims the perspective camera (view 0) at a node.</summary>
@@ -245,6 +274,12 @@ namespace EngineLibrary
         protected override void OnKeyDown(KeyEventArgs e)
         {
             base.OnKeyDown(e);
+            // Escape ends the walkthrough: the camera of view 0 is free again where it stands.
+            if (e.KeyCode == Keys.Escape && Walking)
+            {
+                m_scene.Cameras[0].Type = CAMERA_TYPE.FREE_PERSPECTIVE_CAMERA;
+                NotifyWalkthrough();
+            }
             if (FireKeyPress != null)
                 FireKeyPress(this, new KeyPressEventArgs(e.KeyCode));
         }

@@ -162,5 +162,10 @@ namespace EngineLibrary
         public double ZoomSpeed;
         public double RotationX;
         public double Zoom;
+
+        internal object MemberwiseCopy()
+        {
+            return MemberwiseClone();
+        }
     }
 }

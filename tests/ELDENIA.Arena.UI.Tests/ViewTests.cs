@@ -1,0 +1,142 @@
+using System;
+using System.Diagnostics;
+using System.Linq;
+using System.Windows.Forms;
+using ELDENIA.ADK.UI;
+using ELDENIA.ADK.UI.Editors;
+using ELDENIA.ADK.UI.Registration;
+using ELDENIA.ADK.UI.Services;
+using ELDENIA.Arena.Logic;
+using ELDENIA.Arena.UI.ToolWindows.Visualization;
+using ELDENIA.Arena.UI.Services.Visualization;
+using ELDENIA.Arena.UI.Visualization;
+using ELDENIA.Arena.UI.Visualization.States;
+using ELDENIA.Arena3D.Design;
+using EngineLibrary;
+using Xunit;
+
+namespace ELDENIA.Arena.UI.Tests
+{
+	[Collection("Shell")]
+	public class ViewTests
+	{
+		public ViewTests(ShellFixture shell)
+		{
+		}
+
+		/// <summary>The user moves the camera of view 0.</summary>
+		private static void Turn(EngineLibraryControl engine, Vector position, Vector target)
+		{
+			CCommandBatch batch = new CCommandBatch();
+			batch.AddCommandToList(new CCommandSetCamera { cameraIndex = 0, cameraType = engine.Scene.Cameras[0].Type, position = position, target = target });
+			engine.RunCommandBatch(batch);
+		}
+
+		/// <summary>Answers the next dialog of type T that opens, and presses OK.</summary>
+		private static void Answer<T>(Action<T> fill) where T : Form
+		{
+			Timer timer = new Timer();
+			timer.Interval = 50;
+			timer.Tick += delegate
+			{
+				T dlg = Application.OpenForms.OfType<T>().FirstOrDefault();
+				if (dlg != null && dlg.Visible)
+				{
+					timer.Stop();
+					timer.Dispose();
+					fill(dlg);
+					dlg.DialogResult = DialogResult.OK;
+				}
+			};
+			timer.Start();
+		}
+
+		/// <summary>An error report (which the shell shows as a modal dialog) fails the test with its exception.</summary>
+		private class ReportListener : TraceListener
+		{
+			public override void Write(string message) { }
+			public override void WriteLine(string message) { }
+			public override void WriteLine(object o)
+			{
+				if (o is Exception)
+					throw new Exception("error report: " + o, (Exception)o);
+			}
+		}
+
+		/// <summary>Job 1.21: the View menu commands on an open scene window.</summary>
+		[Fact]
+		public void ViewMenuCommandsSetTheSceneWindowsViewsAndCameras()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			Scene scene = bc.Data.SceneDesign;
+			scene.Stations.Add().Position = new Vector(-20, -10, 0);
+			scene.Stations.Add().Position = new Vector(60, 30, 0);
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Views.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			ReportListener listener = new ReportListener();
+			Trace.Listeners.Add(listener);
+			try
+			{
+				SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+				for (int i = 0; i < 20; i++)
+					Application.DoEvents();
+				EngineLibraryControl engine = window.GetEngineLibraryControl();
+				Vis3dServiceProvider views = Vis3dServiceProvider.Instance;
+
+
+				// Split: the ortho camera in view 0, the perspective camera in view 1; synchronized on request.
+				views.ChangeToSplitViewWithMenuHandler(null, EventArgs.Empty);
+				Assert.Equal(SceneWindowDisplayType.Split, window.DisplayType);
+				Assert.True(engine.Scene.SplitMode);
+				Assert.Equal(CAMERA_TYPE.FREE_ORTHO_CAMERA, engine.Scene.Cameras[0].Type);
+				Assert.Equal(CAMERA_TYPE.FREE_PERSPECTIVE_CAMERA, engine.Scene.Cameras[1].Type);
+				views.ChangeViewSynchronizationHandler(null, EventArgs.Empty);
+				Assert.True(engine.Scene.CamerasSynchronized);
+
+				// Ortho, then perspective: one view with that camera.
+				views.OrthoViewMenuHandler(null, EventArgs.Empty);
+				Assert.False(engine.Scene.SplitMode);
+				Assert.Equal(CAMERA_TYPE.FREE_ORTHO_CAMERA, engine.Scene.Cameras[0].Type);
+				views.PerspectiveViewMenuHandler(null, EventArgs.Empty);
+				Assert.Equal(CAMERA_TYPE.FREE_PERSPECTIVE_CAMERA, engine.Scene.Cameras[0].Type);
+
+				// The user turns the camera away; Home brings it back, View All aims it at the middle of the scene.
+				Turn(engine, new Vector(300, 0, 10), new Vector(300, 10, 0));
+				views.HomeViewHandler(null, EventArgs.Empty);
+				Assert.Equal(-30, engine.Scene.Cameras[0].Position.X);
+				Assert.Equal(0, engine.Scene.Cameras[0].Target.Y);
+				views.ViewAllScene(null, EventArgs.Empty);
+				Assert.Equal(20, engine.Scene.Cameras[0].Target.X);
+				Assert.Equal(10, engine.Scene.Cameras[0].Target.Y);
+
+				// Save view: the view is kept as a new named camera.
+				Turn(engine, new Vector(5, 6, 7), new Vector(1, 2, 0));
+				Answer<SaveViewDialog>(dlg => dlg.SelectedViewName = "Door");
+				views.SaveViewMenuHandler(null, EventArgs.Empty);
+				Camera door = scene.Cameras.Cast<Camera>().Single(c => c.Name == "Door");
+				Assert.Equal(5, door.Position.X);
+				Assert.Equal(CameraType.Perspective, door.Type);
+
+				// Set active view: the saved camera is shown again after the view moved.
+				Turn(engine, new Vector(100, 100, 100), new Vector(0, 0, 0));
+				CStateServiceProvider.Instance.SetState(new ELDENIA.ADK.UI.States.Application_CurrentObject(window.SceneObjectManager.GetBClass(door.ID)));
+				views.SetActiveCamera(null, EventArgs.Empty);
+				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
+				Assert.Equal(2, engine.Scene.Cameras[0].Target.Y);
+
+				// Walkthrough: the perspective camera walks (first person) from where it is.
+				views.WalkThroughModeMenuHandler(null, EventArgs.Empty);
+				Assert.Equal(CAMERA_TYPE.CAMERA_TYPE_FIRSTPERSON, engine.Scene.Cameras[0].Type);
+				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
+				Application.DoEvents();
+				Assert.True(((ELDENIA.ADK.UI.States.StateBoolean)CStateServiceProvider.Instance.GetState(typeof(Visualization_WalkthroughMode))).Value);
+				window.Close();
+			}
+			finally
+			{
+				Trace.Listeners.Remove(listener);
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+	}
+}
