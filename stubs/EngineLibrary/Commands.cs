@@ -707,7 +707,10 @@ namespace EngineLibrary
         }
     }
 
-    /// <summary>Answers the position (Vect1) and target (Vect2) of a view's camera.</summary>
+    /// <summary>
+    /// Answers the position (Vect1) and target (Vect2) of a view's camera; for an ortho camera Vect2 holds
+    /// the view width (X) and the target's depth (Z).
+    /// </summary>
     public class CCommandGetCameraParameters : CCommand
     {
         public int cameraIndex;
@@ -717,7 +720,9 @@ namespace EngineLibrary
             CameraState camera;
             if (!scene.Cameras.TryGetValue(cameraIndex, out camera))
                 return new CCommandResult(false);
-            return new CCommandResultTwoVectors(camera.Position.Clone(), camera.Target.Clone());
+            bool ortho = camera.Type == CAMERA_TYPE.FREE_ORTHO_CAMERA || camera.Type == CAMERA_TYPE.CAMERA_TYPE_ORTHO ||
+                camera.Type == CAMERA_TYPE.Ortho || camera.Type == CAMERA_TYPE.PARALLEL;
+            return new CCommandResultTwoVectors(camera.Position.Clone(), ortho ? new Vector(camera.Width, 0, camera.Target.Z) : camera.Target.Clone());
         }
     }
 

@@ -6,6 +6,7 @@ using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.Editors;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.Services;
+using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.Arena.Logic;
 using ELDENIA.Arena.UI.ToolWindows.Visualization;
 using ELDENIA.Arena.UI.Services.Visualization;
@@ -75,9 +76,10 @@ namespace ELDENIA.Arena.UI.Tests
 				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
 			ReportListener listener = new ReportListener();
 			Trace.Listeners.Add(listener);
+			SceneWindow window = null;
 			try
 			{
-				SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+				window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
 				for (int i = 0; i < 20; i++)
 					Application.DoEvents();
 				EngineLibraryControl engine = window.GetEngineLibraryControl();
@@ -97,7 +99,16 @@ namespace ELDENIA.Arena.UI.Tests
 				views.OrthoViewMenuHandler(null, EventArgs.Empty);
 				Assert.False(engine.Scene.SplitMode);
 				Assert.Equal(CAMERA_TYPE.FREE_ORTHO_CAMERA, engine.Scene.Cameras[0].Type);
+				// View All in the ortho view: over the middle of the scene (80 x 40), as wide as the view's shape
+				// needs (at least the scene's width) and a fifth more; kept in the scene's ortho camera on leaving.
+				views.ViewAllScene(null, EventArgs.Empty);
+				double width = Convert.ToInt32(Math.Max(80, engine.Width / (engine.Height * 0.6) * 40) * 1.2);
+				Assert.Equal(width, engine.Scene.Cameras[0].Width);
 				views.PerspectiveViewMenuHandler(null, EventArgs.Empty);
+				Assert.Equal(width, scene.ActiveOrthoCamera.Width);
+				Assert.Equal(20, scene.ActiveOrthoCamera.Target.X);
+				Assert.Equal(800, scene.ActiveOrthoCamera.Position.Z);
+				Assert.Equal(0, scene.ActiveOrthoCamera.Target.Z);
 				Assert.Equal(CAMERA_TYPE.FREE_PERSPECTIVE_CAMERA, engine.Scene.Cameras[0].Type);
 
 				// The user turns the camera away; Home brings it back, View All aims it at the middle of the scene.
@@ -130,10 +141,69 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
 				Application.DoEvents();
 				Assert.True(((ELDENIA.ADK.UI.States.StateBoolean)CStateServiceProvider.Instance.GetState(typeof(Visualization_WalkthroughMode))).Value);
-				window.Close();
 			}
 			finally
 			{
+				if (window != null)
+					window.Close();
+				Trace.Listeners.Remove(listener);
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+			/// <summary>Job 1.22: the view layout editor of the scene's ViewConfig: a panel split in two with a camera
+		/// view from the toolbox in each half, applied to the ViewConfig, from which the scene window lays out its views.</summary>
+		[Fact]
+		public void TheLayoutEditorSplitsAPanelWithACameraViewInEachHalf()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			Scene scene = bc.Data.SceneDesign;
+			Camera door = scene.Cameras.Add("Door", CameraType.Perspective);
+			door.Position = new Vector(5, 6, 7);
+			Camera top = scene.Cameras.Add("Top", CameraType.Ortho);
+			top.Position = new Vector(10, 20, 500);
+			top.Width = 60;
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Layout.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			ReportListener listener = new ReportListener();
+			Trace.Listeners.Add(listener);
+			SceneWindow window = null;
+			try
+			{
+				window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+				SceneLayoutEditor editor = (SceneLayoutEditor)EditorWindowsServiceProvider.Instance.OpenEditor(
+					CDataAccessServiceProvider.Instance.CreateBusinessClass(scene.Config));
+				for (int i = 0; i < 20; i++)
+					Application.DoEvents();
+
+				// The toolbox of the Views folder: a view for each camera, and the containers.
+				ToolboxGroup[] toolbox = new BCViewConfigRoot(new VDCViewConfigRoot(scene.Config)).GetToolboxGroups();
+				editor.Panel.DropToolboxType((ELDENIA.ADK.UI.ToolboxType)toolbox[1].Items.Single(t => t.Caption == "Split Vertically").Data);
+				editor.Panel.Panel1.DropToolboxType((ELDENIA.ADK.UI.ToolboxType)toolbox[0].Items.Single(t => t.Caption == "Door").Data);
+				editor.Panel.Panel2.DropToolboxType((ELDENIA.ADK.UI.ToolboxType)toolbox[0].Items.Single(t => t.Caption == "Top").Data);
+				Assert.Equal("Top", ((SceneCameraControl)editor.Panel.Panel2.Control).Properties.Camera);
+				Assert.True(editor.Dirty);
+
+				editor.ApplyChanges();
+				Container split = Assert.IsType<Container>(scene.Config.Layout.Component);
+				Assert.Equal(ELDENIA.Arena3D.Design.Orientation.Vertical, split.Orientation);
+				Assert.Equal("<CameraID>" + top.ID + "</CameraID>", ((ELDENIA.Arena3D.Design.Control)split.Panel2.Component).PropertyBag);
+
+				// The scene window's views follow the layout: the left half shows Door, the right half Top.
+				EngineLibraryControl engine = window.GetEngineLibraryControl();
+				window.SceneViewManager.SetMultiView();
+				Assert.Equal(2, engine.Scene.ViewRects.Count);
+				Assert.Equal(0.5, engine.Scene.ViewRects[0].right, 2);
+				Assert.Equal(0.5, engine.Scene.ViewRects[1].left, 2);
+				Assert.Equal(1, engine.Scene.ViewRects[1].right, 2);
+				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
+				Assert.Equal(CAMERA_TYPE.FREE_ORTHO_CAMERA, engine.Scene.Cameras[1].Type);
+				Assert.Equal(60, engine.Scene.Cameras[1].Width);
+				editor.CloseEditor(false);
+			}
+			finally
+			{
+				if (window != null)
+					window.Close();
 				Trace.Listeners.Remove(listener);
 				CDataAccessServiceProvider.Instance.DocumentPort.Close();
 			}

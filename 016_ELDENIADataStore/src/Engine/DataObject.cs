@@ -13,7 +13,7 @@ using System.Xml.Serialization;
 namespace ELDENIA.DataStore.Engine
 {
 	[ComVisible(false)]
-	public abstract class DataObject : SerializableObject, IRemovable, IDataObject, IMember
+	public abstract class DataObject : SerializableObject, IRemovable, IDataObject, IMemberMutable
 	{	
 		#region Constructors
 		protected DataObject()

@@ -7,7 +7,8 @@ namespace ELDENIA.Arena.UI.Visualization
     /// <summary>
     /// What a layout panel holds, copied out of the controls: a control (its type name and property
     /// bag) or a split (orientation, first half's share, the two halves). It moves a layout between
-    /// the panels, the undo history and the design model.
+    /// the panels, the undo history and the design model, whose DistanceRatio is the whole size over the
+    /// first half's (2 for halves), as SceneViewManager reads it.
     /// </summary>
     internal class LayoutState
     {
@@ -28,7 +29,7 @@ namespace ELDENIA.Arena.UI.Visualization
                 Container container = (Container)panel.Component;
                 state.Orientation = container.Orientation == ELDENIA.Arena3D.Design.Orientation.Horizontal ?
                     System.Windows.Forms.Orientation.Horizontal : System.Windows.Forms.Orientation.Vertical;
-                state.Ratio = container.DistanceRatio;
+                state.Ratio = 1 / container.DistanceRatio;
                 state.Panel1 = FromModel(container.Panel1);
                 state.Panel2 = FromModel(container.Panel2);
             }
@@ -49,7 +50,7 @@ namespace ELDENIA.Arena.UI.Visualization
                 Container container = panel.SetComponentContainer();
                 container.Orientation = Orientation == System.Windows.Forms.Orientation.Horizontal ?
                     ELDENIA.Arena3D.Design.Orientation.Horizontal : ELDENIA.Arena3D.Design.Orientation.Vertical;
-                container.DistanceRatio = Ratio;
+                container.DistanceRatio = 1 / Ratio;
                 Panel1.ToModel(container.SetPanel1Panel());
                 Panel2.ToModel(container.SetPanel2Panel());
             }

@@ -250,9 +250,9 @@ namespace ELDENIA.Arena.UI.Visualization
 
         protected override void OnApplyChanges(ref PromptResult result)
         {
-            // The layout is stored and the clean history position recorded only on Continue. The
+            // The layout is stored and the clean history position recorded only on OK. The
             // base call runs for every result.
-            if (result == PromptResult.Continue)
+            if (result == PromptResult.OK)
             {
                 panel1.StoreLayout(DataObject.Data.Layout);
                 m_historyApplyChangesIndex = History.LastDoneIndex;

@@ -1,8 +1,0 @@
-using System;
-
-namespace ELDENIA.DataStore.Engine
-{
-	public interface IMemberMutable : IMember
-	{
-	}
-}
