@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.Editors;
@@ -23,6 +24,22 @@ namespace ELDENIA.Arena.UI.Tests
 	{
 		public ViewTests(ShellFixture shell)
 		{
+		}
+
+		/// <summary>The item of the shell's View menu, its state as the menu shows it.</summary>
+		private static MenuItem ViewMenuItem(string text)
+		{
+			MenuItem view = ((Form)CServiceManager.Instance.Parent).Menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "View");
+			typeof(MenuItem).GetMethod("OnPopup", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { EventArgs.Empty });
+			return view.MenuItems.Cast<MenuItem>().Single(m => m.Text == text);
+		}
+
+		/// <summary>Clicks an item of the shell's View menu, which must be enabled.</summary>
+		private static void ViewMenu(string text)
+		{
+			MenuItem item = ViewMenuItem(text);
+			Assert.True(item.Enabled, text);
+			item.PerformClick();
 		}
 
 		/// <summary>The user moves the camera of view 0.</summary>
@@ -83,28 +100,27 @@ namespace ELDENIA.Arena.UI.Tests
 				for (int i = 0; i < 20; i++)
 					Application.DoEvents();
 				EngineLibraryControl engine = window.GetEngineLibraryControl();
-				Vis3dServiceProvider views = Vis3dServiceProvider.Instance;
 
 
 				// Split: the ortho camera in view 0, the perspective camera in view 1; synchronized on request.
-				views.ChangeToSplitViewWithMenuHandler(null, EventArgs.Empty);
+				ViewMenu("Spl&it View");
 				Assert.Equal(SceneWindowDisplayType.Split, window.DisplayType);
 				Assert.True(engine.Scene.SplitMode);
 				Assert.Equal(CAMERA_TYPE.FREE_ORTHO_CAMERA, engine.Scene.Cameras[0].Type);
 				Assert.Equal(CAMERA_TYPE.FREE_PERSPECTIVE_CAMERA, engine.Scene.Cameras[1].Type);
-				views.ChangeViewSynchronizationHandler(null, EventArgs.Empty);
+				ViewMenu("View S&ynchronization");
 				Assert.True(engine.Scene.CamerasSynchronized);
 
 				// Ortho, then perspective: one view with that camera.
-				views.OrthoViewMenuHandler(null, EventArgs.Empty);
+				ViewMenu("O&rtho View");
 				Assert.False(engine.Scene.SplitMode);
 				Assert.Equal(CAMERA_TYPE.FREE_ORTHO_CAMERA, engine.Scene.Cameras[0].Type);
 				// View All in the ortho view: over the middle of the scene (80 x 40), as wide as the view's shape
 				// needs (at least the scene's width) and a fifth more; kept in the scene's ortho camera on leaving.
-				views.ViewAllScene(null, EventArgs.Empty);
+				ViewMenu("View &All Scene");
 				double width = Convert.ToInt32(Math.Max(80, engine.Width / (engine.Height * 0.6) * 40) * 1.2);
 				Assert.Equal(width, engine.Scene.Cameras[0].Width);
-				views.PerspectiveViewMenuHandler(null, EventArgs.Empty);
+				ViewMenu("&Perspective View");
 				Assert.Equal(width, scene.ActiveOrthoCamera.Width);
 				Assert.Equal(20, scene.ActiveOrthoCamera.Target.X);
 				Assert.Equal(800, scene.ActiveOrthoCamera.Position.Z);
@@ -113,17 +129,17 @@ namespace ELDENIA.Arena.UI.Tests
 
 				// The user turns the camera away; Home brings it back, View All aims it at the middle of the scene.
 				Turn(engine, new Vector(300, 0, 10), new Vector(300, 10, 0));
-				views.HomeViewHandler(null, EventArgs.Empty);
+				ViewMenu("Ho&me View");
 				Assert.Equal(-30, engine.Scene.Cameras[0].Position.X);
 				Assert.Equal(0, engine.Scene.Cameras[0].Target.Y);
-				views.ViewAllScene(null, EventArgs.Empty);
+				ViewMenu("View &All Scene");
 				Assert.Equal(20, engine.Scene.Cameras[0].Target.X);
 				Assert.Equal(10, engine.Scene.Cameras[0].Target.Y);
 
 				// Save view: the view is kept as a new named camera.
 				Turn(engine, new Vector(5, 6, 7), new Vector(1, 2, 0));
 				Answer<SaveViewDialog>(dlg => dlg.SelectedViewName = "Door");
-				views.SaveViewMenuHandler(null, EventArgs.Empty);
+				ViewMenu("&Save View");
 				Camera door = scene.Cameras.Cast<Camera>().Single(c => c.Name == "Door");
 				Assert.Equal(5, door.Position.X);
 				Assert.Equal(CameraType.Perspective, door.Type);
@@ -131,16 +147,16 @@ namespace ELDENIA.Arena.UI.Tests
 				// Set active view: the saved camera is shown again after the view moved.
 				Turn(engine, new Vector(100, 100, 100), new Vector(0, 0, 0));
 				CStateServiceProvider.Instance.SetState(new ELDENIA.ADK.UI.States.Application_CurrentObject(window.SceneObjectManager.GetBClass(door.ID)));
-				views.SetActiveCamera(null, EventArgs.Empty);
+				ViewMenu("Set Active &View");
 				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
 				Assert.Equal(2, engine.Scene.Cameras[0].Target.Y);
 
 				// Walkthrough: the perspective camera walks (first person) from where it is.
-				views.WalkThroughModeMenuHandler(null, EventArgs.Empty);
+				ViewMenu("&Walkthrough Mode");
 				Assert.Equal(CAMERA_TYPE.CAMERA_TYPE_FIRSTPERSON, engine.Scene.Cameras[0].Type);
 				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
 				Application.DoEvents();
-				Assert.True(((ELDENIA.ADK.UI.States.StateBoolean)CStateServiceProvider.Instance.GetState(typeof(Visualization_WalkthroughMode))).Value);
+				Assert.True(ViewMenuItem("&Walkthrough Mode").Checked);
 			}
 			finally
 			{
