@@ -4,12 +4,13 @@ namespace EngineLibrary
     /// <summary>Interaction mode of the engine control.</summary>
     public enum IrrlichtMode
     {
-        Edg,
+        // The edit mode, which the code names both IrrlichtModeEdit (the View menu's Edit Mode) and Edg.
+        IrrlichtModeEdit,
         Edgt,
         Maya,
         Hybrid,
         IrrlichtModeCamera,
-        IrrlichtModeEdit,
+        Edg = IrrlichtModeEdit,
     }
 
     /// <summary>Kind of camera a view uses.</summary>

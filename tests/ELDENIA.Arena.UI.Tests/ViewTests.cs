@@ -151,7 +151,11 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
 				Assert.Equal(2, engine.Scene.Cameras[0].Target.Y);
 
-				// Walkthrough: the perspective camera walks (first person) from where it is.
+				// Camera mode, then edit mode again; walkthrough: the perspective camera walks (first person) from where it is.
+				ViewMenu("&Camera Mode");
+				Assert.True(ViewMenuItem("&Camera Mode").Checked);
+				ViewMenu("&Edit Mode");
+				Assert.True(ViewMenuItem("&Edit Mode").Checked);
 				ViewMenu("&Walkthrough Mode");
 				Assert.Equal(CAMERA_TYPE.CAMERA_TYPE_FIRSTPERSON, engine.Scene.Cameras[0].Type);
 				Assert.Equal(5, engine.Scene.Cameras[0].Position.X);
