@@ -707,7 +707,10 @@ namespace EngineLibrary
         }
     }
 
-    /// <summary>Answers the position (Vect1) and target (Vect2) of a view's camera.</summary>
+    /// <summary>
+    /// Answers the position (Vect1) and target (Vect2) of a view's camera; for an ortho camera Vect2 holds
+    /// the view width (X) and the target's depth (Z).
+    /// </summary>
     public class CCommandGetCameraParameters : CCommand
     {
         public int cameraIndex;
@@ -717,7 +720,9 @@ namespace EngineLibrary
             CameraState camera;
             if (!scene.Cameras.TryGetValue(cameraIndex, out camera))
                 return new CCommandResult(false);
-            return new CCommandResultTwoVectors(camera.Position.Clone(), camera.Target.Clone());
+            bool ortho = camera.Type == CAMERA_TYPE.FREE_ORTHO_CAMERA || camera.Type == CAMERA_TYPE.CAMERA_TYPE_ORTHO ||
+                camera.Type == CAMERA_TYPE.Ortho || camera.Type == CAMERA_TYPE.PARALLEL;
+            return new CCommandResultTwoVectors(camera.Position.Clone(), ortho ? new Vector(camera.Width, 0, camera.Target.Z) : camera.Target.Clone());
         }
     }
 
@@ -774,6 +779,16 @@ namespace EngineLibrary
                 scene.SplitterThickness = splitterThickness;
             scene.IgnoreDoubleClick = bIgnoreDoubleClick;
             scene.ViewRects.Clear();
+            // The second view opens with a copy of the first view's camera until one is set for it.
+            CameraState first;
+            if (bSetSplit && !scene.Cameras.ContainsKey(1) && scene.Cameras.TryGetValue(0, out first))
+            {
+                CameraState second = (CameraState)first.MemberwiseCopy();
+                second.Index = 1;
+                second.Position = first.Position.Clone();
+                second.Target = first.Target.Clone();
+                scene.Cameras[1] = second;
+            }
             return new CCommandResult();
         }
     }
