@@ -87,8 +87,12 @@ namespace ELDENIA.Arena.UI.Tests
 		{
 			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
 			Scene scene = bc.Data.SceneDesign;
-			scene.Stations.Add().Position = new Vector(-20, -10, 0);
-			scene.Stations.Add().Position = new Vector(60, 30, 0);
+			Station a = scene.Stations.Add();
+			a.Name = "A";
+			a.Position = new Vector(-20, -10, 0);
+			Station b = scene.Stations.Add();
+			b.Name = "B";
+			b.Position = new Vector(60, 30, 0);
 			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Views.vis", "Application",
 				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
 			ReportListener listener = new ReportListener();
