@@ -7,8 +7,9 @@ namespace ELDENIA.Arena.SimanDataProvider
     /// Clock of a playback. Start (from Stopped) enters PreRun then Running, and every Interval
     /// seconds raises TimeEvent for the next window of TimeStep time units: the first tick of a run
     /// has OldTime -1 and Time 0, then [0, TimeStep), [TimeStep, 2 TimeStep) and so on. A handler that
-    /// sets args.Stop stops the engine. Pause keeps the time; Start resumes from it. Ticks run on a
-    /// pool thread, one at a time.
+    /// sets args.Stop stops the engine. Pause keeps the time; Start resumes from it. Ticks run one at
+    /// a time on the shell's main window thread (as the live engine's events do), or on a pool thread
+    /// when there is no shell.
     /// </summary>
     public class TimeEngine
     {
@@ -94,6 +95,19 @@ namespace ELDENIA.Arena.SimanDataProvider
         }
 
         private void Tick(object state)
+        {
+            System.Windows.Forms.Form ui = ELDENIA.ADK.UI.CServiceManager.IsInitialized ? ELDENIA.ADK.UI.CServiceManager.Instance.Parent : null;
+            if (ui != null && ui.InvokeRequired)
+            {
+                try { ui.Invoke(new Action(RunTick)); }
+                catch (ObjectDisposedException) { }
+                catch (InvalidOperationException) { }
+            }
+            else
+                RunTick();
+        }
+
+        private void RunTick()
         {
             lock (m_lock)
             {

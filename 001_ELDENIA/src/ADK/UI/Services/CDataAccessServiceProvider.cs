@@ -51,7 +51,7 @@ namespace ELDENIA.ADK.UI.Services
 
 		/// <summary>
 		/// The business object of a data object: an instance of the business class registered for
-		/// its data class, made with the data object; null when none is registered.
+		/// its data class, made with the data object (in a DataMemberInfo where it has no constructor for the data class); null when none is registered.
 		/// </summary>
 		public BCObjectBase CreateBusinessClass(object data)
 		{
@@ -63,6 +63,8 @@ namespace ELDENIA.ADK.UI.Services
 			if (node == null || string.IsNullOrEmpty(node.Attributes["BusinessClass"]))
 				return null;
 			Type type = ReflectionHelper.GetTypeFromAssembly(node.Attributes["BusinessClassAssembly"], node.Attributes["BusinessClass"]);
+			if (type.GetConstructor(new Type[] { data.GetType() }) == null)
+				data = new DataMemberInfo(data);
 			return (BCObjectBase)Activator.CreateInstance(type, new object[] { data });
 		}
 

@@ -1,5 +1,7 @@
 using System;
 using System.Collections.Generic;
+using System.Windows.Forms;
+using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.Arena.UI.Visualization.States;
@@ -48,12 +50,16 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 				if (m_engine != null && value == null)
 					SetPackageMode("Edit");
 				if (m_engine != null)
+				{
 					m_engine.RunReplicationChanged -= Engine_RunReplicationChanged;
+					m_engine.RunModeChanged -= Engine_RunModeChanged;
+				}
 				m_engine = value;
 				m_replicationState = RunReplication.Initialized;
 				if (m_engine != null)
 				{
 					m_engine.RunReplicationChanged += Engine_RunReplicationChanged;
+					m_engine.RunModeChanged += Engine_RunModeChanged;
 					SetPackageMode("Run");
 				}
 			}
@@ -93,8 +99,50 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 		}
 
 		/// <summary>
+		/// Run/Playback: animates a playback file in the scene window.
+		/// </summary>
+		[MenuItemServiceProviderMethod("Run/Playback", "&Playback File...", 1000, null, "Animates a playback file", Shortcut.None,
+			"service.ArenaServiceProvider.IsSimulationStopped", null, null)]
+		public void PlaybackWithMenuHandler(object sender, EventArgs e)
+		{
+			using (OpenFileDialog dlg = new OpenFileDialog())
+			{
+				dlg.Filter = "Playback files (*.pbf)|*.pbf|All files (*.*)|*.*";
+				if (dlg.ShowDialog() == DialogResult.OK)
+					StartSimulation(() => new SimanPBFInterpreter(dlg.FileName));
+			}
+		}
+
+		/// <summary>
+		/// Run/Go: runs the simulation program's active model and animates it.
+		/// </summary>
+		[MenuItemServiceProviderMethod("Run/Go", "&Go", 1100, null, "Runs the active model with its animation", Shortcut.F5,
+			"service.ArenaServiceProvider.IsSimulationStopped", null, null)]
+		public void GoWithMenuHandler(object sender, EventArgs e)
+		{
+			StartSimulation(() => new ArenaEngine(ArenaObject.Instance, ArenaObject.Instance.ActiveModel, true));
+		}
+
+		/// <summary>
+		/// Hands the new engine to the package (the scene window turns to its animation) and starts it.
+		/// </summary>
+		public void StartSimulation(Func<SimulationEngine> createEngine)
+		{
+			try
+			{
+				Engine = createEngine();
+				m_engine.Start();
+			}
+			catch (Exception ex)
+			{
+				CReports.ReportError(ex);
+			}
+		}
+
+		/// <summary>
 		/// The Run/End menu handler: stops the run and lets the engine go.
 		/// </summary>
+		[MenuItemServiceProviderMethod("Run/End", "&End", 1200, null, "Ends the run", Shortcut.None)]
 		public void StopSimulationWithMenuHandler(object sender, EventArgs e)
 		{
 			StopEngine();
@@ -117,8 +165,9 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 			{
 				SimulationEngine engine = m_engine;
 				engine.Stop();
-				engine.Close();
+				// The animation is taken down while the engine still holds its state, then it is closed.
 				Engine = null;
+				engine.Close();
 			}
 			finally
 			{
@@ -181,6 +230,12 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 					list.Add(objects[(int)space, i]);
 			}
 			return list;
+		}
+
+		private void Engine_RunModeChanged(object sender, EventArgs e)
+		{
+			if (CStateServiceProvider.Instance != null)
+				CStateServiceProvider.Instance.SetState(new Visualization_SimulationMode(((SimulationEngine)sender).RunMode));
 		}
 
 		private void Engine_RunReplicationChanged(SimulationEngine sender, RunReplication state)
