@@ -121,9 +121,9 @@ namespace ELDENIA.Arena.UI.Tests
         public void SubStateNamesSplitAtTheFirstSeparator()
         {
             string key, level2;
-            BCSceneNodeState.SegmentedNameFromFullName("Busy.Loading.Fast", out key, out level2);
+            BCSceneNodeState.SegmentedNameFromFullName("Busy¦Loading¦Fast", out key, out level2);
             Assert.Equal("Busy", key);
-            Assert.Equal("Loading.Fast", level2);
+            Assert.Equal("Loading¦Fast", level2);
             BCSceneNodeState.SegmentedNameFromFullName("Idle", out key, out level2);
             Assert.Equal("Idle", key);
             Assert.Equal("", level2);

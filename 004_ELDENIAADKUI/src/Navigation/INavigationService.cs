@@ -18,7 +18,7 @@ namespace ELDENIA.ADK.UI.Navigation
 		ControlID ,
 		Index ,
 		Tag ,
-		ID ,
+		ID = DataID,  // the 3D package names the data ID "ID"
 		Key ,
 		SCHandle
 	}

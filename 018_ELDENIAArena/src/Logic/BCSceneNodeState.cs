@@ -14,7 +14,7 @@ namespace ELDENIA.Arena.Logic
     [BusinessClass("ELDENIA.Arena3D.Design.SceneNodeState")]
     public class BCSceneNodeState : BCStyleClassObjectBase
     {
-        public const char NAME_SEPARATOR = '.';
+        public const char NAME_SEPARATOR = '¦';
 
         public BCSceneNodeState(SceneNodeState obj)
             : this(new DataMemberInfo(obj))

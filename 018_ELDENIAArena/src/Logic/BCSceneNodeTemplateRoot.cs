@@ -53,7 +53,7 @@ namespace ELDENIA.Arena.Logic
                                 ((VDCStyleClassEditorRoot)UnderlyingData).HistoryContext;
             // Only object templates group their states; every other type gets one flat node per
             // state.
-            if (_data.Type == SceneNodeType.ObjectSceneNodeTemplate)
+            if (_data.Type == SceneNodeType.Entity)
             {
                 Dictionary<String, BCSceneNodeStateGroup> tmpGroups = new Dictionary<string, BCSceneNodeStateGroup>();
                 foreach (SceneNodeState item in _data.States)
@@ -238,11 +238,11 @@ namespace ELDENIA.Arena.Logic
                 ToolboxGroup _group = new ToolboxGroup("Style Class");
                 switch (this._data.Type)
                 {
-                    case SceneNodeType.RangeSceneNodeTemplate:
+                    case SceneNodeType.GlobalVariable:
                         _group.Items.Add(new ToolboxItem("Trigger Value", graphics.GetPictureIndex("state"),
                             new ToolboxType("GlobalVariableTrigger", 100, 20)));
                         break;
-                    case SceneNodeType.ResourceSceneNodeTemplate:
+                    case SceneNodeType.Resource:
                         // Offers only the built-in states not yet present, matched exactly and
                         // case-sensitively. With Idle and Busy present, the items are Inactive,
                         // Failed and User Defined.
@@ -276,7 +276,7 @@ namespace ELDENIA.Arena.Logic
                                     new ToolboxType("ResourceUserDefined", 100, 20)));
                         break;
 
-                    case SceneNodeType.ObjectSceneNodeTemplate:
+                    case SceneNodeType.Entity:
                         break;
                 }
 
@@ -456,7 +456,7 @@ namespace ELDENIA.Arena.Logic
 
             switch (this._data.Type)
             {
-                case SceneNodeType.RangeSceneNodeTemplate:
+                case SceneNodeType.GlobalVariable:
                     List<String> names = new List<string>();
                     // Name checks here are exact and case-sensitive.
                     foreach (SceneNodeState item in _data.States)
@@ -488,7 +488,7 @@ namespace ELDENIA.Arena.Logic
                         name = _tv.ToString();
                     }
                     break;
-                case SceneNodeType.ResourceSceneNodeTemplate:
+                case SceneNodeType.Resource:
                     string res = GetResourceStateNameByToolboxType(toolboxItem);
 
                     if (_data.IsSceneNodeStateNameUnique(null, res))
@@ -507,7 +507,7 @@ namespace ELDENIA.Arena.Logic
                     }
                     break;
 
-                case SceneNodeType.ObjectSceneNodeTemplate:
+                case SceneNodeType.Entity:
                     break;
             }
 
@@ -530,7 +530,7 @@ namespace ELDENIA.Arena.Logic
         /// Removes the first state whose name matches regardless of case, and returns false when
         /// none matches. The node is taken out of the dictionary before the model state is removed.
         /// </summary>
-        private bool RemoveState(string name)
+        internal bool RemoveState(string name)
         {
             foreach (SceneNodeState state in this.Data.States)
             {
@@ -558,7 +558,7 @@ namespace ELDENIA.Arena.Logic
             return false;
         }
 
-        private BCSceneNodeState AddState(string name,
+        internal BCSceneNodeState AddState(string name,
             Arena.UI.ToolWindows.Visualization.StateParams stateParams = null)
         {
             Library _owner = (Library)Data.Owner;
@@ -698,7 +698,7 @@ namespace ELDENIA.Arena.Logic
         private void UpdateToolbox()
         {
             // Only resource templates have toolbox items that depend on the existing states.
-            if (_data.Type == SceneNodeType.ResourceSceneNodeTemplate)
+            if (_data.Type == SceneNodeType.Resource)
             {
                 ELDENIA.ADK.UI.ToolWindows.ToolboxTW.Instance.RefreshToolbox();
             }

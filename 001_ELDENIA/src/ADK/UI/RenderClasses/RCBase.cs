@@ -48,7 +48,7 @@ namespace ELDENIA.ADK.UI.RenderClasses
 		/// </summary>
 		public string ID
 		{
-			get { return m_scReference == null ? null : m_scReference.ExplorerID; }
+			get { return m_scReference == null ? null : m_scReference.ID; }
 		}
 
 		public object Context
@@ -149,7 +149,7 @@ namespace ELDENIA.ADK.UI.RenderClasses
 
 		private List<BCExplorerBase> SortedChildren()
 		{
-			List<BCExplorerBase> children = new List<BCExplorerBase>(m_scReference.GetChildren());
+			List<BCExplorerBase> children = new List<BCExplorerBase>(m_scReference.GetChildren() ?? new BCExplorerBase[0]);
 			children.Sort(CompareChildren);
 			return children;
 		}

@@ -116,7 +116,8 @@ namespace ELDENIA.ADK.UI.Services
 		}
 
 		/// <summary>
-		/// Activates the open editor of the navigation's object; false when none is open.
+		/// Activates the open editor of the navigation's object, and navigates the editor to the next segment's
+		/// object; false when none is open.
 		/// </summary>
 		public bool NavigateObject(NavigationInfo navigationInfo)
 		{
@@ -125,6 +126,9 @@ namespace ELDENIA.ADK.UI.Services
 				if (id != null && ew.DataObject != null && ew.DataObject.ID == id)
 				{
 					ew.Activate();
+					// The rest of the path is the object inside the editor.
+					if (ew is INavigationService && navigationInfo.MoveToNextSegment())
+						return ((INavigationService)ew).NavigateObject(navigationInfo);
 					return true;
 				}
 			return false;

@@ -49,7 +49,10 @@ namespace ELDENIA.ADK.UI.Services
 			if (navigationInfo == null)
 				return false;
 			ToolWindowsServiceProvider twsp = ToolWindowsServiceProvider.Instance;
-			bool done = twsp != null && twsp.NavigateObject(navigationInfo);
+			// A path whose first segment names the editor windows service goes to the editors (then into the editor).
+			EditorWindowsServiceProvider ewsp = EditorWindowsServiceProvider.Instance;
+			bool done = ewsp != null && navigationInfo.NavigationPath != null && navigationInfo.NavigationPath.NavigationServiceID == ewsp.ID
+				? ewsp.NavigateObject(navigationInfo) : twsp != null && twsp.NavigateObject(navigationInfo);
 			if (!done && navigationInfo.NavigationFailureRule == NavigationFailureRule.Error)
 				CReports.ReportInfo("The object '" + navigationInfo.GetNavigationPathString() + "' cannot be found.",
 					System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Information);

@@ -54,8 +54,41 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 				if (m_engine != null)
 				{
 					m_engine.RunReplicationChanged += Engine_RunReplicationChanged;
+					ValidateProject(ELDENIA.Arena.UI.Visualization.ProjectValidationScope.System);
 					SetPackageMode("Run");
 				}
+			}
+		}
+
+		/// <summary>
+		/// Runs the checks of the open visualization's style classes (IProjectValidation)
+		/// and shows their findings in the task list; before a run (System) they also close their editors.
+		/// </summary>
+		public void ValidateProject(ELDENIA.Arena.UI.Visualization.ProjectValidationScope scope)
+		{
+			ELDENIA.Arena.Logic.BCVisualization root = CDataAccessServiceProvider.Instance == null ? null
+				: CDataAccessServiceProvider.Instance.DocumentPort.DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
+			if (root == null || root.Data.SceneDesign == null)
+				return;
+			List<object> designs = new List<object>();
+			foreach (object template in root.Data.Library.Templates)
+				designs.Add(template);
+			List<ELDENIA.ADK.UI.Logging.TaskListItemBase> items = new List<ELDENIA.ADK.UI.Logging.TaskListItemBase>();
+			foreach (object design in designs)
+			{
+				ELDENIA.Arena.UI.Visualization.IProjectValidation validation = design == null ? null
+					: CDataAccessServiceProvider.Instance.CreateBusinessClass(design) as ELDENIA.Arena.UI.Visualization.IProjectValidation;
+				if (validation == null)
+					continue;
+				validation.ValidateDesign(scope, ref items);
+				if (scope == ELDENIA.Arena.UI.Visualization.ProjectValidationScope.System)
+					validation.ValidateRuntime(ref items);
+			}
+			ELDENIA.ADK.UI.ToolWindows.TaskListControl taskList = ELDENIA.ADK.UI.ToolWindows.TaskListControl.Instance;
+			if (taskList != null && taskList.LogManager != null)
+			{
+				taskList.LogManager.ClearByType(typeof(ELDENIA.Arena.UI.Visualization.ValidationTaskListItem));
+				taskList.LogManager.AddItemRange(items.ToArray());
 			}
 		}
 

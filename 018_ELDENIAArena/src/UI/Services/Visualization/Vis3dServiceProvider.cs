@@ -858,7 +858,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                 // Splitting is offered only for a non-default State template and an unsegmented
                 // state, so a sub-state is never split again. This is the inverse of
                 // IsMergeSubstatesVisible.
-                if (snTemplate.Type == SceneNodeType.State && !snTemplate.IsDefault)
+                if (snTemplate.Type == SceneNodeType.Entity && !snTemplate.IsDefault)
                 {
                     return !currentNode.IsSegmentedName;
                 }
