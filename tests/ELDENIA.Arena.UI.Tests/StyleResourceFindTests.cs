@@ -13,6 +13,7 @@ using ELDENIA.Arena.UI.States.Visualization;
 using ELDENIA.Arena.UI.ToolWindows.Visualization;
 using ELDENIA.Arena.UI.Visualization;
 using ELDENIA.Arena3D.Design;
+using ELDENIA.Arena3D.Design.Extensions;
 using Xunit;
 
 namespace ELDENIA.Arena.UI.Tests
@@ -126,9 +127,49 @@ namespace ELDENIA.Arena.UI.Tests
 		}
 	
 
+		/// <summary>Job 1.23, states of a resource's style class: the toolbox offers the built-in states not yet there, a
+		/// dropped state item adds a state, Edit/Delete removes one; both are undone (the removed state comes back with
+		/// its mesh).</summary>
+		[Fact]
+		public void AResourceStyleClassGetsAndLosesStatesWithUndo()
+		{
+			BCVisualization2 bc;
+			SceneWindow window = OpenScene(out bc);
+			try
+			{
+				string id = BCResource.ActionAdd(window, window.BCScene, "Teller", true, Vector.Empty.Clone(), Vector.Empty, 1);
+				Select(window.SceneObjectManager.GetBClass(id));
+				Vis3dServiceProvider.Instance.EditStyleClass(null, EventArgs.Empty);
+				GraphicStyleEditor editor = Assert.IsType<GraphicStyleEditor>(EditorWindowsServiceProvider.Instance.ActiveEditorWindow);
+				SceneNodeTemplate style = editor.DataObject.Data;
+				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(ELDENIA.ADK.UI.ToolWindows.ToolboxTW));
+				Func<string[]> toolbox = () => editor.Root.GetToolboxGroups().Single().Items.Select(i => i.Caption).ToArray();
+				Assert.Equal(new[] { "User Defined State" }, toolbox());
+
+				editor.DropToolboxType(new ToolboxType("ResourceUserDefined", 100, 20));
+				Assert.Equal(new[] { "Idle", "Busy", "Inactive", "Failed", "User Defined" }, style.States.Cast<SceneNodeState>().Select(s => s.Name));
+
+				BCSceneNodeState busy = editor.Root.AllSingleStates.Single(s => s.Data.Name == "Busy");
+				string mesh = busy.Data.Mesh.ResourceFileID;
+				SelectInEditorExplorer(busy);
+				Vis3dServiceProvider.Instance.DeleteObject(null, EventArgs.Empty);
+				Assert.Null(style.States.GetByArenaName<SceneNodeState>("Busy"));
+				Assert.Equal(new[] { "Busy State", "User Defined State" }, toolbox());
+
+				Assert.True(editor.History.Undo());
+				Assert.Equal(mesh, style.States.GetByArenaName<SceneNodeState>("Busy").Mesh.ResourceFileID);
+				Assert.True(editor.History.Undo());
+				Assert.Null(style.States.GetByArenaName<SceneNodeState>("User Defined"));
+			}
+			finally
+			{
+				CloseAll();
+			}
+		}
+
 		/// <summary>Job 1.27: View/Find Object in Scene selects the current explorer object in the scene window; View/Open Link
 		/// on its style class link opens the style class editor; the validation before a run puts the style class's
-		/// findings into the Task List and closes its editor.</summary>
+		/// findings and the view configuration's into the Task List and closes the style class editor.</summary>
 		[Fact]
 		public void AnObjectIsFoundInTheSceneItsStyleOpenedAndTheProjectValidated()
 		{
@@ -151,9 +192,11 @@ namespace ELDENIA.Arena.UI.Tests
 
 				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(ELDENIA.ADK.UI.ToolWindows.TaskListControl));
 				ArenaServiceProvider.Instance.ValidateProject(ProjectValidationScope.System);
-				ValidationTaskListItem item = ELDENIA.ADK.UI.ToolWindows.TaskListControl.Instance.LogManager.Items
-					.OfType<ValidationTaskListItem>().Single();
-				Assert.Equal("State 'Image' of style class '" + style + "' uses the default mesh.", item.Description);
+				string[] found = ELDENIA.ADK.UI.ToolWindows.TaskListControl.Instance.LogManager.Items
+					.OfType<ValidationTaskListItem>().Select(i => i.Description).ToArray();
+				Assert.Equal(2, found.Length);
+				Assert.Contains("State 'Image' of style class '" + style + "' uses the default mesh.", found);
+				Assert.Contains("A view panel of the view layout has no camera assigned.", found);
 				Assert.True(editor.IsDisposed);
 			}
 			finally

@@ -9,7 +9,7 @@ namespace ELDENIA.Arena.Logic
 {
     /// <summary>
     /// A state of a style class in the style class editor's explorer. A sub-state carries a
-    /// segmented name, "state.sub-state"; the first segment groups the sub-states of one state.
+    /// segmented name, "state¦sub-state" (e.g. "Image¦Queue"); the first segment groups the sub-states of one state.
     /// </summary>
     [BusinessClass("ELDENIA.Arena3D.Design.SceneNodeState")]
     public class BCSceneNodeState : BCStyleClassObjectBase
@@ -55,7 +55,38 @@ namespace ELDENIA.Arena.Logic
         }
 
         /// <summary>
-        /// Splits "state.sub-state" at the first separator: key "state", level2 "sub-state". A name
+        /// The style class editor's root of the state's style class (the context of its open editor).
+        /// </summary>
+        public BCSceneNodeTemplateRoot TemplateRoot
+        {
+            get
+            {
+                foreach (ELDENIA.ADK.UI.Editors.EditorWindow editor in ELDENIA.ADK.UI.Services.EditorWindowsServiceProvider.Instance.EditorWindows)
+                    if (editor.DataObject != null && editor.DataObject.UnderlyingData == Data.Owner)
+                        return ((BCSceneNodeTemplate)editor.DataObject).GetContextRoot() as BCSceneNodeTemplateRoot;
+                return null;
+            }
+        }
+
+        public override bool IsDeleteEnabled
+        {
+            get { return IsEditable && TemplateRoot != null; }
+        }
+
+        /// <summary>
+        /// Edit/Delete of a state in the style class editor's explorer: removed as an undoable action of the editor,
+        /// which puts it back with its mesh and animation.
+        /// </summary>
+        public override bool Delete(DeleteInfo deleteInfo)
+        {
+            deleteInfo.DirtyStatusHandled = true;
+            deleteInfo.DeleteNotificationList = null;
+            TemplateRoot.ActionRemoveState(Data.Name, new ELDENIA.Arena.UI.ToolWindows.Visualization.StateParams(Data));
+            return true;
+        }
+
+        /// <summary>
+        /// Splits "state¦sub-state" at the first separator: key "state", level2 "sub-state". A name
         /// with no separator is its own key with an empty level2.
         /// </summary>
         public static void SegmentedNameFromFullName(string fullName, out string key, out string level2)

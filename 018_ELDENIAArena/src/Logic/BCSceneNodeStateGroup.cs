@@ -9,6 +9,7 @@ namespace ELDENIA.Arena.Logic
     /// The sub-states of one state of a style class, grouped under the state's name in the style class
     /// editor's explorer.
     /// </summary>
+    [ELDENIA.ADK.UI.Registration.BusinessClass("ELDENIA.Arena.Logic.VDCSceneNodeStateGroup")]
     public class BCSceneNodeStateGroup : BCStyleClassObjectBase
     {
         public BCSceneNodeStateGroup(VDCSceneNodeStateGroup obj)

@@ -130,7 +130,7 @@ namespace ELDENIA.Arena.Logic
         }
 
         public BCViewConfig(DataMemberInfo data)
-            : base(data)
+            : base(data.Data)
         {
         }
 

@@ -95,8 +95,20 @@ namespace ELDENIA.Arena.UI.Visualization
 
         private void State_Changed(StateBase state)
         {
-            if (!IsDisposed)
-                UpdatePreview();
+            if (IsDisposed)
+                return;
+            DataAccess_ObjectModified modified = state as DataAccess_ObjectModified;
+            BCSceneNodeState changed = modified == null ? null : modified.Value as BCSceneNodeState;
+            EditorExplorerToolWindow explorer = EditorExplorerToolWindow.Instance;
+            if (changed != null && explorer != null && (modified.Type == ModificationType.New ? changed.Data.Owner == DataObject.Data
+                : modified.Type == ModificationType.Remove && explorer.GetNode(changed.ID) != null))
+            {
+                // A state added or removed: the Editor Explorer shows the states again, with the added state
+                // (or the style class, for a removed one) selected.
+                explorer.RefreshTree();
+                explorer.CurrentNodeID = modified.Type == ModificationType.New ? changed.ID : m_root.ID;
+            }
+            UpdatePreview();
         }
 
         private void UpdatePreview()

@@ -61,6 +61,19 @@ namespace ELDENIA.ADK.UI.Editors
 			}
 		}
 
+		/// <summary>
+		/// The object selected in the tree becomes the application's current object (as in the document explorer).
+		/// </summary>
+		protected override void SetStateExplorer_CurrentObject(BCBase scCurrentObject, bool noFocusRestrictions, bool forceSetState)
+		{
+			Application_CurrentObject current = GetStateService().GetState(typeof(Application_CurrentObject)) as Application_CurrentObject;
+			if (scCurrentObject == null || (!forceSetState && current != null && current.Value != null && current.Value.ID == scCurrentObject.ID))
+				return;
+			Application_CurrentObject state = new Application_CurrentObject(scCurrentObject, this);
+			state.IgnoreSender(this);
+			GetStateService().SetState(state);
+		}
+
 		public override void DeleteObject(Object Sender, EventArgs e)
 		{
 			base.DeleteObject(Sender, e);

@@ -61,7 +61,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 		}
 
 		/// <summary>
-		/// Runs the checks of the open visualization's style classes (IProjectValidation)
+		/// Runs the checks of the open visualization's style classes and view configuration (IProjectValidation)
 		/// and shows their findings in the task list; before a run (System) they also close their editors.
 		/// </summary>
 		public void ValidateProject(ELDENIA.Arena.UI.Visualization.ProjectValidationScope scope)
@@ -73,6 +73,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 			List<object> designs = new List<object>();
 			foreach (object template in root.Data.Library.Templates)
 				designs.Add(template);
+			designs.Add(root.Data.SceneDesign.Config);
 			List<ELDENIA.ADK.UI.Logging.TaskListItemBase> items = new List<ELDENIA.ADK.UI.Logging.TaskListItemBase>();
 			foreach (object design in designs)
 			{

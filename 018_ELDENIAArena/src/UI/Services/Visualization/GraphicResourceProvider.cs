@@ -851,7 +851,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
             {
                 case SceneNodeType.Entity:
                     return "47_DEF_ENT";
-                case SceneNodeType.Station:
+                case SceneNodeType.Resource:
                     return "47_DEF_RES";
                 case SceneNodeType.GlobalVariable:
                     return "47_DEF_GLO";

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using ELDENIA.ADK.UI;
-using ELDENIA.ADK.UI.Editors;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.Arena.Logic;
@@ -81,20 +80,6 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         }
 
         /// <summary>
-        /// The style class editor's root of the state's style class (its open editor's context).
-        /// </summary>
-        private BCSceneNodeTemplateRoot TemplateRoot
-        {
-            get
-            {
-                foreach (EditorWindow editor in EditorWindowsServiceProvider.Instance.EditorWindows)
-                    if (editor.DataObject != null && editor.DataObject.UnderlyingData == Data.Owner)
-                        return ((BCSceneNodeTemplate)editor.DataObject).GetContextRoot() as BCSceneNodeTemplateRoot;
-                return null;
-            }
-        }
-
-        /// <summary>
         /// The second name segments of the entity states the animation sets ("Image¦Transfer", ...).
         /// </summary>
         private static List<string> SubStateNames
@@ -118,7 +103,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         /// </summary>
         public override void ActionCreateSubStates()
         {
-            BCSceneNodeTemplateRoot root = TemplateRoot;
+            BCSceneNodeTemplateRoot root = _bcObj.TemplateRoot;
             string name = Data.Name;
             StateParams stateParams = new StateParams(Data);
             List<string> subStates = SubStateNames.ConvertAll(level2 => name + BCSceneNodeState.NAME_SEPARATOR + level2);
@@ -132,7 +117,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
         /// </summary>
         public override void ActionMergeSubStates()
         {
-            BCSceneNodeTemplateRoot root = TemplateRoot;
+            BCSceneNodeTemplateRoot root = _bcObj.TemplateRoot;
             string key, level2;
             BCSceneNodeState.SegmentedNameFromFullName(Data.Name, out key, out level2);
             List<string> siblings = new List<string>();
