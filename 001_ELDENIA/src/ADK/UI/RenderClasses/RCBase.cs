@@ -48,7 +48,7 @@ namespace ELDENIA.ADK.UI.RenderClasses
 		/// </summary>
 		public string ID
 		{
-			get { return m_scReference == null ? null : m_scReference.ExplorerID; }
+			get { return m_scReference == null ? null : m_scReference.ID; }
 		}
 
 		public object Context

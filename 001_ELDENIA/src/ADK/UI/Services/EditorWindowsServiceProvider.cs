@@ -88,8 +88,6 @@ namespace ELDENIA.ADK.UI.Services
 			ew.FormClosed += new FormClosedEventHandler(EditorWindow_FormClosed);
 			m_activeEditorWindow = ew;
 			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.OpenDocument, ew));
-			// The packages follow which editor is open by EditorOpened and EditorClosed.
-			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.EditorOpened, ew));
 		}
 
 		private void EditorWindow_Activated(object sender, EventArgs e)
@@ -105,7 +103,6 @@ namespace ELDENIA.ADK.UI.Services
 			if (m_activeEditorWindow == ew)
 				m_activeEditorWindow = m_editorWindows.Count > 0 ? m_editorWindows[m_editorWindows.Count - 1] : null;
 			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.ClosedDocument, ew));
-			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.EditorClosed, ew));
 		}
 
 		public INavigationService ParentService
@@ -119,7 +116,8 @@ namespace ELDENIA.ADK.UI.Services
 		}
 
 		/// <summary>
-		/// Activates the open editor of the navigation's object; false when none is open.
+		/// Activates the open editor of the navigation's object, and navigates the editor to the next segment's
+		/// object; false when none is open.
 		/// </summary>
 		public bool NavigateObject(NavigationInfo navigationInfo)
 		{
@@ -128,6 +126,9 @@ namespace ELDENIA.ADK.UI.Services
 				if (id != null && ew.DataObject != null && ew.DataObject.ID == id)
 				{
 					ew.Activate();
+					// The rest of the path is the object inside the editor.
+					if (ew is INavigationService && navigationInfo.MoveToNextSegment())
+						return ((INavigationService)ew).NavigateObject(navigationInfo);
 					return true;
 				}
 			return false;
