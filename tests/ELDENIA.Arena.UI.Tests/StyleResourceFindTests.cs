@@ -190,7 +190,6 @@ namespace ELDENIA.Arena.UI.Tests
 				GraphicStyleEditor editor = Assert.IsType<GraphicStyleEditor>(EditorWindowsServiceProvider.Instance.ActiveEditorWindow);
 				string style = editor.DataObject.Data.Name;
 
-				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(ELDENIA.ADK.UI.ToolWindows.TaskListControl));
 				ArenaServiceProvider.Instance.ValidateProject(ProjectValidationScope.System);
 				string[] found = ELDENIA.ADK.UI.ToolWindows.TaskListControl.Instance.LogManager.Items
 					.OfType<ValidationTaskListItem>().Select(i => i.Description).ToArray();

@@ -108,6 +108,9 @@ namespace ELDENIA.Arena.UI.Visualization
                 explorer.RefreshTree();
                 explorer.CurrentNodeID = modified.Type == ModificationType.New ? changed.ID : m_root.ID;
             }
+            // A changed object may be the previewed mesh: its pictures are made again.
+            if (modified != null && m_images != null)
+                m_images.ResetImages();
             UpdatePreview();
         }
 
@@ -124,7 +127,7 @@ namespace ELDENIA.Arena.UI.Visualization
             }
             if (m_images == null)
                 m_images = new ImageCacheItem(data.Mesh, GraphicResourceProvider.Instance.SnapshotMaker.GetMeshSnapshot);
-            else
+            else if (m_images.Mesh != data.Mesh)
                 m_images.Mesh = data.Mesh;
             StyleClassEditor_View view = CStateServiceProvider.Instance.GetState(typeof(StyleClassEditor_View)) as StyleClassEditor_View;
             m_preview.Image = m_images[view == null ? CameraViewType.Front : view.Value, PreviewImageSizeType.Large, GraphicResourceProvider.PreviewBackColor];

@@ -85,6 +85,9 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 				if (scope == ELDENIA.Arena.UI.Visualization.ProjectValidationScope.System)
 					validation.ValidateRuntime(ref items);
 			}
+			// Findings open the Task List, which is made on its first showing.
+			if (items.Count > 0 && ToolWindowsServiceProvider.Instance != null)
+				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(ELDENIA.ADK.UI.ToolWindows.TaskListControl));
 			ELDENIA.ADK.UI.ToolWindows.TaskListControl taskList = ELDENIA.ADK.UI.ToolWindows.TaskListControl.Instance;
 			if (taskList != null && taskList.LogManager != null)
 			{
