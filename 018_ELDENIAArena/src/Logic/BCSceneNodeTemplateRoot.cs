@@ -194,7 +194,7 @@ namespace ELDENIA.Arena.Logic
         {
             get
             {
-                // For example, RangeSceneNodeTemplate gives "rangescenenodetemplatetemplate".
+                // For example, GlobalVariable gives "globalvariabletemplate".
                 // Default templates use the black-and-white picture registered under that key.
                 string _iKey = this._data.Type.ToString().ToLower() + "template";
 

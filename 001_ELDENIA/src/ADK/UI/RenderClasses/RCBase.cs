@@ -44,7 +44,7 @@ namespace ELDENIA.ADK.UI.RenderClasses
 		}
 
 		/// <summary>
-		/// The explorer ID of the object (null for an empty node).
+		/// The ID of the object (null for an empty node); the package classes' ExplorerID names their explorer.
 		/// </summary>
 		public string ID
 		{
