@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.Editors;
 using ELDENIA.ADK.UI.Registration;
+using ELDENIA.ADK.UI.RenderClasses;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.Arena.Logic;
@@ -170,8 +171,8 @@ namespace ELDENIA.Arena.UI.Tests
 				CDataAccessServiceProvider.Instance.DocumentPort.Close();
 			}
 		}
-			/// <summary>Job 1.22: the view layout editor of the scene's ViewConfig: a panel split in two with a camera
-		/// view from the toolbox in each half, applied to the ViewConfig, from which the scene window lays out its views.</summary>
+			/// <summary>Job 1.22: the view layout editor of the scene's ViewConfig, opened from the Explorer: a panel split
+		/// in two with a camera view from the toolbox in each half, applied to the ViewConfig, from which the scene window lays out its views.</summary>
 		[Fact]
 		public void TheLayoutEditorSplitsAPanelWithACameraViewInEachHalf()
 		{
@@ -190,13 +191,17 @@ namespace ELDENIA.Arena.UI.Tests
 			try
 			{
 				window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
-				SceneLayoutEditor editor = (SceneLayoutEditor)EditorWindowsServiceProvider.Instance.OpenEditor(
-					CDataAccessServiceProvider.Instance.CreateBusinessClass(scene.Config));
+				// The Explorer shows the scene's Views Config; a double-click opens its layout editor.
+				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(DocumentExplorerToolWindow));
+				Application.DoEvents();
+				TreeNode sceneNode = DocumentExplorerToolWindow.Instance.RootNode.Nodes.Cast<TreeNode>().Single(n => n.Text == "Scene Layout");
+				sceneNode.Nodes.Cast<RCBase>().Single(n => n.Text == "Views Config").InvokeOnDoubleClick(null);
+				SceneLayoutEditor editor = (SceneLayoutEditor)EditorWindowsServiceProvider.Instance.EditorWindows.GetEditorsByID("SceneLayout").Single();
 				for (int i = 0; i < 20; i++)
 					Application.DoEvents();
 
-				// The toolbox of the Views folder: a view for each camera, and the containers.
-				ToolboxGroup[] toolbox = new BCViewConfigRoot(new VDCViewConfigRoot(scene.Config)).GetToolboxGroups();
+				// The toolbox of the editor's data: a view for each camera, and the containers.
+				ToolboxGroup[] toolbox = editor.DataObject.GetContextRoot().GetToolboxGroups();
 				editor.Panel.DropToolboxType((ELDENIA.ADK.UI.ToolboxType)toolbox[1].Items.Single(t => t.Caption == "Split Vertically").Data);
 				editor.Panel.Panel1.DropToolboxType((ELDENIA.ADK.UI.ToolboxType)toolbox[0].Items.Single(t => t.Caption == "Door").Data);
 				editor.Panel.Panel2.DropToolboxType((ELDENIA.ADK.UI.ToolboxType)toolbox[0].Items.Single(t => t.Caption == "Top").Data);

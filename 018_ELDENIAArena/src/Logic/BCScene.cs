@@ -41,6 +41,14 @@ namespace ELDENIA.Arena.Logic
             get { return "scene"; }
         }
 
+        /// <summary>
+        /// The scene's views configuration (its view layout).
+        /// </summary>
+        public override BCExplorerBase[] GetChildren()
+        {
+            return new BCExplorerBase[] { new BCViewConfig(Data.Config) };
+        }
+
         public override IMember ParentData
         {
             get { return Data.Owner as IMember; }

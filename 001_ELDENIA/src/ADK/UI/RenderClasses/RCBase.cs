@@ -149,7 +149,8 @@ namespace ELDENIA.ADK.UI.RenderClasses
 
 		private List<BCExplorerBase> SortedChildren()
 		{
-			List<BCExplorerBase> children = new List<BCExplorerBase>(m_scReference.GetChildren());
+			// An object with no children may give null.
+			List<BCExplorerBase> children = new List<BCExplorerBase>(m_scReference.GetChildren() ?? new BCExplorerBase[0]);
 			children.Sort(CompareChildren);
 			return children;
 		}
@@ -284,10 +285,13 @@ namespace ELDENIA.ADK.UI.RenderClasses
 		}
 
 		/// <summary>
-		/// Called when the node is double-clicked.
+		/// Called when the node is double-clicked: opens the object's editor, when one is registered
+		/// for its data class.
 		/// </summary>
 		protected virtual void OnDoubleClick(object sender)
 		{
+			if (m_scReference != null)
+				EditorWindowsServiceProvider.Instance.OpenEditor(m_scReference);
 		}
 
 		public void InvokeOnDoubleClick(object sender)
