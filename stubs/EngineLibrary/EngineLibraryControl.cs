@@ -50,6 +50,8 @@ namespace EngineLibrary
         public EngineLibraryControl()
         {
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.UserPaint | ControlStyles.Selectable, true);
+            // The scene window takes toolbox items and explorer objects dropped on the engine's view.
+            AllowDrop = true;
         }
 
         /// <summary>The scene the command batches built.</summary>

@@ -161,6 +161,35 @@ namespace ELDENIA.Arena.UI.Tests
 			Assert.Empty(EditorWindowsServiceProvider.Instance.EditorWindows);
 		}
 
+		/// <summary>Job 1.19: the toolbox's Station dropped on the scene window adds a station, which the editor explorer
+		/// shows in the Stations folder (the add notice refreshes the folder's node).</summary>
+		[Fact]
+		public void AStationDroppedFromTheToolboxShowsInTheEditorExplorer()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Drop.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+			try
+			{
+				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(EditorExplorerToolWindow));
+				Application.DoEvents();
+				// The item as the toolbox window shows it for the scene window, dropped in the middle of the view.
+				ELDENIA.ADK.UI.ToolWindows.ToolboxItem station = window.BCScene.GetToolboxGroups().SelectMany(g => g.Items).Single(i => i.Caption == "Station");
+				EngineLibraryControl engine = window.GetEngineLibraryControl();
+				System.Drawing.Point p = engine.PointToScreen(new System.Drawing.Point(engine.Width / 2, engine.Height / 2));
+				typeof(System.Windows.Forms.Control).GetMethod("OnDragDrop", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(engine,
+					new object[] { new DragEventArgs(new DataObject(station.Data), 0, p.X, p.Y, DragDropEffects.Copy, DragDropEffects.Copy) });
+				TreeNode stations = EditorExplorerToolWindow.Instance.RootNode.Nodes.Cast<TreeNode>().SelectMany(n => n.Nodes.Cast<TreeNode>()).Single(n => n.Text == "Stations");
+				Assert.Equal(new[] { "Station 1" }, stations.Nodes.Cast<TreeNode>().Select(n => n.Text));
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
 		private static PropertyGrid FindGrid(System.Windows.Forms.Control parent)
 		{
 			foreach (System.Windows.Forms.Control c in parent.Controls)

@@ -97,8 +97,7 @@ namespace ELDENIA.ADK.UI.RenderClasses
 		}
 
 		/// <summary>
-		/// Refreshes the node and builds its child nodes again; with recursive their descendants
-		/// too, else a child gets its children when it starts expanded or is expanded later.
+		/// Refreshes the node and builds its child nodes again, with their descendants.
 		/// </summary>
 		public void UpdateNode(bool recursive)
 		{
@@ -135,8 +134,8 @@ namespace ELDENIA.ADK.UI.RenderClasses
 				{
 					RCBase node = child.GetRenderClass(m_context, m_iconFormat, false);
 					Nodes.Add(node);
-					if (descendantsRefresh || child.StartExpanded)
-						node.UpdateNode(true, true, descendantsRefresh, true);
+					// The child's own nodes too, so that it shows the sign that expands it.
+					node.UpdateNode(true, true, descendantsRefresh, true);
 				}
 				ExpandNodesByIDList(expanded);
 			}

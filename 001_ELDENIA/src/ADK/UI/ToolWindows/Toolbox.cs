@@ -8,7 +8,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
 	/// <summary>
 	/// The toolbox control: its groups (by caption) one under another, each a header row with
 	/// a plus/minus sign and, while expanded, a row per item with icon and caption. Clicking a
-	/// header expands or collapses the group, clicking an enabled item selects it.
+	/// header expands or collapses the group, clicking an enabled item selects it, dragging it drops its object.
 	/// </summary>
 	public class Toolbox : ScrollableControl
 	{
@@ -149,6 +149,9 @@ namespace ELDENIA.ADK.UI.ToolWindows
 		{
 			base.OnMouseMove(e);
 			object row = HitTest(e.Location);
+			// An item dragged with the left button hands the object it stands for to the window it is dropped on.
+			if (e.Button == MouseButtons.Left && row == m_selectedItem && m_selectedItem != null && m_selectedItem.Data != null)
+				DoDragDrop(m_selectedItem.Data, DragDropEffects.Copy);
 			if (row != m_mouseOver)
 			{
 				m_mouseOver = row;

@@ -6,8 +6,9 @@ namespace ELDENIA.ADK.UI.VirtualDataClasses
     /// <summary>
     /// A data class that is not stored in the document: a tree folder, a link or a proxy built over
     /// a stored object (RelatedDataObject, which may be null). By default it takes the ID of that object.
-    /// It is a document member to the business classes built over it; its owner and root are those of
-    /// the related object, and it is never used by others nor removed.
+    /// It is a document member to the business classes built over it: it belongs to the related object (a
+    /// folder's node is under its object's node), its root is that of the related object, and it is never used by
+    /// others nor removed.
     /// </summary>
     public abstract class VirtualDataClass : IMember
     {
@@ -60,11 +61,7 @@ namespace ELDENIA.ADK.UI.VirtualDataClasses
 
         public object Owner
         {
-            get
-            {
-                IMember member = m_RelatedDataObject as IMember;
-                return member != null ? member.Owner : null;
-            }
+            get { return m_RelatedDataObject as IMember; }
         }
 
         public object Root
