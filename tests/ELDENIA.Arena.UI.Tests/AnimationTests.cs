@@ -48,6 +48,12 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Equal(2000, node.TransferDuration);
 				SceneNodeState teller = engine.Scene.GetNode(window.SceneObjectManager.GetBClass(scene.Resources[0].ID).GetEngID());
 				Assert.Equal(new[] { false, true, false, false }, Enumerable.Range(0, 4).Select(i => teller.IsItemVisible(EDT_GO_TYPE.EDT_GO_MESH, i)));
+
+				// The engine moves its animations at the run's speed: time units a frame over seconds a frame.
+				SimulationProperties p = asp.Engine.Properties;
+				Assert.Equal(p.TimeUnitsPerFrame / p.SecondsPerFrame, engine.Scene.Speed, 6);
+				p.TimeUnitsPerFrame = 2;
+				Assert.Equal(2 / p.SecondsPerFrame, engine.Scene.Speed, 6);
 			});
 		}
 
