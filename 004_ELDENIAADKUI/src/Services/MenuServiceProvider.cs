@@ -120,10 +120,9 @@ namespace ELDENIA.ADK.UI.Services
 
 		private void AddItems(Menu.MenuItemCollection items, CRegistryNode parent)
 		{
-			List<CRegistryNode> nodes = new List<CRegistryNode>(parent.SelectNodes("menuItem"));
-			// Stable sort: items without a merge order keep their place at the end.
-			nodes = new List<CRegistryNode>(System.Linq.Enumerable.OrderBy(nodes, n => MergeOrder(n)));
-			foreach (CRegistryNode node in nodes)
+			// Each new item goes in by its merge order (below); items of the same order, and those
+			// without one, keep their registration order.
+			foreach (CRegistryNode node in parent.SelectNodes("menuItem"))
 			{
 				string id = node.Attributes["id"];
 				MenuItem item = null;

@@ -61,8 +61,11 @@ namespace ELDENIA.Arena.Logic
         public override BCExplorerRootBase GetContextRoot()
         {
             foreach (ADK.UI.Editors.EditorWindow editor in ADK.UI.Services.EditorWindowsServiceProvider.Instance.EditorWindows.GetEditorsByDataObject(this))
-                if (editor is ELDENIA.Arena.UI.Visualization.SceneWindow && ((ELDENIA.Arena.UI.Visualization.SceneWindow)editor).SceneObjectManager != null)
-                    return ((ELDENIA.Arena.UI.Visualization.SceneWindow)editor).BCScene;
+            {
+                ELDENIA.Arena.UI.Visualization.SceneWindow window = editor as ELDENIA.Arena.UI.Visualization.SceneWindow;
+                if (window != null && window.SceneObjectManager != null)
+                    return window.BCScene;
+            }
             return base.GetContextRoot();
         }
     }

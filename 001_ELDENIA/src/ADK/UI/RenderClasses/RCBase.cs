@@ -113,8 +113,8 @@ namespace ELDENIA.ADK.UI.RenderClasses
 		}
 
 		/// <summary>
-		/// Refreshes the node's text and icon (dataObjectRefresh or refreshName), builds its child
-		/// nodes again (childrenRefresh) and all nodes below (descendantsRefresh). Expanded nodes
+		/// Refreshes the node's text and icon (dataObjectRefresh or refreshName) and, with
+		/// childrenRefresh or descendantsRefresh, builds all nodes below it again. Expanded nodes
 		/// stay expanded.
 		/// </summary>
 		public void UpdateNode(bool dataObjectRefresh, bool refreshName, bool descendantsRefresh, bool childrenRefresh)
@@ -135,7 +135,7 @@ namespace ELDENIA.ADK.UI.RenderClasses
 					RCBase node = child.GetRenderClass(m_context, m_iconFormat, false);
 					Nodes.Add(node);
 					// The child's own nodes too, so that it shows the sign that expands it.
-					node.UpdateNode(true, true, descendantsRefresh, true);
+					node.UpdateNode(true, true, false, true);
 				}
 				ExpandNodesByIDList(expanded);
 			}

@@ -373,17 +373,30 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         [MenuItemServiceProviderMethod("Edit/Undo", "&Undo", 40000, null, "Undo the last action of the active editor", Shortcut.CtrlZ)]
         public void UndoHandler(object sender, EventArgs e)
         {
-            IActionHistoryContext context = EditorWindowsServiceProvider.Instance.ActiveEditorWindow as IActionHistoryContext;
-            if (context != null && context.History.CanUndo)
-                context.History.Undo();
+            ActionHistory history = ActiveEditorHistory;
+            if (history != null && history.CanUndo)
+                history.Undo();
         }
 
         [MenuItemServiceProviderMethod("Edit/Redo", "&Redo", 41000, null, "Redo the last undone action of the active editor", Shortcut.CtrlY)]
         public void RedoHandler(object sender, EventArgs e)
         {
-            IActionHistoryContext context = EditorWindowsServiceProvider.Instance.ActiveEditorWindow as IActionHistoryContext;
-            if (context != null && context.History.CanRedo)
-                context.History.Redo();
+            ActionHistory history = ActiveEditorHistory;
+            if (history != null && history.CanRedo)
+                history.Redo();
+        }
+
+        /// <summary>
+        /// The action history of the active editor (the scene window, the layout and style class editors); null for
+        /// an editor without one.
+        /// </summary>
+        private static ActionHistory ActiveEditorHistory
+        {
+            get
+            {
+                IActionHistoryContext context = EditorWindowsServiceProvider.Instance.ActiveEditorWindow as IActionHistoryContext;
+                return context != null ? context.History : null;
+            }
         }
 
         [MenuItemServiceProviderMethod("Edit/Delete", "&Delete", 50000, "Delete", "Delete currently selected object", Shortcut.None,

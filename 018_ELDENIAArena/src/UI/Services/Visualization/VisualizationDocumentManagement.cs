@@ -58,9 +58,9 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         public void SaveHandler(object sender, EventArgs e)
         {
             DataAccessPort port = CDataAccessServiceProvider.Instance.DocumentPort;
-            string path = port.DocumentFullName;
             if (!port.IsLoaded)
                 return;
+            string path = port.DocumentFullName;
             if (path == null)
                 using (SaveFileDialog dlg = new SaveFileDialog())
                 {
