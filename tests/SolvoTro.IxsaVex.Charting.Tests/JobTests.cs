@@ -363,7 +363,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             // the designer's code generation binds the series and reconciles the chart
             Assert.Equal(new[]
             {
-                "this.chart1.Chart.SeriesDrawingList.GetSeriesDrawing(0).GetSeries().BindComponent(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, this.chart1.Chart.OleDBConnect.OleDBDataProvider, \"@userData\");",
+                "this.chart1.Chart.SeriesDrawingList.GetSeriesDrawing(0).GetSeries().BindComponent(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, this.chart1.Chart.OleDBConnect.OleDBDataProvider, \"v\");",
                 "this.chart1.Chart.ReconcileDataAndRecalcForCodeGen();"
             }, DesignerCode());
         }
