@@ -154,6 +154,22 @@ namespace ComCtrlsNet.Tests
         }
 
         [Fact]
+        public void Tooltip_window_shows_a_hint_sized_to_its_text()
+        {
+            ToolTipWindow tip = new ToolTipWindow();
+            tip.ShowToolTip(new Point(200, 150), "Server busy: 12 waiting");
+            Application.DoEvents();
+            SizeF text;
+            using (Bitmap bitmap = new Bitmap(1, 1))
+            using (Graphics g = Graphics.FromImage(bitmap))
+                text = g.MeasureString("Server busy: 12 waiting", SystemInformation.MenuFont);
+            // The hint's window holds the text and the ten pixels of slack, less its border. It is left
+            // as it is: HideToolTip's DestroyHandle throws on Mono, which takes every window for a control's.
+            using (Graphics g = Graphics.FromHwnd(tip.Handle))
+                Assert.InRange(g.VisibleClipBounds.Width, text.Width, text.Width + 10);
+        }
+
+        [Fact]
         public void Rebar_lays_bands_out_by_position_and_drops_a_removed_band()
         {
             RebarWrapper rebar = new RebarWrapper();
