@@ -1,6 +1,6 @@
 /* Plain stand-in for the user32.dll functions that ComCtrlsNet (002) and its callers (001) reach on
-   Mono: GetDC(NULL) hands out a screen DC; the others return what a refusal or no-op returns (0, NULL,
-   FALSE). No window is touched. */
+   Mono: GetDC(NULL) hands out a screen DC and ShowWindow shows or hides a window on the X display; the
+   others return what a refusal or no-op returns (0, NULL, FALSE). */
 #include <stdint.h>
 #include <dlfcn.h>
 
@@ -16,20 +16,24 @@ static void *fn(const char *lib, const char *name)
     void *h = dlopen(lib, RTLD_LAZY);
     return h ? dlsym(h, name) : 0;
 }
-void *GetDC(void *hWnd)
+static void *x_display(void)
 {
     void *(*openDisplay)(const char *) = fn("libX11.so.6", "XOpenDisplay");
+    if (!display && openDisplay)
+        display = openDisplay(0);
+    return display;
+}
+void *GetDC(void *hWnd)
+{
     unsigned long (*rootWindow)(void *) = fn("libX11.so.6", "XDefaultRootWindow");
     int (*startup)(uintptr_t *, void *, void *) = fn("libgdiplus.so.0", "GdiplusStartup");
     int (*fromDrawable)(unsigned long, void *, void **) = fn("libgdiplus.so.0", "GdipCreateFromXDrawable_linux");
     struct { uint32_t version; void *callback; int suppressThread, suppressCodecs; } input = { 1, 0, 0, 0 };
     uintptr_t token;
     void *graphics = 0;
-    if (hWnd || !openDisplay || !startup || !fromDrawable)
+    if (hWnd || !startup || !fromDrawable || !x_display())
         return 0;
-    if (!display)
-        display = openDisplay(0);
-    if (!display || startup(&token, &input, 0) || fromDrawable(rootWindow(display), display, &graphics))
+    if (startup(&token, &input, 0) || fromDrawable(rootWindow(display), display, &graphics))
         return 0;
     return graphics;
 }
@@ -39,7 +43,27 @@ int ReleaseDC(void *hWnd, void *hDC)
     return hDC && deleteGraphics && deleteGraphics(hDC) == 0;
 }
 int HideCaret(void *hWnd) { return 0; }
-int ShowWindow(void *hWnd, short cmdShow) { return 0; }
+/* Mono's handle is the client window inside the window's frame: SW_HIDE (0) unmaps the frame, any other
+   command maps both (without activation). Answers 0, as for a window that was hidden. */
+int ShowWindow(void *hWnd, short cmdShow)
+{
+    int (*queryTree)(void *, unsigned long, unsigned long *, unsigned long *, unsigned long **, unsigned int *) =
+        fn("libX11.so.6", "XQueryTree");
+    int (*map)(void *, unsigned long) = fn("libX11.so.6", cmdShow ? "XMapWindow" : "XUnmapWindow");
+    int (*sync)(void *, int) = fn("libX11.so.6", "XSync");
+    int (*xfree)(void *) = fn("libX11.so.6", "XFree");
+    unsigned long root, frame, *children = 0;
+    unsigned int count;
+    if (!hWnd || !queryTree || !x_display() || !queryTree(display, (unsigned long)hWnd, &root, &frame, &children, &count))
+        return 0;
+    if (children)
+        xfree(children);
+    if (cmdShow)
+        map(display, (unsigned long)hWnd);
+    map(display, frame);
+    sync(display, 0);
+    return 0;
+}
 /* Points are left unmapped. */
 int MapWindowPoints(void *hWndFrom, void *hWndTo, void *pt, int cPoints) { return 0; }
 int UpdateLayeredWindow(void *hwnd, void *hdcDst, void *pptDst, void *psize, void *hdcSrc,
