@@ -20,6 +20,8 @@ namespace ELDENIA.ADK.UI
 		private bool m_debug;
 		private IDisposable m_service;
 		private string m_startupTime = "";
+		// Taken while the manager is initialized: its Dispose clears the flag before it stops the services.
+		private ServiceWrapperDictionary m_wrappers = CServiceManager.IsInitialized ? CServiceManager.Instance.ServiceWrappers : null;
 
 		public event ServiceEventHandler ServiceUpdate;
 
@@ -96,8 +98,8 @@ namespace ELDENIA.ADK.UI
 		public string[] GetDependents()
 		{
 			List<string> dependents = new List<string>();
-			if (CServiceManager.IsInitialized)
-				foreach (DictionaryEntry entry in CServiceManager.Instance.ServiceWrappers)
+			if (m_wrappers != null)
+				foreach (DictionaryEntry entry in m_wrappers)
 					if (((IServiceWrapper)entry.Value).IsServiceDependency(ID))
 						dependents.Add((string)entry.Key);
 			return dependents.ToArray();

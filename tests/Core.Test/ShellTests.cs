@@ -1,4 +1,6 @@
 using System;
+using System.Collections;
+using System.Collections.Generic;
 using System.IO;
 using System.Windows.Forms;
 using System.Xml;
@@ -21,6 +23,7 @@ namespace ELDENIA.ADK.UI.Tests
 
 			CServiceManager manager = CServiceManager.InitializeSingleton(new ExecutionDriver());
 			IServiceWrapper menuService = manager.ServiceWrappers["MenuServiceProvider"];
+			List<string> stopped = new List<string>();
 			try
 			{
 				// 1.1: the main window with menu bar, toolbar, status bar and tool window area.
@@ -64,10 +67,13 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 			finally
 			{
+				foreach (DictionaryEntry entry in manager.ServiceWrappers)
+					((IServiceWrapper)entry.Value).ServiceUpdate += (s, e) => stopped.Add(((IServiceWrapper)s).ID);
 				manager.Dispose();
 			}
-			// On exit the services are stopped.
+			// On exit the services are stopped, each after the services that depend on it.
 			Assert.False(menuService.IsStarted);
+			Assert.Equal(new[] { "ApplicationServiceProvider", "MenuServiceProvider", "CRegistryServiceProvider" }, stopped.ToArray());
 		}
 	}
 }
