@@ -103,9 +103,12 @@ namespace ComCtrlsNet
 			ListViewItem item = Items[row];
 			if (column > 0 && column < item.SubItems.Count)
 				return item.SubItems[column].Bounds;
+			// A cell without its subitem lies where its column lies in the row.
 			Rectangle bounds = item.GetBounds(ItemBoundsPortion.Entire);
-			if (Columns.Count > 0)
-				bounds.Width = Columns[0].Width;
+			for (int i = 0; i < column; i++)
+				bounds.X += Columns[i].Width;
+			if (column < Columns.Count)
+				bounds.Width = Columns[column].Width;
 			return bounds;
 		}
 
@@ -142,6 +145,14 @@ namespace ComCtrlsNet
 			{
 				lvcd.nmcd.hdc = hdc;
 				result = DoListCustomDrawing(ref lvcd);
+				// Mono asks only for the cells that have a subitem; the row's other cells follow its last one.
+				if (e.ColumnIndex == e.Item.SubItems.Count - 1)
+					for (int column = e.ColumnIndex + 1; column < Columns.Count; column++)
+					{
+						lvcd.iSubItem = column;
+						lvcd.nmcd.rc = new RECT(GetSubItemRect(e.ItemIndex, column));
+						DoListCustomDrawing(ref lvcd);
+					}
 			}
 			finally
 			{

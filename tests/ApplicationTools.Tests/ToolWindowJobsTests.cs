@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Drawing;
 using System.Windows.Forms;
 using ELDENIA.ADK.UI.BusinessClasses;
 using ELDENIA.ADK.UI.Logging;
@@ -32,6 +33,15 @@ namespace ELDENIA.ADK.UI.Tests
 			CDataAccessServiceProvider.Instance.DocumentPort.Load(new BCTestDocument(doc), "/tmp/Plant.doe", "Application",
 				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
 			return doc;
+		}
+
+		// The Task List as the selected tab of the shown main window.
+		private TaskListControl ShowTaskList()
+		{
+			m_shell.Form.Show();
+			TaskListControl taskList = (TaskListControl)ToolWindowsServiceProvider.Instance[typeof(TaskListControl)];
+			taskList.ActivateTool(true);
+			return taskList;
 		}
 
 		// 1.13: every registered tool window has a View menu item (with its shortcut) that shows it
@@ -123,6 +133,37 @@ namespace ELDENIA.ADK.UI.Tests
 				log.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Low, false));
 				Assert.Contains("description=\"Move the station\"", doc.TaskListItems);
 				Assert.Contains("description=\"Check the queue\"", doc.TaskListItems);
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		// 1.13: the row of a task in the shown Task List has its text drawn on the screen.
+		[Fact]
+		public void TaskListRowsShowTheirTasks()
+		{
+			LoadDocument(null);
+			try
+			{
+				TaskListControl taskList = ShowTaskList();
+				taskList.LogManager.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Normal, false));
+				ListView list = ShellFixture.Find<ListView>(taskList);
+				list.Refresh();
+				Application.DoEvents();
+				Rectangle row = list.RectangleToScreen(list.Items[1].Bounds);
+				int dark = 0;
+				using (Bitmap image = new Bitmap(row.Width, row.Height))
+				{
+					using (Graphics g = Graphics.FromImage(image))
+						g.CopyFromScreen(row.Location, Point.Empty, row.Size);
+					for (int x = 0; x < row.Width; x++)
+						for (int y = 0; y < row.Height; y++)
+							if (image.GetPixel(x, y).GetBrightness() < 0.3f)
+								dark++;
+				}
+				Assert.True(dark > 0);
 			}
 			finally
 			{
