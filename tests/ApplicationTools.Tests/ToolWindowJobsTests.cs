@@ -171,14 +171,15 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 		}
 
-		// 1.14: the task list is a drag source: the selected tasks go out as text, as copies.
+		// 1.14: the task list is a drag source: the selected tasks go out as text, as copies; its Copy
+		// puts the same on the clipboard.
 		[Fact]
 		public void TaskListDragsItsSelectedTasksAsText()
 		{
 			TestDocument doc = LoadDocument(null);
 			try
 			{
-				TaskListControl taskList = (TaskListControl)ToolWindowsServiceProvider.Instance[typeof(TaskListControl)];
+				TaskListControl taskList = ShowTaskList();
 				taskList.LogManager.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Normal, false));
 				taskList.LogManager.AddItem(new UserTaskListItem("Check the queue", TaskListItemPriority.Normal, false));
 				ListView list = ShellFixture.Find<ListView>(taskList);
@@ -191,6 +192,11 @@ namespace ELDENIA.ADK.UI.Tests
 					item.Selected = item.Tag is UserTaskListItem && ((UserTaskListItem)item.Tag).Description == "Check the queue";
 				Assert.Equal(DragDropEffects.Copy, source.GetSourceEffects());
 				Assert.Equal("Check the queue" + Environment.NewLine, source.CreateDataObject(DragDropEffects.Copy).GetData(typeof(string)));
+
+				// Copy of the list's context menu.
+				list.Focus();
+				MenuServiceProvider.Instance.OnCopyItem(taskList, EventArgs.Empty);
+				Assert.Equal("Check the queue" + Environment.NewLine, Clipboard.GetText());
 			}
 			finally
 			{

@@ -10,7 +10,8 @@ namespace ELDENIA.ADK.UI.Services
 	public static class MenuServiceProviderExtensions
 	{
 		/// <summary>
-		/// Edit/Copy: copies the selected text of the focused control of the main window.
+		/// Edit/Copy: copies the selected text of the focused control of the main window, or the data
+		/// object of a data source (what a drag of its selection carries).
 		/// </summary>
 		public static void OnCopyItem(this MenuServiceProvider menuService, object sender, EventArgs e)
 		{
@@ -21,13 +22,11 @@ namespace ELDENIA.ADK.UI.Services
 				focused = ((ContainerControl)focused).ActiveControl;
 			if (focused is TextBoxBase)
 				((TextBoxBase)focused).Copy();
-			else if (focused is ListView)
+			else if (focused is IDataSourceControl)
 			{
-				string text = "";
-				foreach (ListViewItem item in ((ListView)focused).SelectedItems)
-					text += item.Text + Environment.NewLine;
-				if (text != "")
-					Clipboard.SetText(text);
+				DataObject data = ((IDataSourceControl)focused).CreateDataObject(DragDropEffects.Copy);
+				if (data != null)
+					Clipboard.SetDataObject(data, true);
 			}
 		}
 	}
