@@ -1,5 +1,6 @@
 using System;
 using System.ComponentModel;
+using System.Drawing;
 using System.Windows.Forms;
 using ELDENIA.ADK.UI.BusinessClasses;
 using ELDENIA.ADK.UI.Logging;
@@ -32,6 +33,15 @@ namespace ELDENIA.ADK.UI.Tests
 			CDataAccessServiceProvider.Instance.DocumentPort.Load(new BCTestDocument(doc), "/tmp/Plant.doe", "Application",
 				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
 			return doc;
+		}
+
+		// The Task List as the selected tab of the shown main window.
+		private TaskListControl ShowTaskList()
+		{
+			m_shell.Form.Show();
+			TaskListControl taskList = (TaskListControl)ToolWindowsServiceProvider.Instance[typeof(TaskListControl)];
+			taskList.ActivateTool(true);
+			return taskList;
 		}
 
 		// 1.13: every registered tool window has a View menu item (with its shortcut) that shows it
@@ -130,14 +140,46 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 		}
 
-		// 1.14: the task list is a drag source: the selected tasks go out as text, as copies.
+		// 1.13: the row of a task in the shown Task List has its text drawn on the screen.
+		[Fact]
+		public void TaskListRowsShowTheirTasks()
+		{
+			LoadDocument(null);
+			try
+			{
+				TaskListControl taskList = ShowTaskList();
+				taskList.LogManager.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Normal, false));
+				ListView list = ShellFixture.Find<ListView>(taskList);
+				list.Refresh();
+				Application.DoEvents();
+				Rectangle row = list.RectangleToScreen(list.Items[1].Bounds);
+				int dark = 0;
+				using (Bitmap image = new Bitmap(row.Width, row.Height))
+				{
+					using (Graphics g = Graphics.FromImage(image))
+						g.CopyFromScreen(row.Location, Point.Empty, row.Size);
+					for (int x = 0; x < row.Width; x++)
+						for (int y = 0; y < row.Height; y++)
+							if (image.GetPixel(x, y).GetBrightness() < 0.3f)
+								dark++;
+				}
+				Assert.True(dark > 0);
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		// 1.14: the task list is a drag source: the selected tasks go out as text, as copies; its Copy
+		// puts the same on the clipboard.
 		[Fact]
 		public void TaskListDragsItsSelectedTasksAsText()
 		{
 			TestDocument doc = LoadDocument(null);
 			try
 			{
-				TaskListControl taskList = (TaskListControl)ToolWindowsServiceProvider.Instance[typeof(TaskListControl)];
+				TaskListControl taskList = ShowTaskList();
 				taskList.LogManager.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Normal, false));
 				taskList.LogManager.AddItem(new UserTaskListItem("Check the queue", TaskListItemPriority.Normal, false));
 				ListView list = ShellFixture.Find<ListView>(taskList);
@@ -150,6 +192,11 @@ namespace ELDENIA.ADK.UI.Tests
 					item.Selected = item.Tag is UserTaskListItem && ((UserTaskListItem)item.Tag).Description == "Check the queue";
 				Assert.Equal(DragDropEffects.Copy, source.GetSourceEffects());
 				Assert.Equal("Check the queue" + Environment.NewLine, source.CreateDataObject(DragDropEffects.Copy).GetData(typeof(string)));
+
+				// Copy of the list's context menu.
+				list.Focus();
+				MenuServiceProvider.Instance.OnCopyItem(taskList, EventArgs.Empty);
+				Assert.Equal("Check the queue" + Environment.NewLine, Clipboard.GetText());
 			}
 			finally
 			{
