@@ -19,6 +19,7 @@ namespace ELDENIA.ADK.UI.Editors
 		private bool m_isModified;
 		private bool m_autoApply;
 		private string m_editorID;
+		private bool m_closing;
 
 		/// <summary>
 		/// True when closing the editor asks about unapplied changes.
@@ -55,7 +56,7 @@ namespace ELDENIA.ADK.UI.Editors
 		}
 
 		/// <summary>
-		/// True when the editor's changes are applied as they are made (nothing to ask on close).
+		/// True when the editor's changes are applied on close without asking.
 		/// </summary>
 		public bool AutoApply
 		{
@@ -150,9 +151,9 @@ namespace ELDENIA.ADK.UI.Editors
 		/// </summary>
 		public virtual bool CloseEditor(bool promptWhenModified)
 		{
-			if (m_isModified && promptWhenModified && !m_autoApply)
+			if (m_isModified && promptWhenModified)
 			{
-				DialogResult result = MessageBox.Show(this, "Apply the changes of '" + Text + "'?", Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
+				DialogResult result = m_autoApply ? DialogResult.Yes : MessageBox.Show(this, "Apply the changes of '" + Text + "'?", Text, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question);
 				if (result == DialogResult.Cancel)
 					return false;
 				if (result == DialogResult.Yes)
@@ -164,8 +165,21 @@ namespace ELDENIA.ADK.UI.Editors
 				}
 			}
 			m_isModified = false;
-			Close();
+			if (!m_closing)
+				Close();
 			return true;
+		}
+
+		/// <summary>
+		/// The window's close box (or the main window's close) closes the editor through CloseEditor.
+		/// </summary>
+		protected override void OnFormClosing(FormClosingEventArgs e)
+		{
+			m_closing = true;
+			if (!e.Cancel)
+				e.Cancel = !CloseEditor(m_closePrompt);
+			m_closing = false;
+			base.OnFormClosing(e);
 		}
 		protected BusinessClasses.BCBase m_instance { get { return DataObject; } }
 	}
