@@ -6,6 +6,7 @@ using ELDENIA.ADK.UI.RenderClasses;
 using ELDENIA.ADK.UI.Services;
 using ELDENIA.ADK.UI.ToolWindows;
 using ELDENIA.Arena.Logic;
+using ELDENIA.Arena.UI.Services.Visualization;
 using ELDENIA.Arena.UI.Visualization;
 using ELDENIA.Arena3D.Design;
 using Xunit;
@@ -62,6 +63,30 @@ namespace ELDENIA.Arena.UI.Tests
 
 				editor = OpenLayoutEditor();
 				Assert.NotNull(editor.Panel.Panel1);
+				editor.Close();
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		/// <summary>Active editor: the scene window brought to the front under the layout editor by a click in it, which
+		/// on Mono gives it the focus but raises no Activated, is the active editor whose View items show.</summary>
+		[Fact]
+		public void TheEditorInFrontIsTheActiveEditor()
+		{
+			Scene scene;
+			SceneWindow window = OpenScene(out scene);
+			try
+			{
+				SceneLayoutEditor editor = OpenLayoutEditor();
+				Assert.Same(editor, EditorWindowsServiceProvider.Instance.ActiveEditorWindow);
+				window.Focus();
+				Application.DoEvents();
+				Assert.Same(window, EditorWindowsServiceProvider.Instance.ActiveEditorWindow);
+				Assert.True(Vis3dServiceProvider.Instance.IsSceneWindowActive());
 				editor.Close();
 			}
 			finally

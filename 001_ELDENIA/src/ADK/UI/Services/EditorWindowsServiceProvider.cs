@@ -85,6 +85,7 @@ namespace ELDENIA.ADK.UI.Services
 				ew.MdiParent = parent;
 			m_editorWindows.Add(ew);
 			ew.Activated += new EventHandler(EditorWindow_Activated);
+			ew.GotFocus += new EventHandler(EditorWindow_GotFocus);
 			ew.FormClosed += new FormClosedEventHandler(EditorWindow_FormClosed);
 			m_activeEditorWindow = ew;
 			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.OpenDocument, ew));
@@ -94,6 +95,16 @@ namespace ELDENIA.ADK.UI.Services
 		{
 			m_activeEditorWindow = (EditorWindow)sender;
 			CStateServiceProvider.Instance.SetState(new EditorWindows_LastEditorChange(EditorChangeAction.ActivatedDocument, m_activeEditorWindow));
+		}
+
+		/// <summary>
+		/// Mono raises no Activated for an MDI child that a click in it brings to the front, but
+		/// gives it the focus: the editor in front is followed from there.
+		/// </summary>
+		private void EditorWindow_GotFocus(object sender, EventArgs e)
+		{
+			if (sender != m_activeEditorWindow)
+				EditorWindow_Activated(sender, e);
 		}
 
 		private void EditorWindow_FormClosed(object sender, FormClosedEventArgs e)
