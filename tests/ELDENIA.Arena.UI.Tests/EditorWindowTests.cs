@@ -1,4 +1,6 @@
+using System;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.Registration;
@@ -88,6 +90,34 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Same(window, EditorWindowsServiceProvider.Instance.ActiveEditorWindow);
 				Assert.True(Vis3dServiceProvider.Instance.IsSceneWindowActive());
 				editor.Close();
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		/// <summary>Job 1.18: with the scene window maximized, the menu bar Mono shows (clones of the shell's items) opens
+		/// its menus with their states and runs their items: View > Split View splits the scene window.</summary>
+		[Fact]
+		public void TheMenusOfAMaximizedSceneWindowRunTheirItems()
+		{
+			Scene scene;
+			SceneWindow window = OpenScene(out scene);
+			try
+			{
+				window.WindowState = FormWindowState.Maximized;
+				Application.DoEvents();
+				Form shell = (Form)CServiceManager.Instance.Parent;
+				Menu bar = (Menu)typeof(Form).GetProperty("ActiveMenu", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(shell, null);
+				Assert.NotSame(shell.Menu, bar);
+				MenuItem view = bar.MenuItems.Cast<MenuItem>().Single(m => m.Text == "View");
+				typeof(MenuItem).GetMethod("OnPopup", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new object[] { EventArgs.Empty });
+				MenuItem split = view.MenuItems.Cast<MenuItem>().Single(m => m.Text == "Spl&it View");
+				split.PerformSelect();
+				split.PerformClick();
+				Assert.Equal(SceneWindowDisplayType.Split, window.DisplayType);
 			}
 			finally
 			{

@@ -306,6 +306,18 @@ namespace ELDENIA.ADK.UI.Services
 		private class ShellMenuItem : MenuItem, IMenuItem
 		{
 			public ShellMenuItem(string text) : base(text) { }
+
+			/// <summary>
+			/// Mono shows the menu bar of a maximized MDI child as clones of the items: a clone keeps
+			/// the item's node (MenuItem.CloneMenu copies no Tag).
+			/// </summary>
+			public override MenuItem CloneMenu()
+			{
+				ShellMenuItem item = new ShellMenuItem(Text);
+				item.CloneMenu(this);
+				item.Tag = Tag;
+				return item;
+			}
 		}
 
 		private class ShellToolStripItem : ToolStripMenuItem, IMenuItem
