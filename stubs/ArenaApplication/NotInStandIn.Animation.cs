@@ -150,7 +150,6 @@ namespace ArenaApplication
         Sdp.IExpressionLookups Sdp.IVisualization.GetExpressionLookups(Sdp.IModuleDefinition moduleDefinition) { throw Application.NotInStandIn(); }
         Sdp.IExpressionReplacements Sdp.IVisualization.GetExpressionReplacements(Sdp.IModuleDefinition moduleDefinition) { throw Application.NotInStandIn(); }
         object[] Sdp.IVisualization.GetCustomExpressions(Sdp.IModuleDefinition moduleDefinition) { throw Application.NotInStandIn(); }
-        string[] Sdp.IVisualization.GetSimanObjects(int listId) { throw Application.NotInStandIn(); }
         string[] Sdp.IVisualization.GetSimanObjectsByName(int listId, string name) { throw Application.NotInStandIn(); }
         object[] Sdp.IVisualization.GetSimanObjectsByNames(int listId, string[] names) { throw Application.NotInStandIn(); }
         object[] Sdp.IVisualization.GetModuleDefinitionsCustomExpressions() { throw Application.NotInStandIn(); }

@@ -53,6 +53,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 				{
 					m_engine.RunReplicationChanged -= Engine_RunReplicationChanged;
 					m_engine.RunModeChanged -= Engine_RunModeChanged;
+					m_engine.State.ReplicationChanged -= State_ReplicationChanged;
 				}
 				m_engine = value;
 				m_replicationState = RunReplication.Initialized;
@@ -60,6 +61,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 				{
 					m_engine.RunReplicationChanged += Engine_RunReplicationChanged;
 					m_engine.RunModeChanged += Engine_RunModeChanged;
+					m_engine.State.ReplicationChanged += State_ReplicationChanged;
 					ValidateProject(ELDENIA.Arena.UI.Visualization.ProjectValidationScope.System);
 					SetPackageMode("Run");
 				}
@@ -278,6 +280,19 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 		private void Engine_RunReplicationChanged(SimulationEngine sender, RunReplication state)
 		{
 			m_replicationState = state;
+		}
+
+		/// <summary>
+		/// The run's first replication binds the scene to the model: the explorers build the scene's nodes again, its
+		/// objects bound or unbound and the model's unbound objects as proxies.
+		/// </summary>
+		private void State_ReplicationChanged(object sender, EventArgs e)
+		{
+			ELDENIA.Arena.Logic.BCVisualization root = CDataAccessServiceProvider.Instance == null ? null
+				: CDataAccessServiceProvider.Instance.DocumentPort.DocumentRoot as ELDENIA.Arena.Logic.BCVisualization;
+			if (m_engine.State.Replication == 1 && root != null && root.Data.SceneDesign != null)
+				CStateServiceProvider.Instance.SetState(new ELDENIA.ADK.UI.States.DataAccess_ObjectModified(
+					new ELDENIA.Arena.Logic.BCScene(root.Data.SceneDesign), ModificationType.Update));
 		}
 
 		public void Dispose()
