@@ -9,7 +9,8 @@ using ELDENIA.DataStore.Engine;
 namespace ELDENIA.Arena.Logic
 {
     /// <summary>
-    /// The folder of a library's style classes in the document explorer: one child a style class.
+    /// The folder of a library's style classes in the document explorer, under the document's node: one child a style
+    /// class.
     /// </summary>
     [BusinessClass("ELDENIA.Arena.Logic.VDCStyleClassFolder")]
     public class BCStyleClassFolder : BCExplorerBase
@@ -39,7 +40,7 @@ namespace ELDENIA.Arena.Logic
 
         public override IMember ParentData
         {
-            get { return Data.RelatedDataObject; }
+            get { return Data.RelatedDataObject.Owner as IMember; }
         }
 
         public override string ExplorerID

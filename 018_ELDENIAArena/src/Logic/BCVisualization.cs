@@ -6,7 +6,7 @@ namespace ELDENIA.Arena.Logic
 {
     /// <summary>
     /// Root business class of a visualization document (the document root of the data access port).
-    /// Its explorer children are those its subclasses add.
+    /// Its explorer children: the folder of its library's style classes, and those its subclasses add.
     /// </summary>
     public class BCVisualization : BCRootBase
     {
@@ -27,7 +27,7 @@ namespace ELDENIA.Arena.Logic
 
         public override BCExplorerBase[] GetChildren()
         {
-            return new BCExplorerBase[0];
+            return new BCExplorerBase[] { new BCStyleClassFolder(new VDCStyleClassFolder(Data.Library)) };
         }
     }
 }
