@@ -51,6 +51,10 @@ namespace ELDENIA.Arena3D.Design
 		public static Vector operator /(Vector a, double d) { return new Vector(a.X / d, a.Y / d, a.Z / d); }
 		public static bool operator <(Vector a, Vector b) { return a.X < b.X && a.Y < b.Y && a.Z < b.Z; }
 		public static bool operator >(Vector a, Vector b) { return a.X > b.X && a.Y > b.Y && a.Z > b.Z; }
+		public static bool operator ==(Vector a, Vector b) { return ReferenceEquals(a, b) || (!ReferenceEquals(a, null) && !ReferenceEquals(b, null) && a.X == b.X && a.Y == b.Y && a.Z == b.Z); }
+		public static bool operator !=(Vector a, Vector b) { return !(a == b); }
+		public override bool Equals(object obj) { return this == (obj as Vector); }
+		public override int GetHashCode() { return X.GetHashCode() ^ Y.GetHashCode() ^ Z.GetHashCode(); }
 		public static implicit operator Vector(double d) { return new Vector(d, d, d); }
 		public Vector(double d) : this(d, d, d) { }
 		public Vector(Vector v) : this(v.X, v.Y, v.Z) { }

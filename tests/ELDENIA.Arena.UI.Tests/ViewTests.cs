@@ -173,6 +173,39 @@ namespace ELDENIA.Arena.UI.Tests
 				CDataAccessServiceProvider.Instance.DocumentPort.Close();
 			}
 		}
+
+		/// <summary>Job 1.21: View All on a scene with a station at -20|-10 and a queue whose line ends at 30|20 aims the
+		/// perspective camera at the middle of the scene, not at the far start point of the queue's drawing.</summary>
+		[Fact]
+		public void ViewAllAimsAtASceneWithAQueue()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			ELDENIA.Arena3D.Design.Queue queue = bc.Data.SceneDesign.Queues.Add();
+			queue.Name = "Buffer";
+			queue.Position = new Vector(40, 20, 0);
+			queue.SetLinePoint(-1).Position.X = -10;
+			Station a = bc.Data.SceneDesign.Stations.Add();
+			a.Name = "A";
+			a.Position = new Vector(-20, -10, 0);
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/ViewAll.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			SceneWindow window = null;
+			try
+			{
+				window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+				for (int i = 0; i < 20; i++)
+					Application.DoEvents();
+				ViewMenu("View &All Scene");
+				Vector target = window.GetEngineLibraryControl().Scene.Cameras[0].Target;
+				Assert.Equal("5|5|0", target.ToString());
+			}
+			finally
+			{
+				if (window != null)
+					window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
 			/// <summary>Job 1.22: the view layout editor of the scene's ViewConfig, opened from the Explorer: a panel split
 		/// in two with a camera view from the toolbox in each half, applied to the ViewConfig, from which the scene window lays out its views.</summary>
 		[Fact]
