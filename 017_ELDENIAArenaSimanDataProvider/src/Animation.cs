@@ -7,7 +7,8 @@ namespace ELDENIA.Arena.SimanDataProvider
     /// Base of the animated objects of a run (entities, resources, transporter units): its number
     /// in the state tables, the containers it is in (last added is the current one), its move info
     /// and path. Every change is reported through ObjectChanged with an AnimationProperty code and
-    /// the previous value.
+    /// the previous value; a container added or removed is reported first as Added or Removed of
+    /// the Container code with that container (what the scene's entities follow).
     /// </summary>
     public abstract class Animation : SmObject, IStateObject
     {
@@ -136,8 +137,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         }
 
         /// <summary>
-        /// Puts this animation into the container, at the 0-based rank of a holding area when rank
-        /// is 0 or more, else at its end. A null container is ignored.
+        /// Puts this animation into the container, at the 0-based rank of a queue (or holding area)
+        /// when rank is 0 or more, else at its end. A null container is ignored.
         /// </summary>
         public void AddContainer(IAnimationContainer container, int rank)
         {
@@ -145,12 +146,13 @@ namespace ELDENIA.Arena.SimanDataProvider
                 return;
 
             IAnimationContainer oldValue = LastContainer;
-            HoldingArea area = container as HoldingArea;
+            Queue area = container as Queue;
             if (area != null && rank >= 0)
                 area.Insert(rank, this);
             else
                 container.Add(this);
             _Containers.Add(container);
+            InvokeAnimationObjectChanged(this, new ObjectChangeEventArgs(this, ObjectChangeType.Added, AnimationPropertyEx.Container, container));
             OnObjectChanged(AnimationPropertyEx.Container, oldValue);
         }
 
@@ -166,7 +168,10 @@ namespace ELDENIA.Arena.SimanDataProvider
             container.Remove(this);
             bool removed = _Containers.Remove(container);
             if (removed)
+            {
+                InvokeAnimationObjectChanged(this, new ObjectChangeEventArgs(this, ObjectChangeType.Removed, AnimationPropertyEx.Container, container));
                 OnObjectChanged(AnimationPropertyEx.Container, oldValue);
+            }
             return removed;
         }
 
