@@ -459,6 +459,7 @@ namespace EngineLibrary
         }
     }
 
+    /// <summary>Hands back the place of the node's item (a route's point is its mesh of that index): nothing lies under it here.</summary>
     public class CCommandMoveItemOnTop : CNodeCommand
     {
         public EDT_GO_TYPE itemType;
@@ -466,7 +467,7 @@ namespace EngineLibrary
 
         protected override CCommandResult Apply(EngineScene scene, SceneNodeState node)
         {
-            return new CCommandResult();
+            return new CCommandResultVector(node.Structure.Meshes[index].Position);
         }
     }
 

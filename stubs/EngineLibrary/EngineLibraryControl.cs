@@ -237,22 +237,38 @@ namespace EngineLibrary
             }
         }
 
-        /// <summary>
-        /// Ground-plane point under a desktop point: one unit a pixel from the active view's centre,
-        /// around the target of camera 0 (the stand-in has no projection).
-        /// </summary>
+        /// <summary>Floor point (Z 0) under a desktop point.</summary>
         public Vector ConvertDesktopCoordinates(int x, int y)
         {
             Point p = PointToClient(new Point(x, y));
             return ConvertClientCoordinates(p.X, p.Y);
         }
 
+        /// <summary>
+        /// Floor point (Z 0) under a client point: the ray of camera 0 through the point of the active view, Z up.
+        /// FOV spans the view's width, as the 3D package draws a camera's frustum; an ortho camera's rays run
+        /// parallel, Width units across the view.
+        /// </summary>
         internal Vector ConvertClientCoordinates(int x, int y)
         {
             Rectangle view = ActiveRectangle;
-            CameraState camera;
-            Vector origin = m_scene.Cameras.TryGetValue(0, out camera) ? camera.Target : new Vector();
-            return new Vector(origin.X + x - (view.Left + view.Width / 2), origin.Y - (y - (view.Top + view.Height / 2)), 0);
+            CameraState camera = m_scene.Cameras[0];
+            Vector forward = camera.Target - camera.Position;
+            forward.Normalize();
+            // Right is forward x up; a camera looking straight down has +X to the right.
+            Vector right = forward.X == 0 && forward.Y == 0 ? new Vector(1, 0, 0) : new Vector(forward.Y, -forward.X, 0);
+            right.Normalize();
+            Vector up = new Vector(right.Y * forward.Z - right.Z * forward.Y, right.Z * forward.X - right.X * forward.Z, right.X * forward.Y - right.Y * forward.X);
+            Vector across = right * (x - (view.Left + view.Width / 2.0)) + up * (view.Top + view.Height / 2.0 - y);
+            Vector origin = camera.Position, direction = forward;
+            bool ortho = camera.Type == CAMERA_TYPE.FREE_ORTHO_CAMERA || camera.Type == CAMERA_TYPE.CAMERA_TYPE_ORTHO ||
+                camera.Type == CAMERA_TYPE.Ortho || camera.Type == CAMERA_TYPE.PARALLEL;
+            if (ortho)
+                origin = origin + across * (camera.Width / view.Width);
+            else
+                direction = direction + across * (Math.Tan(camera.FOV / 2) / (view.Width / 2.0));
+            double t = -origin.Z / direction.Z;
+            return new Vector(origin.X + direction.X * t, origin.Y + direction.Y * t, 0);
         }
 
         /// <summary>Shows that rendering cannot keep up with the simulation.</summary>
@@ -266,6 +282,14 @@ namespace EngineLibrary
         {
             m_slowInfo = null;
             Invalidate();
+        }
+
+        /// <summary>In path mode a left click is a point of the route being drawn (the stand-in picks no node).</summary>
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            if (e.Button == MouseButtons.Left && m_scene.Mode == IrrlichtMode.Edgt && FireTrackPointClicked != null)
+                FireTrackPointClicked(this, new TrackPointClickedEventArgs(-1, e.X, e.Y));
         }
 
         protected override bool IsInputKey(Keys keyData)

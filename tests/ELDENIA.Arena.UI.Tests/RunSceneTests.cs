@@ -1,10 +1,13 @@
 using System;
+using System.Drawing;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 using ELDENIA.ADK.UI;
 using ELDENIA.ADK.UI.Registration;
 using ELDENIA.ADK.UI.Services;
+using ELDENIA.ADK.UI.States;
 using ELDENIA.Arena.Logic;
 using ELDENIA.Arena.SimanDataProvider;
 using ELDENIA.Arena.SimanDataProvider.Tests;
@@ -15,10 +18,11 @@ using EngineLibrary;
 using Xunit;
 using Entity = ELDENIA.Arena3D.Design.Entity;
 using SceneNodeState = EngineLibrary.SceneNodeState;
+using Station = ELDENIA.Arena3D.Design.Station;
 
 namespace ELDENIA.Arena.UI.Tests
 {
-	/// <summary>Job 1.24 in the scene window: an entity queued in a run.</summary>
+	/// <summary>Jobs 1.24 and 1.19 in the scene window: an entity queued in a run, a route drawn with the Path tool.</summary>
 	[Collection("Shell")]
 	public class RunSceneTests
 	{
@@ -54,6 +58,46 @@ namespace ELDENIA.Arena.UI.Tests
 					asp.StopSimulationWithMenuHandler(null, EventArgs.Empty);
 				}
 			});
+		}
+
+		/// <summary>Job 1.19: with the toolbox's Path, a click on a station (the engine tells of it as a selection), a click
+		/// in the middle of the view and a click on the other station draw a route through the floor point under the middle
+		/// of the view, where the view's camera aims (0|0|0, within half a pixel).</summary>
+		[Fact]
+		public void ARouteDrawnWithThePathToolGoesThroughTheClickedFloorPoint()
+		{
+			Open((window, scene, engine) =>
+			{
+				BCLocation.ActionAdd(window, window.BCScene, "Entrance", false, new Vector(-20, 10, 0));
+				BCLocation.ActionAdd(window, window.BCScene, "Exit", false, new Vector(20, 10, 0));
+				Assert.Equal("0|0|0", engine.Scene.Cameras[0].Target.ToString());
+				CStateServiceProvider.Instance.SetState(new Toolbox_SelectedToggleItem("Path"));
+				Rectangle view = engine.ActiveRectangle;
+				ClickStation(engine, window, scene.Stations[0]);
+				Click(engine, view.Left + view.Width / 2, view.Top + view.Height / 2);
+				ClickStation(engine, window, scene.Stations[1]);
+
+				// The route's points are kept from its first one, the station it starts at.
+				Vector[] points = scene.Routes.Cast<Route>().Single().Points.Cast<ELDENIA.Arena3D.Design.Point>().Select(p => p.Position).ToArray();
+				Assert.Equal(3, points.Length);
+				Assert.Equal(20, points[1].X, 0);
+				Assert.Equal(-10, points[1].Y, 0);
+				Assert.Equal("40|0|0", points[2].ToString());
+			});
+		}
+
+		/// <summary>A station clicked in path mode: the engine tells of it as the station's node selected, then as a click.</summary>
+		private static void ClickStation(EngineLibraryControl engine, SceneWindow window, Station station)
+		{
+			Delegate selected = (Delegate)typeof(EngineLibraryControl).GetField("FireNodeSelectionChanged", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(engine);
+			selected.DynamicInvoke(engine, new SelectionChangeEventArgs(window.SceneObjectManager.GetBClass(station.ID).GetEngID(), true));
+			Click(engine, 1, 1);
+		}
+
+		private static void Click(EngineLibraryControl engine, int x, int y)
+		{
+			typeof(System.Windows.Forms.Control).GetMethod("OnMouseDown", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(engine,
+				new object[] { new MouseEventArgs(MouseButtons.Left, 1, x, y, 0) });
 		}
 
 		/// <summary>Plays the file in the open scene window up to time 5.</summary>
