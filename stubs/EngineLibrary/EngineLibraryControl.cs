@@ -284,11 +284,32 @@ namespace EngineLibrary
             Invalidate();
         }
 
-        /// <summary>In path mode a left click is a point of the route being drawn (the stand-in picks no node).</summary>
+        /// <summary>
+        /// In path mode a left click first picks the nearest visible top-level node whose place lies within one unit
+        /// of the floor point under the click, and tells of it as selected; then it is a point of the route being
+        /// drawn. A station is a unit cube at the scene's mesh scale (0.1 in a new scene): one unit is a margin
+        /// around it that a hand can hit.
+        /// </summary>
         protected override void OnMouseDown(MouseEventArgs e)
         {
             base.OnMouseDown(e);
-            if (e.Button == MouseButtons.Left && m_scene.Mode == IrrlichtMode.Edgt && FireTrackPointClicked != null)
+            if (e.Button != MouseButtons.Left || m_scene.Mode != IrrlichtMode.Edgt)
+                return;
+            Vector p = ConvertClientCoordinates(e.X, e.Y);
+            SceneNodeState picked = null;
+            double nearest = 1;
+            foreach (SceneNodeState node in m_scene.Nodes.Values)
+            {
+                double d = new Vector(node.Position.X - p.X, node.Position.Y - p.Y, 0).Length;
+                if (node.ParentID == -1 && node.Visible && d <= nearest)
+                {
+                    picked = node;
+                    nearest = d;
+                }
+            }
+            if (picked != null && FireNodeSelectionChanged != null)
+                FireNodeSelectionChanged(this, new SelectionChangeEventArgs(picked.ID, true));
+            if (FireTrackPointClicked != null)
                 FireTrackPointClicked(this, new TrackPointClickedEventArgs(-1, e.X, e.Y));
         }
 

@@ -18,7 +18,6 @@ using EngineLibrary;
 using Xunit;
 using Entity = ELDENIA.Arena3D.Design.Entity;
 using SceneNodeState = EngineLibrary.SceneNodeState;
-using Station = ELDENIA.Arena3D.Design.Station;
 
 namespace ELDENIA.Arena.UI.Tests
 {
@@ -60,38 +59,34 @@ namespace ELDENIA.Arena.UI.Tests
 			});
 		}
 
-		/// <summary>Job 1.19: with the toolbox's Path, a click on a station (the engine tells of it as a selection), a click
-		/// in the middle of the view and a click on the other station draw a route through the floor point under the middle
-		/// of the view, where the view's camera aims (0|0|0, within half a pixel).</summary>
+		/// <summary>Job 1.19: with the toolbox's Path, a click on a station, a click in the middle of the view and a click on
+		/// the other station draw a route through the floor point under the middle of the view. The stations stand on the
+		/// floor under the points clicked on them.</summary>
 		[Fact]
 		public void ARouteDrawnWithThePathToolGoesThroughTheClickedFloorPoint()
 		{
 			Open((window, scene, engine) =>
 			{
-				BCLocation.ActionAdd(window, window.BCScene, "Entrance", false, new Vector(-20, 10, 0));
-				BCLocation.ActionAdd(window, window.BCScene, "Exit", false, new Vector(20, 10, 0));
-				Assert.Equal("0|0|0", engine.Scene.Cameras[0].Target.ToString());
-				CStateServiceProvider.Instance.SetState(new Toolbox_SelectedToggleItem("Path"));
 				Rectangle view = engine.ActiveRectangle;
-				ClickStation(engine, window, scene.Stations[0]);
-				Click(engine, view.Left + view.Width / 2, view.Top + view.Height / 2);
-				ClickStation(engine, window, scene.Stations[1]);
+				int x = view.Left + view.Width / 2, y = view.Top + view.Height / 2;
+				Vector from = EngineLibraryControlExtension.ConvertControlCoordinates(engine, x - view.Width / 4, y - view.Height / 4);
+				Vector to = EngineLibraryControlExtension.ConvertControlCoordinates(engine, x + view.Width / 4, y - view.Height / 4);
+				Vector middle = EngineLibraryControlExtension.ConvertControlCoordinates(engine, x, y);
+				BCLocation.ActionAdd(window, window.BCScene, "Entrance", false, from);
+				BCLocation.ActionAdd(window, window.BCScene, "Exit", false, to);
+				CStateServiceProvider.Instance.SetState(new Toolbox_SelectedToggleItem("Path"));
+				Click(engine, x - view.Width / 4, y - view.Height / 4);
+				Click(engine, x, y);
+				Click(engine, x + view.Width / 4, y - view.Height / 4);
 
 				// The route's points are kept from its first one, the station it starts at.
 				Vector[] points = scene.Routes.Cast<Route>().Single().Points.Cast<ELDENIA.Arena3D.Design.Point>().Select(p => p.Position).ToArray();
 				Assert.Equal(3, points.Length);
-				Assert.Equal(20, points[1].X, 0);
-				Assert.Equal(-10, points[1].Y, 0);
-				Assert.Equal("40|0|0", points[2].ToString());
+				Assert.Equal(middle.X - from.X, points[1].X, 6);
+				Assert.Equal(middle.Y - from.Y, points[1].Y, 6);
+				Assert.Equal(to.X - from.X, points[2].X, 6);
+				Assert.Equal(to.Y - from.Y, points[2].Y, 6);
 			});
-		}
-
-		/// <summary>A station clicked in path mode: the engine tells of it as the station's node selected, then as a click.</summary>
-		private static void ClickStation(EngineLibraryControl engine, SceneWindow window, Station station)
-		{
-			Delegate selected = (Delegate)typeof(EngineLibraryControl).GetField("FireNodeSelectionChanged", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(engine);
-			selected.DynamicInvoke(engine, new SelectionChangeEventArgs(window.SceneObjectManager.GetBClass(station.ID).GetEngID(), true));
-			Click(engine, 1, 1);
 		}
 
 		private static void Click(EngineLibraryControl engine, int x, int y)
