@@ -19,8 +19,9 @@ namespace TorvaZa.SolviTo.FTAManager.View
             : base(parentPage, actionHandler)
         {
             this.InitializeComponent();
+            // Checked before stepper is set: the steps that follow are already the start phase's.
+            this.radioButtonStart.Checked = true;
             this.stepper = parentPage as StepControl;
-            this.Load += delegate { this.radioButtonStart.Checked = true; };
         }
 
         public override string PageNavigationTitle
