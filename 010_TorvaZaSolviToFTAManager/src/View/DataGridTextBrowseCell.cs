@@ -71,6 +71,11 @@ namespace TorvaZa.SolviTo.FTAManager.View
             string result = browseHandler(text);
             if (result != text)
             {
+                // Ending the edit commits the editing text box, so it takes the result first.
+                if (this.DataGridView.EditingControl != null)
+                {
+                    this.DataGridView.EditingControl.Text = result;
+                }
                 this.DataGridView.EndEdit();
                 this.Value = result;
                 this.DataGridView.NotifyCurrentCellDirty(true);
