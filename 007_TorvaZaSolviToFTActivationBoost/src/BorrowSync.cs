@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.IO;
 using System.Threading;
 
@@ -183,9 +184,36 @@ namespace TorvaZa.SolviTo.FTActivationBoost
             }
             foreach (string file in Directory.GetFiles(folder, "*.lic"))
             {
-                long written = File.GetLastWriteTimeUtc(file).Ticks;
-                result.Add(new BorrowInfo(Path.GetFileNameWithoutExtension(file), written, written, context));
+                DateTime written = File.GetLastWriteTimeUtc(file);
+                result.Add(new BorrowInfo(Path.GetFileNameWithoutExtension(file), SecondsSince1970(written),
+                                          SecondsSince1970(BorrowEnd(file, written)), context));
             }
+        }
+
+        /// <summary>
+        /// Borrow times go out as FlexNet gives them: seconds since 1970-01-01 UTC.
+        /// </summary>
+        private static long SecondsSince1970(DateTime utc)
+        {
+            return (long)(utc - new DateTime(1970, 1, 1)).TotalSeconds;
+        }
+
+        /// <summary>
+        /// A queued borrow ends when its licence does: the expiry date of the file's first FEATURE or
+        /// INCREMENT line ("INCREMENT feature vendor version 31-dec-2030 ..."), else when it was queued.
+        /// </summary>
+        private static DateTime BorrowEnd(string file, DateTime written)
+        {
+            foreach (string line in File.ReadAllLines(file))
+            {
+                string[] fields = line.Split(new char[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries);
+                if (fields.Length > 4 && (fields[0].ToUpperInvariant() == "FEATURE" || fields[0].ToUpperInvariant() == "INCREMENT"))
+                {
+                    DateTime end;
+                    return DateTime.TryParseExact(fields[4], "d-MMM-yyyy", CultureInfo.InvariantCulture, DateTimeStyles.AssumeUniversal | DateTimeStyles.AdjustToUniversal, out end) ? end : written;
+                }
+            }
+            return written;
         }
 
         private static string SharedQueue
