@@ -62,9 +62,11 @@ namespace TorvaZa.SolviTo.FTACommon {
         protected Boolean selected;
 
         /// <summary>
-        /// Default Constructor
+        /// Default Constructor. The element is selected: PathList builds its elements from a path
+        /// string this way, and such a string holds only the selected elements (FullPath).
         /// </summary>
         protected PathElement () {
+            this.selected = true;
         }
 
         /// <summary>
