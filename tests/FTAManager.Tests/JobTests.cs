@@ -80,6 +80,34 @@ namespace FTAManager.Tests
             typeof(MainForm).GetMethod("WndProc", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form, args);
             NotificationCenter.RemoveObserver(observer.Target);
             Assert.Equal(1, notices);
+
+            // Program.Main with the helper stopped: its own message comes before the main window, and
+            // "Yes" has the helper started (no client watches the helper's notices while it is away)
+            model.Shutdown();
+            fixture.Net("stop");
+            List<string> seen = new List<string>();
+            Timer answer = new Timer();
+            answer.Interval = 200;
+            answer.Tick += delegate
+            {
+                foreach (Form open in Application.OpenForms.Cast<Form>().Where(f => f != form && f.Visible).ToList())
+                {
+                    seen.Add(open is MainForm ? "main window" : open.Text);
+                    if (open is MainForm)
+                    {
+                        open.Close();
+                    }
+                    else
+                    {
+                        open.DialogResult = DialogResult.Yes;
+                    }
+                }
+            };
+            answer.Start();
+            typeof(MainForm).Assembly.GetType("TorvaZa.SolviTo.FTAManager.Program")
+                .GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, null);
+            answer.Stop();
+            Assert.Equal(new[] { TorvaZa.SolviTo.FTAManager.Strings.HelperSvcNotRunningCaption, "main window" }, seen);
         }
 
         [Fact]
@@ -109,6 +137,17 @@ namespace FTAManager.Tests
         [Fact]
         public void J04_HostIDFileIsWrittenAndReadAndLicenceFilesMoveToTheActivationFolder()
         {
+            // "Internet near" keeps its phase page among the steps, and the "complete" phase leads on
+            // to the licence files brought back
+            presenter.OnNavigationRequest(PageID.GetNewActivations);
+            ((RadioButton)form.CurrentPage.Controls.Find("radioButtonInternetNear", true)[0]).Checked = true;
+            presenter.OnNavigationRequest(PageID.GetNewActivationChooseInternetNearPhase);
+            PageBase phase = form.CurrentPage.GetLeafPage;
+            Assert.Equal(PageID.GetNewActivationChooseInternetNearPhase, phase.GetPageID);
+            ((RadioButton)phase.Controls.Find("radioButtonComplete", true)[0]).Checked = true;
+            presenter.OnNavigationRequest(PageID.GetNewActivationCopyFilesConfirmation);
+            Assert.Equal(PageID.GetNewActivationCopyFilesConfirmation, form.CurrentPage.GetLeafPage.GetPageID);
+
             presenter.OnSetHostIDTransportFilePath(work);
             presenter.OnSetHostIDTransportFileName("hostids.xml");
             HostIDList local = model.GetHostIDs();
@@ -185,8 +224,15 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J07_FeatureListIsRefreshedEmptyWithoutALicenceServer()
+        public void J07_FeatureListHoldsTheQueuedBorrowWithoutALicenceServer()
         {
+            // a borrow in this user's queue of the helper (Mono has no SIDs: the client names the user)
+            string feature = "f" + Guid.NewGuid().ToString("N");
+            string queued = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData),
+                "TorvaZa", "Borrow", Environment.UserName, feature + ".lic");
+            Directory.CreateDirectory(Path.GetDirectoryName(queued));
+            File.WriteAllText(queued, "INCREMENT " + feature + " flexsvr 1.0 " +
+                DateTime.UtcNow.AddDays(30).ToString("d-MMM-yyyy", System.Globalization.CultureInfo.InvariantCulture) + " 1 HOSTID=ANY SIGN=\"0\"\r\n");
             bool ended = false;
             NotificationHandler observer = delegate { ended = true; };
             NotificationCenter.AddObserver(observer, "FeatureListRefreshEnd");
@@ -202,9 +248,11 @@ namespace FTAManager.Tests
                 }
             });
             NotificationCenter.RemoveObserver(observer.Target);
+            File.Delete(queued);
             Assert.True(ended, string.Join(" | ", seen));
             presenter.OnNavigationRequest(PageID.FindAvailableActivations);
-            Assert.Equal(0, ((PageFindActivations)form.CurrentPage).DataGridActivations.Rows.Count);
+            Assert.Contains(((PageFindActivations)form.CurrentPage).DataGridActivations.Rows.Cast<DataGridViewRow>(),
+                r => feature.Equals(r.Cells["colActActivation"].Value));
         }
 
         [Fact]
@@ -264,11 +312,15 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J12_HelperServiceStatusAndVersionCheck()
+        public void J12_HelperServiceStatusRestartAndVersionCheck()
         {
             Assert.Equal(HelperServiceStatus.OK, model.GetHelperServiceStatus());
             Assert.NotEqual("?", model.FTABoostVersion);
-            model.StartHelperService();
+            // no client watches the helper's notices while it is away
+            model.Shutdown();
+            int before = fixture.HelperProcessId;
+            model.RestartHelperService();
+            Assert.NotEqual(before, fixture.HelperProcessId);
             Assert.Equal(HelperServiceStatus.OK, model.GetHelperServiceStatus());
         }
 

@@ -8,31 +8,26 @@ using Microsoft.Win32;
 namespace FTAManager.Tests
 {
     /// <summary>
-    /// What the manager runs against: its own Mono registry folder, the activation helper (007) under
-    /// mono-service, the licensing web service stand-in on loopback (reached through the SOAP-trace
-    /// preference) and an audit log file.
+    /// What the manager runs against: its own Mono registry folder, the activation helper (007) started
+    /// as a service (net start: the stand-in runs it under mono-service), the licensing web service
+    /// stand-in on loopback (reached through the SOAP-trace preference) and an audit log file.
     /// </summary>
     public sealed class ManagerFixture : IDisposable
     {
         public readonly string Folder;
         public readonly string AuditLog;
+        private readonly string registry;
         private readonly Process webService;
 
         public ManagerFixture()
         {
             Folder = Path.Combine(Path.GetTempPath(), "ftamanager-tests-" + Guid.NewGuid().ToString("N"));
-            string registry = Path.Combine(Folder, "registry");
+            registry = Path.Combine(Folder, "registry");
             Directory.CreateDirectory(registry);
             string root = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", ".."));
             string configuration = Path.GetFileName(AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar));
 
-            ProcessStartInfo helper = new ProcessStartInfo("mono-service",
-                "-l:" + Path.Combine(Folder, "helper.lock") + " FTActivationBoost.exe");
-            helper.WorkingDirectory = Path.Combine(root, "007_TorvaZaSolviToFTActivationBoost", "bin", configuration);
-            helper.UseShellExecute = false;
-            helper.EnvironmentVariables["MONO_REGISTRY_PATH"] = registry;
-            helper.EnvironmentVariables["MONO_IOMAP"] = "all";
-            Process.Start(helper).WaitForExit();
+            Net("start");
 
             ProcessStartInfo ws = new ProcessStartInfo("mono",
                 Path.Combine(root, "stubs", "LicensingWebService", "bin", configuration, "LicensingWebServiceStandIn.exe"));
@@ -76,16 +71,35 @@ namespace FTAManager.Tests
             throw new TimeoutException("the activation helper did not start");
         }
 
+        /// <summary>
+        /// Starts or stops the helper service through the net.exe stand-in beside the tests.
+        /// </summary>
+        public void Net(string command)
+        {
+            ProcessStartInfo net = new ProcessStartInfo("mono", "net.exe " + command + " \"SolviTo Activation Helper\"");
+            net.WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory;
+            net.UseShellExecute = false;
+            net.EnvironmentVariables["MONO_REGISTRY_PATH"] = registry;
+            net.EnvironmentVariables["MONO_IOMAP"] = "all";
+            Process.Start(net).WaitForExit();
+        }
+
+        /// <summary>
+        /// The helper's process id, from the lock file that mono-service keeps for net.exe; 0 when stopped.
+        /// </summary>
+        public int HelperProcessId
+        {
+            get
+            {
+                string lockFile = Path.Combine(registry, "FTActivationBoost.lock");
+                int pid;
+                return File.Exists(lockFile) && int.TryParse(File.ReadAllText(lockFile).Trim(), out pid) ? pid : 0;
+            }
+        }
+
         public void Dispose()
         {
-            try
-            {
-                string pid = File.ReadAllText(Path.Combine(Folder, "helper.lock")).Trim();
-                Process.GetProcessById(int.Parse(pid)).Kill();
-            }
-            catch (Exception)
-            {
-            }
+            Net("stop");
             try
             {
                 if (!webService.HasExited)
