@@ -27,11 +27,19 @@ namespace FTActivationBoost.Tests
 
         public HelperProcess() : this(false) { }
 
-        internal HelperProcess(bool asService)
+        /// <param name="licencePath">When given, the licence server's search path ("License" of the FlexNet
+        /// service key, in Mono's registry files) before the helper starts.</param>
+        internal HelperProcess(bool asService, string licencePath = null)
         {
             this.asService = asService;
             Folder = Path.Combine(Path.GetTempPath(), "ftaboost-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(RegistryFolder);
+            if (licencePath != null)
+            {
+                string key = Path.Combine(RegistryFolder, "LocalMachine", "software", "flexlm license manager", "solvito activation service");
+                Directory.CreateDirectory(key);
+                File.WriteAllText(Path.Combine(key, "values.xml"), "<values><value name=\"License\" type=\"string\">" + licencePath + "</value></values>");
+            }
             string exeFolder = Path.GetDirectoryName(typeof(HelperProcess).Assembly.Location);
             ProcessStartInfo start = asService
                 ? new ProcessStartInfo("mono-service", "--debug -l:" + Path.Combine(Folder, "service.lock") + " FTActivationBoost.exe")

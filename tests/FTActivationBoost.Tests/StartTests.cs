@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.IO;
 using System.Net;
 using System.Net.Sockets;
 using Xunit;
@@ -12,8 +13,9 @@ namespace FTActivationBoost.Tests
     public class StartTests
     {
         [Fact]
-        public void Console_TakesTheFirstFreePort_StartsTheWatchers_StopsOnAKey()
+        public void Console_TakesTheFirstFreePort_StartsTheWatchers_KeepsTheLicencePath_StopsOnAKey()
         {
+            string licenceFolder = Path.GetTempPath().TrimEnd(Path.DirectorySeparatorChar);
             // hold the first free port of the helper's list, so that it has to take a later one
             TcpListener taken = null;
             int takenIndex = -1;
@@ -32,7 +34,7 @@ namespace FTActivationBoost.Tests
             }
             try
             {
-                using (HelperProcess helper = new HelperProcess())
+                using (HelperProcess helper = new HelperProcess(false, licenceFolder))
                 {
                     int index = Array.IndexOf(HelperProcess.Ports, helper.Port);
                     Assert.True(index > takenIndex, "port " + helper.Port + " is not after the taken " + HelperProcess.Ports[takenIndex]);
@@ -46,6 +48,8 @@ namespace FTActivationBoost.Tests
                     {
                         Assert.Contains(started, output);
                     }
+                    // the licence path read at start is written back with its folder, not the dongle folder alone
+                    Assert.Contains("Setting server path (License) to \"" + licenceFolder + ";", output);
 
                     helper.PressKey();
                     // the listener thread and the main thread report their ends in either order
