@@ -146,12 +146,11 @@ namespace NetCommand
                     }
                 }
             }
-            catch (Exception e)
+            catch (IOException)
             {
-                if (!(e is IOException || e is UnauthorizedAccessException))
-                {
-                    throw;
-                }
+            }
+            catch (UnauthorizedAccessException)
+            {
             }
             return false;
         }
