@@ -82,8 +82,7 @@ namespace FTAManager.Tests
             Assert.Equal(1, notices);
 
             // Program.Main with the helper stopped: its own message comes before the main window, and
-            // "Yes" has the helper started (no client watches the helper's notices while it is away)
-            model.Shutdown();
+            // "Yes" has the helper started
             fixture.Net("stop");
             List<string> seen = new List<string>();
             Timer answer = new Timer();
@@ -316,8 +315,6 @@ namespace FTAManager.Tests
         {
             Assert.Equal(HelperServiceStatus.OK, model.GetHelperServiceStatus());
             Assert.NotEqual("?", model.FTABoostVersion);
-            // no client watches the helper's notices while it is away
-            model.Shutdown();
             int before = fixture.HelperProcessId;
             model.RestartHelperService();
             Assert.NotEqual(before, fixture.HelperProcessId);

@@ -298,7 +298,9 @@ namespace TorvaZa.SolviTo.FTActivationBoostClient
                     if (count != observer.LastCount)
                     {
                         observer.LastCount = count;
-                        changed.Add(observer);
+                        // Counters removed by a helper that stops tell of no event.
+                        if (count != null)
+                            changed.Add(observer);
                     }
                 }
             }
