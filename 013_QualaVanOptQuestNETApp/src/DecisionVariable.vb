@@ -60,7 +60,7 @@ Public Class DecisionVariable
         m_Modified = original.m_Modified
         m_VarID = original.m_VarID
         m_Valid = original.m_Valid
-        m_SimulationVar = original.m_SimulationVar
+        m_SimulationVar = New SimulationVariable(original.m_SimulationVar)
     End Sub
 
     Public Property Name() As String

@@ -56,6 +56,28 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub Job24_AddArrayAddsTheChosenElement()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            ' In the controls list the array's row is clicked, then Add Array, and the element
+            ' dialog (row 1) is answered with OK.
+            Dim list As Form = explorer.ActiveMdiChild
+            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(list)
+            Dim row As Integer = 0
+            While CType(grid.Columns(grid.Columns.Count - 1).CellValue(row), DecisionVariable).Name <> "Service Mean[1..2]"
+                row += 1
+            End While
+            StudyExplorer.ClickCell(grid, row, 2)
+            Dim addArray As Button = CType(list.Controls.Find("BtnAddArray", True).Single(), Button)
+            Assert.Single(Answering(DialogResult.OK, Sub() addArray.PerformClick()))
+            Assert.Equal(SimulationVariable.ArenaVarElementType.ARRAYELEMENT, explorer.Problem.FindVariableByName("Service Mean[1]").SimulationVar.ArrayType)
+            Assert.Equal(SimulationVariable.ArenaVarElementType.ARRAY, explorer.Problem.FindVariableByName("Service Mean[1..2]").SimulationVar.ArrayType)
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job214_PrintShowsThePreviewOfTheGrid()
         Dim explorer As StudyExplorer = NewStudy()
         Try

@@ -39,6 +39,20 @@ Public Class StudyExplorer
         Return found
     End Function
 
+    ''' <summary>A left click at the point of the control, as its window gets it from the mouse.</summary>
+    Public Shared Sub Click(ByVal c As Control, ByVal x As Integer, ByVal y As Integer)
+        Dim wndProc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+        Dim point As New IntPtr((y << 16) Or x)
+        wndProc.Invoke(c, New Object() {Message.Create(c.Handle, &H201, New IntPtr(1), point)})
+        wndProc.Invoke(c, New Object() {Message.Create(c.Handle, &H202, IntPtr.Zero, point)})
+    End Sub
+
+    ''' <summary>A left click in the middle of a cell of the grid (a row of its view, a column of its table).</summary>
+    Public Shared Sub ClickCell(ByVal grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid, ByVal row As Integer, ByVal col As Integer)
+        Dim cell As System.Drawing.Rectangle = grid.GetCellDisplayRectangle(col, row, False)
+        Click(grid, cell.X + cell.Width \ 2, cell.Y + cell.Height \ 2)
+    End Sub
+
     ''' <summary>The first grid of a form.</summary>
     Public Shared Function GridOf(ByVal parent As Control) As C1.Win.C1TrueDBGrid.C1TrueDBGrid
         For Each c As Control In parent.Controls
