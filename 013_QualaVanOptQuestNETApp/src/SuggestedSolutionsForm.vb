@@ -130,7 +130,24 @@ Public Class SuggestedSolutionsForm
         Return Nothing
     End Function
 
+    ''' <summary>
+    ''' Builds the list again when its value columns are no longer those of the included controls.
+    ''' </summary>
+    Protected Sub FollowIncludedControls()
+        If m_GridData Is Nothing Then Return
+        Dim included As String = ""
+        For Each var As DecisionVariable In m_Problem.DecisionVars
+            If var.Included Then included &= var.Name & vbTab
+        Next
+        Dim shown As String = ""
+        For col As Integer = 2 To TagColumn - 1
+            shown &= m_GridData.Columns(col).ColumnName & vbTab
+        Next
+        If included <> shown Then LoadGrid()
+    End Sub
+
     Public Sub AddSolutionToList(ByVal sol As SuggestedSolution)
+        FollowIncludedControls()
         If m_GridData Is Nothing OrElse FindSolutionInGrid(sol) IsNot Nothing Then Return
         Dim row As DataRow = m_GridData.NewRow()
         FillRow(row, sol)
@@ -138,6 +155,7 @@ Public Class SuggestedSolutionsForm
     End Sub
 
     Public Sub UpdateSolutionInList(ByVal sol As SuggestedSolution)
+        FollowIncludedControls()
         If m_GridData Is Nothing Then Return
         Dim row As DataRow = FindSolutionInGrid(sol)
         If row Is Nothing Then
@@ -188,6 +206,10 @@ Public Class SuggestedSolutionsForm
 
     Private Sub SolutionListGrid_BeforeColEdit(ByVal sender As Object, ByVal e As C1.Win.C1TrueDBGrid.BeforeColEditEventArgs) Handles SolutionListGrid.BeforeColEdit
         If e.ColIndex <> IncludeColumn Then e.Cancel = True
+    End Sub
+
+    Private Sub SuggestedSolutionsForm_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
+        FollowIncludedControls()
     End Sub
 
     Public Sub ResizeForm(ByVal newSize As Size)

@@ -78,6 +78,35 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub Job28_SuggestedSolutionOfANewStudyHasTheIncludedControls()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            ' The controls ticked in the controls list, then Suggested Solutions, Add, a name and OK.
+            Dim controls As DataTable = CType(StudyExplorer.GridOf(explorer.ActiveMdiChild).DataSource, DataTable)
+            For Each row As DataRow In controls.Rows
+                If CType(row(controls.Columns.Count - 1), DecisionVariable).AllowInclude Then row(0) = True
+            Next
+            Assert.Empty(Answering(DialogResult.OK, Sub()
+                                                        explorer.MenuItem("View", "Suggested Solutions").PerformClick()
+                                                        explorer.ActiveMdiChild.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Add").PerformClick()
+                                                        Dim editor As Form = explorer.MdiChildren.OfType(Of SolutionEditorForm)().Single()
+                                                        editor.Controls.OfType(Of TextBox)().Single().Text = "S1"
+                                                        editor.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                                    End Sub))
+            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(explorer.MdiChildren.OfType(Of SuggestedSolutionsForm)().Single())
+            Dim list As DataTable = CType(grid.DataSource, DataTable)
+            Assert.Equal(1, list.Rows.Count)
+            Assert.Equal(explorer.Problem.FindVariableByName("Teller").SuggestedValue, list.Rows(0)("Teller"))
+            ' Each included control shows as a column of the list.
+            For Each var As DecisionVariable In explorer.Problem.DecisionVars
+                If var.Included Then Assert.True(CType(grid, DataGridView).Columns(var.Name).Visible, var.Name)
+            Next
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job214_PrintShowsThePreviewOfTheGrid()
         Dim explorer As StudyExplorer = NewStudy()
         Try

@@ -28,6 +28,7 @@ namespace C1.Win.C1TrueDBGrid
         private readonly SelectedRowCollection m_selected;
         private MultiSelectEnum m_multiSelect = MultiSelectEnum.Simple;
         private int m_lastRow = -1, m_lastCol = -1;
+        private DataTable m_boundTable;
 
         public C1TrueDBGrid()
         {
@@ -45,6 +46,7 @@ namespace C1.Win.C1TrueDBGrid
             RowHeadersWidth = 20;
             BackgroundColor = SystemColors.Window;
             DataBindingComplete += (s, e) => ApplyLayout();
+            DataSourceChanged += OnDataSourceChanged;
             CellBeginEdit += OnCellBeginEdit;
             CurrentCellDirtyStateChanged += (s, e) => { if (IsCurrentCellDirty && CurrentCell is DataGridViewCheckBoxCell) CommitEdit(DataGridViewDataErrorContexts.Commit); };
             CellValueChanged += (s, e) => { if (e.RowIndex >= 0 && AfterColUpdate != null) AfterColUpdate(this, new ColEventArgs(e.ColumnIndex)); };
@@ -234,6 +236,16 @@ namespace C1.Win.C1TrueDBGrid
                 base.Columns[c].HeaderText = Columns[c].Caption;
             }
             m_selected.Show();
+        }
+
+        /// <summary>Another table gets display columns of its own, as the grid makes its columns on binding; Rebind's keep theirs.</summary>
+        private void OnDataSourceChanged(object sender, EventArgs e)
+        {
+            DataView v = View;
+            if (v == null || v.Table == m_boundTable) return;
+            m_boundTable = v.Table;
+            m_split.DisplayColumns.Clear();
+            ApplyLayout();
         }
 
         private void OnCellBeginEdit(object sender, DataGridViewCellCancelEventArgs e)

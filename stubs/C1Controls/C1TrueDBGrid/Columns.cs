@@ -148,6 +148,8 @@ namespace C1.Win.C1TrueDBGrid
                 return m_cols[index];
             }
         }
+
+        internal void Clear() { m_cols.Clear(); }
     }
 
     public class C1DisplayColumn
