@@ -47,7 +47,7 @@ Partial Public Class ExplorerForm
         Me.MenuHelpTopics = New System.Windows.Forms.MenuItem
         Me.MenuItem3 = New System.Windows.Forms.MenuItem
         Me.MenuAbout = New System.Windows.Forms.MenuItem
-        Me.ToolBarMain = New System.Windows.Forms.ToolBar
+        Me.ToolBarMain = New ExplorerToolBar
         Me.NewButton = New System.Windows.Forms.ToolBarButton
         Me.OpenButton = New System.Windows.Forms.ToolBarButton
         Me.SaveButton = New System.Windows.Forms.ToolBarButton
@@ -223,5 +223,18 @@ Partial Public Class ExplorerForm
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub
+
+    ''' <summary>
+    ''' The toolbar leaves the focus where it is when clicked, as the Windows toolbar does (Mono's
+    ''' takes it, and the active window then has no active control for Cut, Copy and Paste).
+    ''' </summary>
+    Private Class ExplorerToolBar
+        Inherits System.Windows.Forms.ToolBar
+
+        Public Sub New()
+            SetStyle(ControlStyles.Selectable, False)
+        End Sub
+
+    End Class
 
 End Class

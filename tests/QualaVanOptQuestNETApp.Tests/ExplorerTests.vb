@@ -175,6 +175,24 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub Job213_CopyButtonCopiesACellOfTheBestSolutions()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            Dim problem As ProblemDefinition = StartRun(explorer, "[Customer.WaitTime] <= 30")
+            ' A cell of the best solutions is clicked, then the toolbar's Copy button.
+            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(explorer.MdiChildren.OfType(Of PostOptimizationForm)().Single())
+            StudyExplorer.ClickCell(grid, 1, 2)
+            Dim bar As ToolBar = explorer.Controls.OfType(Of ToolBar)().Single()
+            Dim copy As System.Drawing.Rectangle = bar.Buttons.Cast(Of ToolBarButton)().Single(Function(b) b.Text = "Copy").Rectangle
+            Assert.Empty(Answering(DialogResult.OK, Sub() StudyExplorer.Click(bar, copy.X + 5, copy.Y + 5)))
+            Assert.Equal(grid.Columns(2).CellText(1), Clipboard.GetText())
+            File.Delete(problem.Options.SolutionLogFilePath)
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job212_EfficientFrontierOfAVaryingBound()
         Dim explorer As StudyExplorer = NewStudy()
         Try
