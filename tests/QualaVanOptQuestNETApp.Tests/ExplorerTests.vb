@@ -227,4 +227,20 @@ Public Class ExplorerTests
         Directory.Delete(s_data, True)
     End Sub
 
+    <Fact>
+    Public Sub Job216_IncludeTickBeforeExitAsksToSave()
+        Dim explorer As StudyExplorer = NewStudy()
+        ' The new study saved under a file name (File > Save), so that only the tick changes it.
+        explorer.CurrentFile = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N") & ".opt")
+        Assert.Empty(Answering(DialogResult.OK, Sub() explorer.MenuItem("File", "Save").PerformClick()))
+        Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(explorer.ActiveMdiChild)
+        Dim ticked As DecisionVariable = CType(grid.Columns(grid.Columns.Count - 1).CellValue(1), DecisionVariable)
+        StudyExplorer.ClickCell(grid, 1, 0)
+        Dim prompts As List(Of String) = Answering(DialogResult.No, Sub() explorer.MenuItem("File", "Exit").PerformClick())
+        Assert.Equal(1, prompts.Count)
+        Assert.True(ticked.Included)
+        File.Delete(explorer.CurrentFile)
+        Directory.Delete(s_data, True)
+    End Sub
+
 End Class

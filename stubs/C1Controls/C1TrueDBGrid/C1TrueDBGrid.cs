@@ -48,7 +48,7 @@ namespace C1.Win.C1TrueDBGrid
             DataBindingComplete += (s, e) => ApplyLayout();
             DataSourceChanged += OnDataSourceChanged;
             CellBeginEdit += OnCellBeginEdit;
-            CurrentCellDirtyStateChanged += (s, e) => { if (IsCurrentCellDirty && CurrentCell is DataGridViewCheckBoxCell) CommitEdit(DataGridViewDataErrorContexts.Commit); };
+            CellContentClick += (s, e) => { if (CurrentCell is DataGridViewCheckBoxCell) CommitEdit(DataGridViewDataErrorContexts.Commit); };
             CellValueChanged += (s, e) => { if (e.RowIndex >= 0 && AfterColUpdate != null) AfterColUpdate(this, new ColEventArgs(e.ColumnIndex)); };
             CellFormatting += OnCellFormatting;
             ColumnWidthChanged += (s, e) => { if (ColResize != null) ColResize(this, new ColResizeEventArgs(e.Column.Index)); };
