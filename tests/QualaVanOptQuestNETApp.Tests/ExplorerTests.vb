@@ -56,6 +56,57 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub Job24_AddArrayAddsTheChosenElement()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            ' In the controls list the array's row is clicked, then Add Array, and the element
+            ' dialog (row 1) is answered with OK.
+            Dim list As Form = explorer.ActiveMdiChild
+            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(list)
+            Dim row As Integer = 0
+            While CType(grid.Columns(grid.Columns.Count - 1).CellValue(row), DecisionVariable).Name <> "Service Mean[1..2]"
+                row += 1
+            End While
+            StudyExplorer.ClickCell(grid, row, 2)
+            Dim addArray As Button = CType(list.Controls.Find("BtnAddArray", True).Single(), Button)
+            Assert.Single(Answering(DialogResult.OK, Sub() addArray.PerformClick()))
+            Assert.Equal(SimulationVariable.ArenaVarElementType.ARRAYELEMENT, explorer.Problem.FindVariableByName("Service Mean[1]").SimulationVar.ArrayType)
+            Assert.Equal(SimulationVariable.ArenaVarElementType.ARRAY, explorer.Problem.FindVariableByName("Service Mean[1..2]").SimulationVar.ArrayType)
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Job28_SuggestedSolutionOfANewStudyHasTheIncludedControls()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            ' The controls ticked in the controls list, then Suggested Solutions, Add, a name and OK.
+            Dim controls As DataTable = CType(StudyExplorer.GridOf(explorer.ActiveMdiChild).DataSource, DataTable)
+            For Each row As DataRow In controls.Rows
+                If CType(row(controls.Columns.Count - 1), DecisionVariable).AllowInclude Then row(0) = True
+            Next
+            Assert.Empty(Answering(DialogResult.OK, Sub()
+                                                        explorer.MenuItem("View", "Suggested Solutions").PerformClick()
+                                                        explorer.ActiveMdiChild.Controls.OfType(Of Button)().Single(Function(b) b.Text = "Add").PerformClick()
+                                                        Dim editor As Form = explorer.MdiChildren.OfType(Of SolutionEditorForm)().Single()
+                                                        editor.Controls.OfType(Of TextBox)().Single().Text = "S1"
+                                                        editor.Controls.OfType(Of Button)().Single(Function(b) b.Text = "OK").PerformClick()
+                                                    End Sub))
+            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(explorer.MdiChildren.OfType(Of SuggestedSolutionsForm)().Single())
+            Dim list As DataTable = CType(grid.DataSource, DataTable)
+            Assert.Equal(1, list.Rows.Count)
+            Assert.Equal(explorer.Problem.FindVariableByName("Teller").SuggestedValue, list.Rows(0)("Teller"))
+            ' Each included control shows as a column of the list.
+            For Each var As DecisionVariable In explorer.Problem.DecisionVars
+                If var.Included Then Assert.True(CType(grid, DataGridView).Columns(var.Name).Visible, var.Name)
+            Next
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job214_PrintShowsThePreviewOfTheGrid()
         Dim explorer As StudyExplorer = NewStudy()
         Try
@@ -124,6 +175,24 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub Job213_CopyButtonCopiesACellOfTheBestSolutions()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            Dim problem As ProblemDefinition = StartRun(explorer, "[Customer.WaitTime] <= 30")
+            ' A cell of the best solutions is clicked, then the toolbar's Copy button.
+            Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(explorer.MdiChildren.OfType(Of PostOptimizationForm)().Single())
+            StudyExplorer.ClickCell(grid, 1, 2)
+            Dim bar As ToolBar = explorer.Controls.OfType(Of ToolBar)().Single()
+            Dim copy As System.Drawing.Rectangle = bar.Buttons.Cast(Of ToolBarButton)().Single(Function(b) b.Text = "Copy").Rectangle
+            Assert.Empty(Answering(DialogResult.OK, Sub() StudyExplorer.Click(bar, copy.X + 5, copy.Y + 5)))
+            Assert.Equal(grid.Columns(2).CellText(1), Clipboard.GetText())
+            File.Delete(problem.Options.SolutionLogFilePath)
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Job212_EfficientFrontierOfAVaryingBound()
         Dim explorer As StudyExplorer = NewStudy()
         Try
@@ -155,6 +224,22 @@ Public Class ExplorerTests
         OptFile.ReadConfigFile(settings)
         Assert.Equal(900, settings.WindowBounds.Width)
         model.RunInFullScreenMode = False
+        Directory.Delete(s_data, True)
+    End Sub
+
+    <Fact>
+    Public Sub Job216_IncludeTickBeforeExitAsksToSave()
+        Dim explorer As StudyExplorer = NewStudy()
+        ' The new study saved under a file name (File > Save), so that only the tick changes it.
+        explorer.CurrentFile = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N") & ".opt")
+        Assert.Empty(Answering(DialogResult.OK, Sub() explorer.MenuItem("File", "Save").PerformClick()))
+        Dim grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid = StudyExplorer.GridOf(explorer.ActiveMdiChild)
+        Dim ticked As DecisionVariable = CType(grid.Columns(grid.Columns.Count - 1).CellValue(1), DecisionVariable)
+        StudyExplorer.ClickCell(grid, 1, 0)
+        Dim prompts As List(Of String) = Answering(DialogResult.No, Sub() explorer.MenuItem("File", "Exit").PerformClick())
+        Assert.Equal(1, prompts.Count)
+        Assert.True(ticked.Included)
+        File.Delete(explorer.CurrentFile)
         Directory.Delete(s_data, True)
     End Sub
 
