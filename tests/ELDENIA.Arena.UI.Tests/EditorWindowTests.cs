@@ -118,6 +118,8 @@ namespace ELDENIA.Arena.UI.Tests
 				split.PerformSelect();
 				split.PerformClick();
 				Assert.Equal(SceneWindowDisplayType.Split, window.DisplayType);
+				view.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Output").PerformClick();
+				Assert.True(((ToolWindow)shell.Menu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "View").MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Output").Tag).IsToolVisible);
 			}
 			finally
 			{

@@ -136,12 +136,29 @@ namespace ELDENIA.ADK.UI.Services
 		private void AddViewMenuItem(ToolWindow tw, CRegistryNode node)
 		{
 			string text = tw.DisplayName != "" ? tw.DisplayName : (tw.Caption != "" ? tw.Caption : node.Attributes["id"]);
-			MenuItem item = new MenuItem(text, new EventHandler(ViewMenuItem_Click));
+			MenuItem item = new ToolWindowMenuItem(text, new EventHandler(ViewMenuItem_Click));
 			item.Tag = tw;
 			string shortcut = node.Attributes["shortcut"];
 			if (shortcut != null)
 				item.Shortcut = (Shortcut)Enum.Parse(typeof(Shortcut), shortcut);
 			m_viewMenu.MenuItems.Add(item);
+		}
+
+		/// <summary>
+		/// A tool window's View item: Mono shows the menu bar of a maximized editor as clones of the items, and a
+		/// clone keeps the tool window (MenuItem.CloneMenu copies no Tag).
+		/// </summary>
+		private class ToolWindowMenuItem : MenuItem
+		{
+			public ToolWindowMenuItem(string text, EventHandler onClick) : base(text, onClick) { }
+
+			public override MenuItem CloneMenu()
+			{
+				ToolWindowMenuItem item = new ToolWindowMenuItem(Text, null);
+				item.CloneMenu(this);
+				item.Tag = Tag;
+				return item;
+			}
 		}
 
 		private void ViewMenuItem_Click(object sender, EventArgs e)
