@@ -721,9 +721,7 @@ namespace EngineLibrary
             CameraState camera;
             if (!scene.Cameras.TryGetValue(cameraIndex, out camera))
                 return new CCommandResult(false);
-            bool ortho = camera.Type == CAMERA_TYPE.FREE_ORTHO_CAMERA || camera.Type == CAMERA_TYPE.CAMERA_TYPE_ORTHO ||
-                camera.Type == CAMERA_TYPE.Ortho || camera.Type == CAMERA_TYPE.PARALLEL;
-            return new CCommandResultTwoVectors(camera.Position.Clone(), ortho ? new Vector(camera.Width, 0, camera.Target.Z) : camera.Target.Clone());
+            return new CCommandResultTwoVectors(camera.Position.Clone(), camera.Ortho ? new Vector(camera.Width, 0, camera.Target.Z) : camera.Target.Clone());
         }
     }
 

@@ -261,9 +261,7 @@ namespace EngineLibrary
             Vector up = new Vector(right.Y * forward.Z - right.Z * forward.Y, right.Z * forward.X - right.X * forward.Z, right.X * forward.Y - right.Y * forward.X);
             Vector across = right * (x - (view.Left + view.Width / 2.0)) + up * (view.Top + view.Height / 2.0 - y);
             Vector origin = camera.Position, direction = forward;
-            bool ortho = camera.Type == CAMERA_TYPE.FREE_ORTHO_CAMERA || camera.Type == CAMERA_TYPE.CAMERA_TYPE_ORTHO ||
-                camera.Type == CAMERA_TYPE.Ortho || camera.Type == CAMERA_TYPE.PARALLEL;
-            if (ortho)
+            if (camera.Ortho)
                 origin = origin + across * (camera.Width / view.Width);
             else
                 direction = direction + across * (Math.Tan(camera.FOV / 2) / (view.Width / 2.0));

@@ -163,6 +163,12 @@ namespace EngineLibrary
         public double RotationX;
         public double Zoom;
 
+        /// <summary>True for a camera whose rays run parallel.</summary>
+        internal bool Ortho
+        {
+            get { return Type == CAMERA_TYPE.FREE_ORTHO_CAMERA || Type == CAMERA_TYPE.CAMERA_TYPE_ORTHO || Type == CAMERA_TYPE.Ortho || Type == CAMERA_TYPE.PARALLEL; }
+        }
+
         internal object MemberwiseCopy()
         {
             return MemberwiseClone();
