@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
@@ -84,6 +85,27 @@ namespace SolvoTro.IxsaVex.Charting.Tests
                         count++;
                 }
             return count;
+        }
+
+        /// <summary>
+        /// The colour most pixels of the area have, greys (background, outlines, text) left out;
+        /// Color.Empty where there is none.
+        /// </summary>
+        public static Color MostUsedColour(Bitmap bmp, Rectangle area)
+        {
+            Dictionary<int, int> counts = new Dictionary<int, int>();
+            for (int y = area.Top; y < area.Bottom; y++)
+                for (int x = area.Left; x < area.Right; x++)
+                {
+                    Color c = bmp.GetPixel(x, y);
+                    if (Math.Max(c.R, Math.Max(c.G, c.B)) - Math.Min(c.R, Math.Min(c.G, c.B)) > 60)
+                        counts[c.ToArgb()] = (counts.TryGetValue(c.ToArgb(), out int n) ? n : 0) + 1;
+                }
+            Color most = Color.Empty;
+            foreach (KeyValuePair<int, int> kv in counts)
+                if (most.IsEmpty || kv.Value > counts[most.ToArgb()])
+                    most = Color.FromArgb(kv.Key);
+            return most;
         }
     }
 }

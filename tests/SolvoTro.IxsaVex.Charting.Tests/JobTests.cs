@@ -26,8 +26,8 @@ namespace SolvoTro.IxsaVex.Charting.Tests
 
     public class JobTests
     {
-        // 7.1: every chart type, 2D and 3D, draws its series; export to a file and a stream, the
-        // clipboard and a printer page.
+        // 7.1: every chart type, 2D and 3D, draws its series (pie slices in their legend entries'
+        // colours); export to a file and a stream, the clipboard and a printer page.
         [Fact]
         public void EveryChartTypeDrawsItsSeriesToEveryOutput()
         {
@@ -38,6 +38,22 @@ namespace SolvoTro.IxsaVex.Charting.Tests
                 Chart chart = ChartHelper.NewChart(type, ChartHelper.FullSeries("S"));
                 using (Bitmap bmp = ChartHelper.Render(chart))
                     Assert.True(ChartHelper.BluePixels(bmp) > 20, type + " drew no series");
+            }
+
+            // A pie slice and its legend entry share their default colour: slice 0, most of the
+            // pie, has the colour of the topmost legend icon.
+            foreach (ChartType pie in new[] { ChartType.Pie2D, ChartType.Pie3D })
+            {
+                Chart chart = ChartHelper.NewChart(pie, ChartHelper.YSeries("S", 6, 1, 1, 1, 1));
+                using (Bitmap bmp = ChartHelper.Render(chart))
+                {
+                    Rectangle legend = chart.Legend.Rectangle;
+                    int top = legend.Y;
+                    while (ChartHelper.MostUsedColour(bmp, new Rectangle(legend.X, top, legend.Width, 1)).IsEmpty)
+                        top++;
+                    Assert.Equal(ChartHelper.MostUsedColour(bmp, chart.Grid.Rectangle),
+                        ChartHelper.MostUsedColour(bmp, new Rectangle(legend.X, top, legend.Width, chart.Legend.BoxSize.Height)));
+                }
             }
 
             Chart bar = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.FullSeries("S"));

@@ -10,7 +10,7 @@ namespace SolvoTro.IxsaVex.Charting
     /// <summary>
     /// One slice: value is the data point's value, drawn from startAngle over angleSpan degrees
     /// of a pie of the radius about center. A data point without a fill of its own gets the next
-    /// default colour by its index.
+    /// default colour of its legend icon (by its index - 1).
     /// </summary>
     public Marker2DPie(Grid grid, SeriesDrawing wrapper, int dataPointIndex, PointF center, float radius,
       float startAngle, float angleSpan, float value, float explodeDistance, float doughnutThickness,
@@ -28,7 +28,7 @@ namespace SolvoTro.IxsaVex.Charting
       if (wrapper.GetDataPointMarkerFillSpecified(dataPointIndex))
         this.sliceFill = wrapper.GetDataPointMarkerFill(dataPointIndex);
       else
-        this.sliceFill = new Background(0, DefaultColors.GetNextColor(dataPointIndex));
+        this.sliceFill = new Background(0, DefaultColors.GetNextColor(dataPointIndex - 1));
     }
   }
 }

@@ -55,7 +55,7 @@ namespace SolvoTro.IxsaVex.Charting {
     /// One slice of a tilted pie: the circle of the radius about center is squashed to ratio of
     /// its height and raised thickness pixels; startAngle and angleSpan are degrees on the
     /// circle. Layer 0 until SetPieLayer says otherwise. A data point without a fill of its own
-    /// gets the next default colour by its index.
+    /// gets the next default colour of its legend icon (by its index - 1).
     /// </summary>
     public Marker3DPie(Grid grid, SeriesDrawing wrapper, int dataPointIndex, System.Drawing.PointF center, float radius,
         float startAngle, float angleSpan, float value, float explodeDistance, int thickness, float ratio,
@@ -92,7 +92,7 @@ namespace SolvoTro.IxsaVex.Charting {
         if (wrapper.GetDataPointMarkerFillSpecified(dataPointIndex))
             this.sliceFill = wrapper.GetDataPointMarkerFill(dataPointIndex);
         else
-            this.sliceFill = new Background(0, DefaultColors.GetNextColor(dataPointIndex));
+            this.sliceFill = new Background(0, DefaultColors.GetNextColor(dataPointIndex - 1));
     }
 
     private float ScreenAngle(float circleAngle)
