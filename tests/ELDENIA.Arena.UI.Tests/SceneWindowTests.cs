@@ -190,6 +190,34 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
+		/// <summary>Job 1.19: a resource selected in the Editor Explorer goes with Edit/Delete, and Edit/Undo brings it back.</summary>
+		[Fact]
+		public void AResourceIsDeletedAndUndoBringsItBack()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Delete.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+			try
+			{
+				string id = BCResource.ActionAdd(window, window.BCScene, "Resource", true, Vector.Empty.Clone(), Vector.Empty, 1);
+				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(EditorExplorerToolWindow));
+				EditorExplorerToolWindow.Instance.CurrentNodeID = id;
+				Application.DoEvents();
+				MenuItem edit = m_shell.Form.MainMenu.MenuItems.Cast<MenuItem>().Single(m => m.Text == "Edit");
+				edit.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Delete").PerformClick();
+				Assert.False(window.SceneObjectManager.Contains(id));
+				Assert.Equal(0, bc.Data.SceneDesign.Resources.Count);
+				edit.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Undo").PerformClick();
+				Assert.Equal("Resource 1", bc.Data.SceneDesign.Resources[0].Name);
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
 		private static PropertyGrid FindGrid(System.Windows.Forms.Control parent)
 		{
 			foreach (System.Windows.Forms.Control c in parent.Controls)

@@ -206,6 +206,34 @@ namespace ELDENIA.Arena.UI.Tests
 				CDataAccessServiceProvider.Instance.DocumentPort.Close();
 			}
 		}
+
+		/// <summary>Job 1.13 with a 3D document: View/Cross References shows the references of the current object, the
+		/// scene window's scene root (a virtual data class).</summary>
+		[Fact]
+		public void CrossReferencesShowTheSceneRoot()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/XRefs.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			ReportListener listener = new ReportListener();
+			Trace.Listeners.Add(listener);
+			SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+			ToolWindow xrefs = (ToolWindow)ViewMenuItem("Cross &References").Tag;
+			try
+			{
+				CStateServiceProvider.Instance.SetState(new ELDENIA.ADK.UI.States.Application_CurrentObject(window.BCScene));
+				ViewMenu("Cross &References");
+				Assert.Equal(window.BCScene.Name, xrefs.Controls.OfType<XRefTree>().Single().Nodes.Cast<TreeNode>().Single().Text);
+			}
+			finally
+			{
+				ToolWindowsServiceProvider.Instance.HideToolWindow(xrefs);
+				window.Close();
+				Trace.Listeners.Remove(listener);
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
 			/// <summary>Job 1.22: the view layout editor of the scene's ViewConfig, opened from the Explorer: a panel split
 		/// in two with a camera view from the toolbox in each half, applied to the ViewConfig, from which the scene window lays out its views.</summary>
 		[Fact]

@@ -4,7 +4,7 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 {
 	/// <summary>
 	/// Status of a business object. The good state has several names (Normal, Ok, Valid, Active,
-	/// RealData); the others are bits.
+	/// RealData, InProgress); the others are bits.
 	/// </summary>
 	[Flags]
 	public enum BusinessClassStatus
@@ -14,6 +14,7 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		Valid = 0,
 		Active = 0,
 		RealData = 0,
+		InProgress = 0,
 		/// <summary>Out of step with its data (e.g. a deleted record); not shown.</summary>
 		Dirty = 1,
 		/// <summary>Deleted from the document.</summary>
@@ -23,8 +24,6 @@ namespace ELDENIA.ADK.UI.BusinessClasses
 		Removed = 8,
 		DataRemoved = 16,
 		NotFound = 32,
-		/// <summary>Being created or changed.</summary>
-		InProgress = 64,
 		/// <summary>Not backed by document data.</summary>
 		Local = 128,
 		Borken = 256

@@ -10,7 +10,7 @@ namespace ELDENIA.ADK.UI.VirtualDataClasses
     /// folder's node is under its object's node), its root is that of the related object, and it is never used by
     /// others nor removed.
     /// </summary>
-    public abstract class VirtualDataClass : IMember
+    public abstract class VirtualDataClass : IMember, IDataDisposable
     {
         protected string m_ID;
         protected bool m_IsValid;
@@ -71,6 +71,11 @@ namespace ELDENIA.ADK.UI.VirtualDataClasses
                 IMember member = m_RelatedDataObject as IMember;
                 return member != null ? member.Root : null;
             }
+        }
+
+        public bool IsDisposed
+        {
+            get { return false; }
         }
 
         public bool IsUsed
