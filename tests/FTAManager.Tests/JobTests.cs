@@ -81,10 +81,11 @@ namespace FTAManager.Tests
             NotificationCenter.RemoveObserver(observer.Target);
             Assert.Equal(1, notices);
 
-            // Program.Main with the helper stopped: its own message comes before the main window, and
-            // "Yes" has the helper started
+            // Program.Main with the helper stopped: its own message comes before the main window; "No"
+            // ends the program, "Yes" has the helper started
             fixture.Net("stop");
             List<string> seen = new List<string>();
+            DialogResult reply = DialogResult.No;
             Timer answer = new Timer();
             answer.Interval = 200;
             answer.Tick += delegate
@@ -98,13 +99,18 @@ namespace FTAManager.Tests
                     }
                     else
                     {
-                        open.DialogResult = DialogResult.Yes;
+                        open.DialogResult = reply;
                     }
                 }
             };
             answer.Start();
-            typeof(MainForm).Assembly.GetType("TorvaZa.SolviTo.FTAManager.Program")
-                .GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic).Invoke(null, null);
+            MethodInfo main = typeof(MainForm).Assembly.GetType("TorvaZa.SolviTo.FTAManager.Program")
+                .GetMethod("Main", BindingFlags.Static | BindingFlags.NonPublic);
+            main.Invoke(null, null);
+            Assert.Equal(new[] { TorvaZa.SolviTo.FTAManager.Strings.HelperSvcNotRunningCaption }, seen);
+            seen.Clear();
+            reply = DialogResult.Yes;
+            main.Invoke(null, null);
             answer.Stop();
             Assert.Equal(new[] { TorvaZa.SolviTo.FTAManager.Strings.HelperSvcNotRunningCaption, "main window" }, seen);
         }
@@ -308,6 +314,23 @@ namespace FTAManager.Tests
             presenter.SaveSearchPath(path);
             // the cache is dropped after the write, so this is what the helper stored
             Assert.Contains(presenter.SearchPath, e => e.Text == folder && e.Alias == "more");
+
+            // the dialog: a server added and ticked is saved, with the activation folder's row kept
+            using (DialogSearchPath dialog = new DialogSearchPath(presenter))
+            {
+                dialog.Show();
+                Func<string, object> field = name => typeof(DialogSearchPath).GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(dialog);
+                ((Button)field("buttonAdd")).PerformClick();
+                DataGridView grid = (DataGridView)field("dataGridViewPaths");
+                grid.EndEdit();
+                Assert.All(grid.Rows.Cast<DataGridViewRow>(), row => Assert.Equal(grid.ColumnCount, row.Cells.Count));
+                DataGridViewRow added = grid.Rows[grid.Rows.Count - 1];
+                added.Cells["colPathPath"].Value = "27001@lic2.example";
+                added.Cells["colPathSelected"].Value = true;
+                ((Button)field("buttonSave2")).PerformClick();
+            }
+            Assert.Contains(presenter.SearchPath, e => e.Text == "27001@lic2.example" && e.Selected);
+            Assert.Contains(presenter.SearchPath, e => e.Text == presenter.LocalActivationFolder);
         }
 
         [Fact]

@@ -50,6 +50,8 @@ namespace FTActivationBoost.Tests
                     }
                     // the licence path read at start is written back with its folder, not the dongle folder alone
                     Assert.Contains("Setting server path (License) to \"" + licenceFolder + ";", output);
+                    // and merged into the rich search path, which the helper reads back
+                    Assert.Equal(licenceFolder, helper.Send("command", "readsearchpath")["text_0"]);
 
                     helper.PressKey();
                     // the listener thread and the main thread report their ends in either order

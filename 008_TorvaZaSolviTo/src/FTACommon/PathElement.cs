@@ -62,10 +62,13 @@ namespace TorvaZa.SolviTo.FTACommon {
         protected Boolean selected;
 
         /// <summary>
-        /// Default Constructor. The element is selected: PathList builds its elements from a path
-        /// string this way, and such a string holds only the selected elements (FullPath).
+        /// Default Constructor. The element is selected, with empty text and alias: PathList builds
+        /// its elements from a path string this way, and such a string holds only the selected
+        /// elements (FullPath) and no aliases.
         /// </summary>
         protected PathElement () {
+            this.text = string.Empty;
+            this.alias = string.Empty;
             this.selected = true;
         }
 

@@ -93,6 +93,8 @@ namespace TorvaZa.SolviTo.FTAManager.View
                 // Replacing the cell swaps out the checkbox cell set up from the column. The local
                 // default entry then always shows as selected and cannot be toggled.
                 this.dataGridViewPaths.Rows[index].Cells["colPathSelected"] = newCell;
+                // Mono's indexer inserts the new cell before the old one: the old one goes.
+                this.dataGridViewPaths.Rows[index].Cells.RemoveAt(newCell.ColumnIndex + 1);
                 // A read-only Path cell also disables Delete, because UpdateStates reads this
                 // flag.
                 this.dataGridViewPaths.Rows[index].Cells["colPathPath"].ReadOnly = true;
@@ -108,6 +110,8 @@ namespace TorvaZa.SolviTo.FTAManager.View
             DataGridTextBrowseCell newCell = new DataGridTextBrowseCell();
             newCell.BrowseHandler = new BrowseTextHandler(this.BrowseForServer);
             this.dataGridViewPaths.Rows[rowIndex].Cells["colPathPath"] = newCell;
+            // Mono's indexer inserts the new cell before the old one: the old one goes.
+            this.dataGridViewPaths.Rows[rowIndex].Cells.RemoveAt(newCell.ColumnIndex + 1);
 
             this.UpdateAtIndex(rowIndex, item);
             // Moving the current cell fires CurrentCellChanged, which refreshes the button states
