@@ -94,7 +94,10 @@ namespace TorvaZa.SolviTo.FTAManager.View
                 // default entry then always shows as selected and cannot be toggled.
                 this.dataGridViewPaths.Rows[index].Cells["colPathSelected"] = newCell;
                 // Mono's indexer inserts the new cell before the old one: the old one goes.
-                this.dataGridViewPaths.Rows[index].Cells.RemoveAt(newCell.ColumnIndex + 1);
+                if (this.dataGridViewPaths.Rows[index].Cells.Count > this.dataGridViewPaths.ColumnCount)
+                {
+                    this.dataGridViewPaths.Rows[index].Cells.RemoveAt(newCell.ColumnIndex + 1);
+                }
                 // A read-only Path cell also disables Delete, because UpdateStates reads this
                 // flag.
                 this.dataGridViewPaths.Rows[index].Cells["colPathPath"].ReadOnly = true;
@@ -111,7 +114,10 @@ namespace TorvaZa.SolviTo.FTAManager.View
             newCell.BrowseHandler = new BrowseTextHandler(this.BrowseForServer);
             this.dataGridViewPaths.Rows[rowIndex].Cells["colPathPath"] = newCell;
             // Mono's indexer inserts the new cell before the old one: the old one goes.
-            this.dataGridViewPaths.Rows[rowIndex].Cells.RemoveAt(newCell.ColumnIndex + 1);
+            if (this.dataGridViewPaths.Rows[rowIndex].Cells.Count > this.dataGridViewPaths.ColumnCount)
+            {
+                this.dataGridViewPaths.Rows[rowIndex].Cells.RemoveAt(newCell.ColumnIndex + 1);
+            }
 
             this.UpdateAtIndex(rowIndex, item);
             // Moving the current cell fires CurrentCellChanged, which refreshes the button states
