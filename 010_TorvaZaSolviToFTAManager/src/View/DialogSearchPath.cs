@@ -93,15 +93,23 @@ namespace TorvaZa.SolviTo.FTAManager.View
                 // Replacing the cell swaps out the checkbox cell set up from the column. The local
                 // default entry then always shows as selected and cannot be toggled.
                 this.dataGridViewPaths.Rows[index].Cells["colPathSelected"] = newCell;
-                // Mono's indexer inserts the new cell before the old one: the old one goes.
-                if (this.dataGridViewPaths.Rows[index].Cells.Count > this.dataGridViewPaths.ColumnCount)
-                {
-                    this.dataGridViewPaths.Rows[index].Cells.RemoveAt(newCell.ColumnIndex + 1);
-                }
+                this.DropReplacedCell(index, newCell);
                 // A read-only Path cell also disables Delete, because UpdateStates reads this
                 // flag.
                 this.dataGridViewPaths.Rows[index].Cells["colPathPath"].ReadOnly = true;
                 this.dataGridViewPaths.Rows[index].Cells["colPathLocationAlias"].ReadOnly = true;
+            }
+        }
+
+        /// <summary>
+        /// Mono's Cells[name] = cell inserts the new cell before the old one instead of replacing it:
+        /// the old one goes, so the row keeps one cell per column, as on Windows.
+        /// </summary>
+        private void DropReplacedCell(int rowIndex, DataGridViewCell newCell)
+        {
+            if (this.dataGridViewPaths.Rows[rowIndex].Cells.Count > this.dataGridViewPaths.ColumnCount)
+            {
+                this.dataGridViewPaths.Rows[rowIndex].Cells.RemoveAt(newCell.ColumnIndex + 1);
             }
         }
 
@@ -113,11 +121,7 @@ namespace TorvaZa.SolviTo.FTAManager.View
             DataGridTextBrowseCell newCell = new DataGridTextBrowseCell();
             newCell.BrowseHandler = new BrowseTextHandler(this.BrowseForServer);
             this.dataGridViewPaths.Rows[rowIndex].Cells["colPathPath"] = newCell;
-            // Mono's indexer inserts the new cell before the old one: the old one goes.
-            if (this.dataGridViewPaths.Rows[rowIndex].Cells.Count > this.dataGridViewPaths.ColumnCount)
-            {
-                this.dataGridViewPaths.Rows[rowIndex].Cells.RemoveAt(newCell.ColumnIndex + 1);
-            }
+            this.DropReplacedCell(rowIndex, newCell);
 
             this.UpdateAtIndex(rowIndex, item);
             // Moving the current cell fires CurrentCellChanged, which refreshes the button states
