@@ -45,11 +45,12 @@ namespace ELDENIA.ADK.UI.Tests
 		}
 
 		// 1.13: every registered tool window has a View menu item (with its shortcut) that shows it
-		// as a tab of the main window; the item of the shown tab hides it; development tools only
-		// with /debug.
+		// as a tab of the main window; the item of the shown tab hides it, and its neighbour is
+		// selected; development tools only with /debug.
 		[Fact]
 		public void ViewMenuShowsEachToolWindowAsATabAndHidesItAgain()
 		{
+			m_shell.Form.Show();
 			Assert.Null(m_shell.ViewItem("Trace"));
 			Assert.Equal(Shortcut.CtrlShiftP, m_shell.ViewItem("Properties").Shortcut);
 			foreach (string text in new[] { "Properties", "Output", "Task List", "Cross References", "Toolbox" })
@@ -66,6 +67,7 @@ namespace ELDENIA.ADK.UI.Tests
 			toolbox.PerformClick();
 			Assert.False(((ToolWindow)toolbox.Tag).IsToolVisible);
 			Assert.Equal(4, m_shell.Tabs.TabPages.Count);
+			Assert.Same(m_shell.ViewItem("Cross References").Tag, m_shell.Tabs.SelectedTab.Controls[0]);
 			toolbox.PerformClick();
 			Assert.True(((ToolWindow)toolbox.Tag).IsToolVisible);
 		}

@@ -205,6 +205,10 @@ namespace ELDENIA.ADK.UI.Services
 			TabPage page;
 			if (m_host != null && m_pages.TryGetValue(tw, out page))
 			{
+				// A selected tab hands the selection to a neighbour first: Mono reads the old index when the focus leaves the removed page.
+				int index = m_host.TabPages.IndexOf(page);
+				if (m_host.SelectedTab == page && m_host.TabPages.Count > 1)
+					m_host.SelectedIndex = index == m_host.TabPages.Count - 1 ? index - 1 : index + 1;
 				m_host.TabPages.Remove(page);
 				m_host.Visible = m_host.TabPages.Count > 0;
 			}
