@@ -712,12 +712,11 @@ namespace ELDENIA.ADK.UI
 			{
 				ExplorerTreeContextMenuEventArgs args = new ExplorerTreeContextMenuEventArgs(_contextMenu, selectedNode);
 				if (ExplorerTreeBeforeContextMenuPopup != null) ExplorerTreeBeforeContextMenuPopup(this, args);
-				// A handler may replace or null the menu. The replacement is stored and reused on
-				// later popups, and a null means nothing is shown now or later until
-				// ExplorerContextMenu is set again.
-				_contextMenu = args.ContextMenu;
+				// A handler may replace or null the menu. The change applies to this popup only,
+				// and later popups start again from ExplorerContextMenu.
+				ContextMenuStrip menu = args.ContextMenu;
 
-				if (_contextMenu != null) _contextMenu.Show(NavTree.PointToScreen(new Point(x, y)));
+				if (menu != null) menu.Show(NavTree.PointToScreen(new Point(x, y)));
 			}
 		}
 		#endregion
