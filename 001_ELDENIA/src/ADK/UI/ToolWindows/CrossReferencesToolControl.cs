@@ -358,7 +358,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
 					if (state2.Type == ModificationType.ChangeData &&
 						rootNode.XRefDataObject.ID == state2.Value.ID)
 					{
-						CStateServiceProvider.Instance.SetState(new CrossRefs_CurrentObject(null));
+						CurrentObject = CurrentObject;
 					}
 					else
 						// refresh the tree
