@@ -233,10 +233,10 @@ namespace ELDENIA.ADK.UI.ToolWindows
                         StringFormat sftd = new StringFormat(StringFormatFlags.LineLimit);
                         sftd.Trimming = StringTrimming.EllipsisCharacter;
                         // Starts the strike-through x at the sum of the widths of columns 0
-                        // through 3 plus the row origin, while the text itself is drawn inside
+                        // through 2 plus the row origin, while the text itself is drawn inside
                         // cellBounds.
                         startx = Columns[0].Width + Columns[1].Width + Columns[2].Width;
-                        startx += Columns[3].Width + lvi.Bounds.X;
+                        startx += lvi.Bounds.X;
                         // The width of the strike-through line equals the measured width of the
                         // description text.
                         endx = (int)g.MeasureString(tlItem.Description, lvi.Font).Width;
@@ -467,8 +467,9 @@ namespace ELDENIA.ADK.UI.ToolWindows
         protected override void OnHorizontalScroll(EventArgs e)
         {
             base.OnHorizontalScroll(e);
-            // This throws a NullReferenceException if nobody has subscribed to ScrollBarUsedEvent.
-            scrollBarUsedEvent();
+            // Nothing is raised if nobody has subscribed to ScrollBarUsedEvent.
+            if (scrollBarUsedEvent != null)
+                scrollBarUsedEvent();
         }
 
         /// <summary>
@@ -479,7 +480,8 @@ namespace ELDENIA.ADK.UI.ToolWindows
         protected override void OnVerticalScroll(EventArgs e)
         {
             base.OnVerticalScroll(e);
-            scrollBarUsedEvent();
+            if (scrollBarUsedEvent != null)
+                scrollBarUsedEvent();
         }
 
         public event ScrollBarUsedEventHandler ScrollBarUsedEvent
