@@ -52,8 +52,8 @@ namespace ELDENIA.ADK.UI.ToolWindows
 		public void AddReferentService(XReferentBase ssb)
 		{
 			string vs=ssb.DisplayName;
-			ReferentPage rp=GetReferentPage(vs);
 			ColumnHeader[] headers=ssb.GetColumnHeaders();
+			ReferentPage rp=FindReferentPage(vs,headers!=null);
 			// Categories with column headers get a table that gains one row per call. Those
 			// without headers get a label that shows only the first value, and each later call
 			// overwrites it.
@@ -69,6 +69,17 @@ namespace ELDENIA.ADK.UI.ToolWindows
 					rp=CreateReferentPageTemplate(vs);
 				rp.PageLabel.Text=ssb.GetValues().Values[0];
 			}
+		}
+
+		private ReferentPage FindReferentPage(string Name,bool list)
+		{
+			foreach(TabPage TP in TabPages)
+			{
+				ReferentPage rp=TP as ReferentPage;
+				if(TP.Text==Name && rp!=null && (list ? rp.PageList!=null : rp.PageLabel!=null))
+					return rp;
+			}
+			return null;
 		}
 
 		public ReferentPageCollection ReferentPages
