@@ -579,7 +579,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
                         }
                     }
                 }
-                else if(editedRowIndex > 0)
+                else if(editedRowIndex > 0 || (editedRowIndex == 0 && !listView1.DisplayFirstRow))
                 {
                     ((TaskListItemBase)listView1.Items[editedRowIndex].Tag).Description = textBox.Text;
 
@@ -855,14 +855,20 @@ namespace ELDENIA.ADK.UI.ToolWindows
 						if (valid)
 						{
                             suspendSaving = true;
-                            TaskListItemBase[] items = TaskListItemBase.CreateFromXml(textReader);
-                            if (items != null && items.Length > 0)
+                            try
                             {
-                                LogManager.AddItemRange(items);
-							}
-                            // Not reset if CreateFromXml or AddItemRange throws, so later
-                            // additions would then never be saved.
-                            suspendSaving = false;
+                                TaskListItemBase[] items = TaskListItemBase.CreateFromXml(textReader);
+                                if (items != null && items.Length > 0)
+                                {
+                                    LogManager.AddItemRange(items);
+                                }
+                            }
+                            finally
+                            {
+                                // Reset even if CreateFromXml or AddItemRange throws, so later
+                                // additions are still saved.
+                                suspendSaving = false;
+                            }
 						}
 						textReader.Close();
 					}
@@ -1021,7 +1027,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
                     TaskListItemBase item = LogManager.Items[row] as TaskListItemBase;
                     // Only persistent items go into the document; the rest live only in the list
                     // for this session.
-                    if (item.IsPersistent)
+                    if (item != null && item.IsPersistent)
                     {
                         item.WriteToXml(textWriter);
                         storedItemCount++;
@@ -1039,6 +1045,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
                     (m_LoadedTaskListItemsCount > 0 && String.Compare(dasp.DocumentPort.DocumentRoot.Data.TaskListItems, output, false) != 0))
                 {
                     dasp.DocumentPort.DocumentRoot.Data.TaskListItems = output;
+                    m_LoadedTaskListItemsCount = storedItemCount;
                     
                     if (ssp != null)
                     {
