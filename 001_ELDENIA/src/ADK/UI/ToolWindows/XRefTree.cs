@@ -142,9 +142,9 @@ namespace ELDENIA.ADK.UI.ToolWindows
             {
                 XReferentBase[] referents = reference.GetReferents();
                 // The referents are sorted before they are placed, so folders and paths are
-                // created in comparer order; this throws if GetReferents returns null, despite the
-                // null check further down.
-                Array.Sort(referents, reference.Comparer);
+                // created in comparer order; a null result from GetReferents is left unsorted.
+                if (referents != null)
+                    Array.Sort(referents, reference.Comparer);
                 // Folder nodes from the target's descendants must exist before referents are
                 // placed, so that the search can find an existing parent folder instead of
                 // building a new path.
