@@ -77,10 +77,13 @@ namespace ComCtrlsNet
                         {
                             stringToAppend = stringArray[column, row];
                         }
-                        // Only values that contain the delimiter are wrapped in the qualifier. A
+                        // Only values that contain the delimiter, the line separator or the qualifier
+                        // are wrapped in the qualifier. A
                         // null value appends nothing, so it gives an empty field.
                         if ((stringToAppend != null) && (stringToAppend.Length > 0) && 
-                            (stringToAppend.IndexOf(delimiter) > -1))
+                            ((stringToAppend.IndexOf(delimiter) > -1) ||
+                            (stringToAppend.IndexOf(lineSeparator) > -1) ||
+                            (stringToAppend.IndexOf(textQualifier) > -1)))
                         {
                             stringToAppend = textQualifier + stringToAppend + textQualifier;
                         }
@@ -207,15 +210,16 @@ namespace ComCtrlsNet
 
                 // If string doesn't end with last line separator, then there is 
                 // one line left between the offset and the end of the string.
-                if (!text.EndsWith(lineSeparator))
+                if (removeTextQualifier || !text.EndsWith(lineSeparator))
                 {
-                    // Text that ends exactly on a separator has already had its last row added, so
-                    // only an unterminated tail is added here.
+                    // For rows, text that ends exactly on a separator has already had its last row
+                    // added, so only an unterminated tail is added here; for fields, an empty last
+                    // field is added too.
                     tempRows.Add(text.Substring(offset));
                 }
                 // If last line is empty, it does not count as a row
                 // This happens if a file has a newline at the end!
-                if (tempRows.Count > 0 && tempRows[tempRows.Count - 1].Length == 0)
+                if (!removeTextQualifier && tempRows.Count > 0 && tempRows[tempRows.Count - 1].Length == 0)
                 {
                     // Only one trailing empty row is dropped. For example, "a,b\n\n" with "\n"
                     // gives the rows "a,b" and "", and the "" is removed, leaving one row.
