@@ -274,9 +274,9 @@ namespace ComCtrlsNet.GridControlInternals
 
                 // Hidden rows and columns are skipped in the direction of travel; with a zero
                 // offset Math.Sign is 0, so that loop must only run for the axis that moves.
-                while (gc.Rows.IsIndexValid(cp.Row) && gc.Rows[cp.Row].Hidden)
+                while (rowsCount != 0 && gc.Rows.IsIndexValid(cp.Row) && gc.Rows[cp.Row].Hidden)
                     cp.Row = cp.Row + Math.Sign(rowsCount);
-                while (gc.Columns.IsIndexValid(cp.Column) && gc.Columns[cp.Column].Hidden)
+                while (colsCount != 0 && gc.Columns.IsIndexValid(cp.Column) && gc.Columns[cp.Column].Hidden)
                     cp.Column = cp.Column + Math.Sign(colsCount);
 
                 // If the stepped position cannot be selected, for example past the grid edge,
