@@ -96,18 +96,17 @@ namespace ComCtrlsNet.GridControlInternals
 						case ContentAlignment.MiddleLeft:
 						case ContentAlignment.BottomLeft:
 							imgRect.X = (int)da.cellClipRect.X + 2;
-							// Text begins 2 px right of the image; Width is reduced by this
-							// absolute X, not by the offset inside the cell.
+							// Text begins 2 px right of the image; Width is reduced by the
+							// offset inside the cell.
 							int rightImage = imgRect.Right + 2;
+							textRect.Width -= rightImage - textRect.X;
 							textRect.X = rightImage;
-							textRect.Width -= rightImage;
 							break;
 						case ContentAlignment.TopRight:
 						case ContentAlignment.MiddleRight:
 						case ContentAlignment.BottomRight:
-							// This X is measured from the cell width alone, without adding the
-							// cell's left edge.
-							imgRect.X = (int)(da.cellClipRect.Width - imageSize.Width - 3);
+							// This X is measured from the cell's left edge plus the cell width.
+							imgRect.X = (int)(da.cellClipRect.X + da.cellClipRect.Width - imageSize.Width - 3);
 							textRect.Width = imgRect.Left - (int)da.cellClipRect.X;
 							break;
 						case ContentAlignment.TopCenter:
@@ -159,16 +158,16 @@ namespace ComCtrlsNet.GridControlInternals
 					case ContentAlignment.TopRight:
 					case ContentAlignment.MiddleRight:
 					case ContentAlignment.BottomRight:
-						// LineAlignment is set together with Alignment, so right text is also
-						// drawn toward the rectangle bottom and centred text toward its middle.
+						// LineAlignment stays Near, since textRect.Y already places the text
+						// vertically.
 						sf.Alignment = StringAlignment.Far;
-						sf.LineAlignment = StringAlignment.Far;
+						sf.LineAlignment = StringAlignment.Near;
 						break;
 					case ContentAlignment.TopCenter:
 					case ContentAlignment.MiddleCenter:
 					case ContentAlignment.BottomCenter:
 						sf.Alignment = StringAlignment.Center;
-						sf.LineAlignment = StringAlignment.Center;
+						sf.LineAlignment = StringAlignment.Near;
 						break;
 				}
 
