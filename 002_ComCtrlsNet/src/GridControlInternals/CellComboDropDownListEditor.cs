@@ -57,7 +57,7 @@ namespace ComCtrlsNet.GridControlInternals
       }
       else
       {
-        compstr = (string)e.InitValue;
+        compstr = (string)e.InitValue ?? string.Empty;
       }
       foreach (object obj in Items)
       {
@@ -106,7 +106,7 @@ namespace ComCtrlsNet.GridControlInternals
         else
         {
           // Non-string values are stored as their ToString text.
-          this.Text = value.ToString();
+          this.Text = value == null ? string.Empty : value.ToString();
         }
       }
     }
