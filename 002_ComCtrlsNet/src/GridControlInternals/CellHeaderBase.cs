@@ -15,6 +15,8 @@ namespace ComCtrlsNet.GridControlInternals
 		public CellHeaderBase(string caption, ICellBehavior cellBehavior, ICellDraw cellDraw)
 		{
 			this._value = caption;
+			this._cellBehavior = cellBehavior;
+			this._cellDraw = cellDraw;
 			this.CanSelect = false;
 			this.ReadOnly = true;
 		}
