@@ -34,7 +34,7 @@ namespace ComCtrlsNet.GridControlInternals
 		/// Construtor taking the initial text from a cell.
 		/// </summary>
 		/// <param name="template">The cell whose value is edited</param>
-		public CellStringEditor(CellBase template)
+		public CellStringEditor(CellBase template) : this()
 		{
 			this.Value = template.Value;
 		}
@@ -99,14 +99,14 @@ namespace ComCtrlsNet.GridControlInternals
 			}
 			set
 			{
-				// A null value is not a string, so ToString is called on it and throws.
+				// A null value is shown as empty text.
 				if (value is string)
 				{
 					this.Text = (string)value;
 				}
 				else
 				{
-					this.Text = value.ToString();
+					this.Text = value == null ? string.Empty : value.ToString();
 				}
 			}
 		}
