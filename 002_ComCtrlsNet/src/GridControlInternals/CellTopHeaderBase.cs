@@ -18,6 +18,8 @@ namespace ComCtrlsNet.GridControlInternals
 		public CellTopHeaderBase(string caption, ICellBehavior cellBehavior, ICellDraw cellDraw)
 		{
 			_value = caption;
+			_cellBehavior = cellBehavior;
+			_cellDraw = cellDraw;
 			this.CanSelect = false;
 			this.ReadOnly = true;
 		}
