@@ -50,7 +50,7 @@ namespace ComCtrlsNet.GridControlInternals
 			}
 			else
 			{
-				AddRange(template.ToArray());
+				InnerList.AddRange(template.ToArray());
 			}
 		}
 		
@@ -80,8 +80,8 @@ namespace ComCtrlsNet.GridControlInternals
 				List.Add(c);
 			}
 			// The clones are already in the list at this point, so Count includes them and the
-			// cell grid is asked to open columns at the new end position.
-			Cells._internalInsertColumnsAt(Count, count);
+			// cell grid is asked to open columns where the clones begin.
+			Cells._internalInsertColumnsAt(Count - count, count);
 			// Indexes are reassigned after the cell grid changes so every column's Index matches
 			// its place in the list.
 			AssignIndexes();
@@ -110,14 +110,14 @@ namespace ComCtrlsNet.GridControlInternals
 				foreach (IColumnInfo ci in infos)
 				{
 					ci.Cells = Cells;
-					// Each item goes through Add, which already opens a cell column and reassigns
-					// indexes, so the call below it adds to the cell grid a second time.
-					Add(ci);
+					// Each item is added as given; the call below opens the cell columns for the
+					// whole batch.
+					List.Add(ci);
 				}
 			}
 			// infos.Length is read even when infos is null, so a null array throws here after the
 			// null check above.
-			Cells._internalInsertRowsAt(Count, infos.Length);
+			Cells._internalInsertColumnsAt(Count - infos.Length, infos.Length);
 			AssignIndexes();
 
 			Cells.GridControl.EndUpdate(true);
