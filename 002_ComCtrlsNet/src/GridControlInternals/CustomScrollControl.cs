@@ -234,9 +234,9 @@ namespace ComCtrlsNet.GridControlInternals
 		/// </summary>
 		public void ScrollToBottom()
 		{
-			// ScrollToBottom sets Maximum directly, without the Maximum - LargeChange + 1 clamp
-			// that the ScrollPosition setter applies.
-			_vScroll.Value = _vScroll.Maximum;
+			// ScrollToBottom uses the same Maximum - LargeChange + 1 clamp that the
+			// ScrollPosition setter applies.
+			_vScroll.Value = Math.Max(_vScroll.Minimum, _vScroll.Maximum-_vScroll.LargeChange+1);
 		}
 
 		/// <summary>
@@ -252,7 +252,7 @@ namespace ComCtrlsNet.GridControlInternals
 		/// </summary>
 		public void ScrollToRightEnd()
 		{
-			_hScroll.Value = _hScroll.Maximum;
+			_hScroll.Value = Math.Max(_hScroll.Minimum, _hScroll.Maximum-_hScroll.LargeChange+1);
 		}
 		#endregion
 
@@ -567,6 +567,7 @@ namespace ComCtrlsNet.GridControlInternals
 		protected override void OnSizeChanged(EventArgs e)
 		{
 			base.OnSizeChanged (e);
+			RefreshScrollBars();
 		}
 
 		/// <summary>
