@@ -65,7 +65,7 @@ namespace ComCtrlsNet.GridControlInternals
 			// This is the same matrix instance as the argument, so the Multiply below also changes
 			// the caller's document-to-control matrix.
 			Matrix cellToViewMatrix = documentToControlTransformationMatrix;
-			cellToViewMatrix.Multiply(cellToDocumentMatrix,MatrixOrder.Append);
+			cellToViewMatrix.Multiply(cellToDocumentMatrix,MatrixOrder.Prepend);
 			
 			// Cloned before Invert so the forward cell-to-control matrix stays intact for the
 			// result.
