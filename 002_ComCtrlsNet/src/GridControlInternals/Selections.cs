@@ -410,13 +410,13 @@ namespace ComCtrlsNet.GridControlInternals
                                     // one side is cut. For example, columns 2 to 8 overlapped on 6
                                     // to 8 become 2 to 5.
                                     temp = Range.Normalize(this[j]);
-                                    if (temp.Left != clip.Left)
+                                    if (temp.Left != clip.Left && temp.Right == clip.Right)
                                         temp.EndPosition = new Position(temp.Bottom, clip.Left -  1);
-                                    else if (temp.Right != clip.Right)
+                                    else if (temp.Right != clip.Right && temp.Left == clip.Left)
                                         temp.StartPosition = new Position(temp.Top, clip.Right+1);
-                                    else if (temp.Top != clip.Top)
+                                    else if (temp.Top != clip.Top && temp.Bottom == clip.Bottom)
                                         temp.EndPosition = new Position(clip.Top - 1, temp.Right);
-                                    else if (temp.Bottom != clip.Bottom)
+                                    else if (temp.Bottom != clip.Bottom && temp.Top == clip.Top)
                                         temp.StartPosition = new Position(clip.Bottom + 1, temp.Left);
                                     this[j] = temp;
                                 }
@@ -522,10 +522,11 @@ namespace ComCtrlsNet.GridControlInternals
 
 
         /// <summary>
-        /// Only the first range is used. With an empty collection, this[0] throws.
+        /// Only the first range is used. With an empty collection, nothing is done.
         /// </summary>
         protected void OnCMBestRowsHeight(object sender, EventArgs e)
         {
+            if (Count == 0) return;
             this.GridControl.BeginUpdate();
             this.GridControl.CreateGraphics();
             for (int rowIndex = this[0].Top; rowIndex <= this[0].Bottom; rowIndex++)
@@ -535,6 +536,7 @@ namespace ComCtrlsNet.GridControlInternals
 
         protected void OnCMBestColsWidth(object sender, EventArgs e)
         {
+            if (Count == 0) return;
             this.GridControl.BeginUpdate();
             for (int columnIndex = this[0].Left; columnIndex <= this[0].Right; columnIndex++)
                 this.GridControl.Cells.Columns[columnIndex].SetBestColumnWidth();
@@ -544,7 +546,9 @@ namespace ComCtrlsNet.GridControlInternals
         protected void OnCMCopy(object sender, EventArgs e)
         {
             // Passing true keeps the text on the clipboard after the application exits.
-            Clipboard.SetDataObject(GetClipboardData(typeof(string)), true);
+            object data = GetClipboardData(typeof(string));
+            if (data != null)
+                Clipboard.SetDataObject(data, true);
         }
 
         #endregion
