@@ -12,7 +12,7 @@ namespace ComCtrlsNet.GridControlInternals
 		protected ContextMenu _popupMenu;
 		protected object _dataObj;
 		/// <summary>
-		/// Has no setter and the constructor sets it to false, so Cancel is always false.
+		/// The constructor sets it to false; handlers may set Cancel to true.
 		/// </summary>
 		protected bool _cancel;
 
@@ -50,6 +50,7 @@ namespace ComCtrlsNet.GridControlInternals
 		public bool Cancel
 		{
 			get {return _cancel;}
+			set {_cancel = value;}
 		}
 		#endregion
 	}
