@@ -61,15 +61,16 @@ namespace ComCtrlsNet.GridControlInternals
               Point p3 = Transformations.TransformPoint(e.CellToDocumentMatrix, new Point((int) e.CellX, (int) e.CellY));
 
               senderControl.Refresh();
-              Graphics g = senderControl.CreateGraphics();
+              using (Graphics g = senderControl.CreateGraphics())
+              {
+                float x = (p3.X < docRect.Left + docRect.Width / 2 ) ? docRect.Left : docRect.Right;
 
-              float x = (p3.X < docRect.Left + docRect.Width / 2 ) ? docRect.Left : docRect.Right;
-
-              System.Drawing.Drawing2D.Matrix m = Transformations.GetDocumentToControlMatrix(senderControl.GetScrollPosition(), senderControl.GridControl.Zoom);
-              Point[] pt = new Point[]{new Point((int) x, (int) senderControl.GridControl.Cells.Rows[startPos.Row].Top), new Point((int) x, (int) senderControl.GridControl.Cells.Rows[startPos.Row].Bottom)};
-              m.TransformPoints(pt);
-              using (Pen p4 = new Pen(Brushes.Black, 5))
-                g.DrawLine(p4, pt[0], pt[1]);
+                System.Drawing.Drawing2D.Matrix m = Transformations.GetDocumentToControlMatrix(senderControl.GetScrollPosition(), senderControl.GridControl.Zoom);
+                Point[] pt = new Point[]{new Point((int) x, (int) senderControl.GridControl.Cells.Rows[startPos.Row].Top), new Point((int) x, (int) senderControl.GridControl.Cells.Rows[startPos.Row].Bottom)};
+                m.TransformPoints(pt);
+                using (Pen p4 = new Pen(Brushes.Black, 5))
+                  g.DrawLine(p4, pt[0], pt[1]);
+              }
             }
 
             PointF po = Transformations.TransformPoint(e.CellToControlMatrix, new PointF(e.CellX, e.CellY));
