@@ -52,7 +52,9 @@ namespace ComCtrlsNet.MenuCollections
 		}
 		public void Insert(int index, MenuItemEx value)
 		{
-			this.List.Insert(index, value);
+			this.Add(value);
+			this.InnerList.RemoveAt(this.InnerList.LastIndexOf(value));
+			this.InnerList.Insert(index, value);
 		}
 		public int CountVisibleItems(bool IgnoreSeparators)
 		{
