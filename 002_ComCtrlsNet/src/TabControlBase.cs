@@ -34,11 +34,13 @@ namespace ComCtrlsNet
 			switch (m.Msg)
 			{
 				case WM_PAINT:
-					// The Graphics created here is never disposed.
-					OnPaint(new PaintEventArgs(Graphics.FromHwnd(Handle), this.ClientRectangle));
+					// The Graphics created here is disposed once painting is done.
+					using (Graphics g = Graphics.FromHwnd(Handle))
+						OnPaint(new PaintEventArgs(g, this.ClientRectangle));
 					break;
 				case WM_ERASEBKGND:
-					OnPaintBackground(new PaintEventArgs(Graphics.FromHdc(m.WParam), this.ClientRectangle));
+					using (Graphics g = Graphics.FromHdc(m.WParam))
+						OnPaintBackground(new PaintEventArgs(g, this.ClientRectangle));
 					break;
 			}
 		}
