@@ -30,8 +30,8 @@ namespace ComCtrlsNet
         private TabsPositionType tabsPosition;
         private bool tabsShrinking;
         /// <summary>
-        /// These are System.Timers timers, so Elapsed runs on a thread-pool thread rather than the
-        /// UI thread.
+        /// These are System.Timers timers; SynchronizingObject is set to this control, so Elapsed is
+        /// marshalled to the UI thread.
         /// </summary>
         private System.Timers.Timer leftButtonTimer;
         private System.Timers.Timer rightButtonTimer;
@@ -56,6 +56,8 @@ namespace ComCtrlsNet
                 // wired there use them.
                 leftButtonTimer = new System.Timers.Timer();
                 rightButtonTimer = new System.Timers.Timer();
+                leftButtonTimer.SynchronizingObject = this;
+                rightButtonTimer.SynchronizingObject = this;
 
                 InitializeComponent();
                 // Assigning through the property rather than the field applies the docking for the
