@@ -273,7 +273,7 @@ namespace ComCtrlsNet
             // longer fits.
             TabControlCoreItem activeItem = null;
 
-            if (index != this.ActiveTabItem)
+            if (index != this.ActiveTabItem && this.ActiveTabItem != -1)
             {
                 activeItem = (TabControlCoreItem)this.Controls[this.ActiveTabItem];
             }
@@ -329,8 +329,8 @@ namespace ComCtrlsNet
 
         /// <summary>
         /// Turns a point local to the dragged tab into strip coordinates by adding the widths of
-        /// the tabs before it to firstPadding. Example: padding 0, earlier widths 60 and 80, x 10
-        /// gives 154.
+        /// the tabs before it to leftOffset. Example: leftOffset 4, padding 0, earlier widths 60
+        /// and 80, x 10 gives 154.
         /// </summary>
         private myResult getAbsCoord(
             TabControlCoreItem DADItem,
@@ -342,7 +342,7 @@ namespace ComCtrlsNet
             int draggedIndex = this.Controls.IndexOf(DADItem);
 
             TabControlCoreItem item = null;
-            int xOffset = this.firstPadding;
+            int xOffset = this.leftOffset;
             int i;
 
             for (i = 0; i < draggedIndex; i++)
@@ -372,7 +372,7 @@ namespace ComCtrlsNet
             Point p)
         {
             Rectangle r = (Rectangle)this.tabItemRectangles[rectIdx];
-            int xOffset = this.firstPadding;
+            int xOffset = this.leftOffset;
             int i;
             for (i = 0; i < rectIdx; i++)
             {
@@ -622,7 +622,7 @@ namespace ComCtrlsNet
         /// <summary>
         /// Acts only when the strip is scrolled left and the last tab ends short of the right
         /// margin. diffleft is negative, so the tabs move right, and the clamp keeps leftOffset
-        /// from going above 0. Example: Width 200, firstPadding 4, leftOffset -50, last right edge
+        /// from going above firstPadding. Example: Width 200, firstPadding 4, leftOffset -50, last right edge
         /// 150 gives -46 and leftOffset -4.
         /// </summary>
         private void shift()
@@ -635,12 +635,12 @@ namespace ComCtrlsNet
                     this.Controls[this.Controls.Count - 1];
 
                 int rightBorderValue = last.Location.X + last.Width;
-                if (rightBorderValue < this.Width - firstPadding && leftOffset < 0)
+                if (rightBorderValue < this.Width - firstPadding && leftOffset < firstPadding)
                 {
                     diffleft = rightBorderValue - (this.Width - firstPadding);
-                    if (diffleft < leftOffset)
+                    if (diffleft < leftOffset - firstPadding)
                     {
-                        diffleft = leftOffset;
+                        diffleft = leftOffset - firstPadding;
                     }
                     this.shiftItemsLeft(diffleft);
                 }
