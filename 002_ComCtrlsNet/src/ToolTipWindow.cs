@@ -23,8 +23,9 @@ namespace ComCtrlsNet
         {
             
             
-            // This screen DC is never released or used.
+            // This screen DC is not used and is released at once.
             IntPtr screenDC = User32.GetDC(IntPtr.Zero);            
+            User32.ReleaseDC(IntPtr.Zero, screenDC);
 
             Graphics g = Graphics.FromHwnd(this.Handle);
 
@@ -32,6 +33,8 @@ namespace ComCtrlsNet
             g.FillRectangle(SystemBrushes.Info, Rectangle.Ceiling(g.VisibleClipBounds));
 
             g.DrawString(_text, SystemInformation.MenuFont, SystemBrushes.WindowText, g.VisibleClipBounds);
+
+            g.Dispose();
         }
 
          protected void UpdateLayeredWindow(Point point, Size size, byte alpha)
@@ -121,6 +124,9 @@ namespace ComCtrlsNet
             Graphics g = Graphics.FromHdc(dc);
 
             SizeF sf = g.MeasureString(text, SystemInformation.MenuFont);
+
+            g.Dispose();
+            User32.ReleaseDC(IntPtr.Zero, dc);
 
             // Ten pixels of slack are added to the measured width, so text drawn in the same font
             // fits.
