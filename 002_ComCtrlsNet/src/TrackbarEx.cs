@@ -103,12 +103,14 @@ namespace ComCtrlsNet
                 set
                 {
                     m_minimum = value;
-                    // Maximum is raised before Value1 is clamped, so Minimum <= Value1 <= Maximum
-                    // holds afterwards.
+                    // Maximum is raised before the values are clamped, so Minimum <= Value1, Value2 <=
+                    // Maximum holds afterwards.
                     if (m_minimum > m_maximum)
                         m_maximum = m_minimum;
                     if (m_minimum > m_range.Value1)
                         m_range.Value1 = m_minimum;
+                    if (m_minimum > m_range.Value2)
+                        m_range.Value2 = m_minimum;
 
                     Invalidate();
                 }
@@ -120,9 +122,11 @@ namespace ComCtrlsNet
                 set
                 {
                     m_maximum = value;
-                    // Lowering Maximum pulls Value1 and, if needed, Minimum down with it.
+                    // Lowering Maximum pulls Value1, Value2 and, if needed, Minimum down with it.
                     if (m_maximum < m_range.Value1)
                         m_range.Value1 = m_maximum;
+                    if (m_maximum < m_range.Value2)
+                        m_range.Value2 = m_maximum;
                     if (m_maximum < m_minimum)
                         m_minimum = m_maximum;
 
@@ -623,11 +627,11 @@ namespace ComCtrlsNet
                             case Orientation.Horizontal:
                                 // This records where inside the handle the press landed, so the
                                 // handle does not jump to put its edge under the pointer. The
-                                // handle is picked by the hover flag left by the last OnMouseMove.
-                                m_mouseStartPos = pos.X - (m_MouseOverTracker1 ? m_trackerRect1.X : m_trackerRect2.X);
+                                // handle is the one found under the press point.
+                                m_mouseStartPos = pos.X - (tracker1 ? m_trackerRect1.X : m_trackerRect2.X);
                                 break;
                             case Orientation.Vertical:
-                                m_mouseStartPos = pos.Y - (m_MouseOverTracker1 ? m_trackerRect1.Y : m_trackerRect2.Y);
+                                m_mouseStartPos = pos.Y - (tracker1 ? m_trackerRect1.Y : m_trackerRect2.Y);
                                 break;
                         }
                     }
@@ -640,7 +644,7 @@ namespace ComCtrlsNet
                         case Orientation.Horizontal:
                             // A click away from both handles picks a handle by which half of the
                             // band was hit: the upper or left half selects Tracker1 and the lower
-                            // or right half selects Tracker2. For a band height of 38, 3..18
+                            // or right half selects Tracker2 (Tracker1 in Value style). For a band height of 38, 3..18
                             // selects Tracker1, 19..35 selects Tracker2, and the 2-pixel edges
                             // select none.
                             tracker1 = (e.Y > 2 && e.Y < trackBarHeight / 2);
@@ -651,7 +655,7 @@ namespace ComCtrlsNet
                             tracker2 = (e.X >= trackBarHeight / 2 && e.X < trackBarHeight - 2);
                             break;
                     }
-                    ProcessSelection(tracker1, tracker2);
+                    ProcessSelection(tracker1 || (m_style == TrackbarStyle.Value && tracker2), tracker2);
                     // Passing half the handle width as the grip offset centres the handle on the
                     // click point.
                     SetValueFromPosition(pos, m_trackerSize.Width / 2); // The point is the center of the tracker
@@ -744,10 +748,10 @@ namespace ComCtrlsNet
                             return true;
 
                         case Keys.Home:
-                            Decrement(m_maximum);
+                            Decrement(m_maximum - m_minimum);
                             return true;
                         case Keys.End:
-                            Increment(m_maximum);
+                            Increment(m_maximum - m_minimum);
                             return true;
                     }
                 }
