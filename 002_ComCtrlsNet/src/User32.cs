@@ -22,12 +22,20 @@ namespace ComCtrlsNet
 		public static extern bool DestroyWindow(IntPtr hWnd);
 
 		/// <summary>
-		/// The entry point is GetWindowLong, not GetWindowLongPtr, so in a 64-bit process the
-		/// returned IntPtr carries only a 32-bit value; a full-width pointer needs the Ptr entry
-		/// point.
+		/// A 64-bit process binds GetWindowLongPtr, so the returned IntPtr carries the full pointer
+		/// width; a 32-bit process binds GetWindowLong, since user32 exports no Ptr entry point
+		/// there.
 		/// </summary>
-		[DllImport(_USER32FILE, EntryPoint="GetWindowLong", CharSet=CharSet.Auto)]		
-		public static extern IntPtr GetWindowLongPtr(IntPtr hWnd, int nIndex);
+		public static IntPtr GetWindowLongPtr(IntPtr hWnd, int nIndex)
+		{
+			return IntPtr.Size == 8 ? _GetWindowLongPtr64(hWnd, nIndex) : _GetWindowLong32(hWnd, nIndex);
+		}
+
+		[DllImport(_USER32FILE, EntryPoint="GetWindowLongPtr", CharSet=CharSet.Auto)]
+		private static extern IntPtr _GetWindowLongPtr64(IntPtr hWnd, int nIndex);
+
+		[DllImport(_USER32FILE, EntryPoint="GetWindowLong", CharSet=CharSet.Auto)]
+		private static extern IntPtr _GetWindowLong32(IntPtr hWnd, int nIndex);
 
 		[DllImport(_USER32FILE, EntryPoint="GetWindowRect" , CharSet=CharSet.Auto)]		
 		public static extern bool GetWindowRect(IntPtr hWnd, ref RECT lpRect);
@@ -115,11 +123,19 @@ namespace ComCtrlsNet
 		public static extern IntPtr SendMessage(IntPtr hWnd, int msg, int wParam, MSG lParam);
 
 		/// <summary>
-		/// Like GetWindowLongPtr above, this binds SetWindowLong, so on 64-bit only the low 32 bits
-		/// of dwNewLong are stored.
+		/// Like GetWindowLongPtr above, this binds SetWindowLongPtr on 64-bit, so the full width
+		/// of dwNewLong is stored, and SetWindowLong on 32-bit.
 		/// </summary>
+		public static nint SetWindowLongPtr(nint hWnd, int nIndex, nint dwNewLong)
+		{
+			return IntPtr.Size == 8 ? _SetWindowLongPtr64(hWnd, nIndex, dwNewLong) : _SetWindowLong32(hWnd, nIndex, dwNewLong);
+		}
+
+		[DllImport(_USER32FILE, EntryPoint = "SetWindowLongPtr", CharSet = CharSet.Auto)]
+		private static extern nint _SetWindowLongPtr64(nint hWnd, int nIndex, nint dwNewLong);
+
 		[DllImport(_USER32FILE, EntryPoint = "SetWindowLong", CharSet = CharSet.Auto)]
-		public static extern nint SetWindowLongPtr(nint hWnd, int nIndex, nint dwNewLong);
+		private static extern nint _SetWindowLong32(nint hWnd, int nIndex, nint dwNewLong);
 
 		[DllImport(_USER32FILE, EntryPoint = "SetWindowPos", CharSet = CharSet.Auto)]
 		public static extern bool SetWindowPos(nint hWnd, nint hWndInsertAfter, int X, int Y, int cx, int cy, uint uFlags);
