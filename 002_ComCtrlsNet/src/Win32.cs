@@ -158,7 +158,7 @@ namespace ComCtrlsNet
 	public struct COPYDATASTRUCT
 	{
 		public IntPtr dwData;
-		public long   cbData;
+		public int    cbData;
 		public IntPtr lpData;
 	}
 }
