@@ -881,9 +881,9 @@ internal partial class Module1
             irr.core.ch* viewport = (irr.core.ch*)(*(int*)((nint)helper + 96));
             // Points past the viewport width or height never hit. Only the upper bound is checked;
             // negative coordinates go on to the shape tests.
-            if (hitY <= *(int*)((nint)viewport + 12) - *(int*)((nint)viewport + 4))
+            if (hitY <= (viewport == null ? 65535 : *(int*)((nint)viewport + 12) - *(int*)((nint)viewport + 4)))
             {
-                if (hitX <= *(int*)((nint)viewport + 8) - *(int*)viewport)
+                if (hitX <= (viewport == null ? 65535 : *(int*)((nint)viewport + 8) - *(int*)viewport))
                 {
                     dx = hitX - *(int*)helper;
                     dy = hitY - *(int*)((nint)helper + 4);
