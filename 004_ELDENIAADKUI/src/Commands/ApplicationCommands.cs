@@ -135,9 +135,8 @@ namespace ELDENIA.ADK.UI.Commands {
                 string cmdAssembly = oCommandNode.Attributes["assembly"];
                 string cmdClass = oCommandNode.Attributes["class"];
 
-                // The id is added as written, but lookups lowercase the name, so ids with capitals
-                // never match.
-                m_list.Add(cmdName, new NamespaceClassName(cmdAssembly, cmdClass));
+                // The id is lowercased because lookups lowercase the name.
+                m_list.Add(cmdName.ToLower(), new NamespaceClassName(cmdAssembly, cmdClass));
             }
         }
 
