@@ -248,9 +248,9 @@ namespace ELDENIA.ADK.UI.Navigation
 		public NavigationInfo Clone()
 		{
 			// Segments are passed by reference, not copied, so relinking the chain through either
-			// instance changes both. The constructor used here rewinds the clone to the first
-			// segment and marks its path as absolute.
-			NavigationInfo clonedNavigationInfo = new NavigationInfo(m_NavigationPath, m_FailureRule);
+			// instance changes both. The clone keeps the relative flag and the current position.
+			NavigationInfo clonedNavigationInfo = new NavigationInfo(m_NavigationPath, m_FailureRule, m_IsNavigationPathRelative);
+			clonedNavigationInfo.m_NavigationPath = m_NavigationPath;
 			return clonedNavigationInfo;
 		}
 
