@@ -88,7 +88,7 @@ namespace ELDENIA.ADK.UI
 
 		public bool isNextToken()
 		{
-			return ((token == Token.t_EOF)  && (position < parsedstr.Length));
+			return ((token != Token.t_EOF)  && (position < parsedstr.Length));
 		}
 
 		public Token lastToken
