@@ -162,6 +162,11 @@ namespace ELDENIA.ADK.UI.Logging
 
 		private void InitializeLogManager(ILogManager manager)
 		{
+			if(m_LogManager != null)
+			{
+				m_LogManager.ItemAdded-=new ItemAddedHandler(LogManager_ItemAdded);
+				m_LogManager.Cleared-=new EventHandler(LogManager_Cleared);
+			}
 			// A null argument gets a fresh LogManager; the same handlers are attached either way.
 			m_LogManager = (manager!=null) ? manager : new LogManager();
 			m_LogManager.ItemAdded+=new ItemAddedHandler(LogManager_ItemAdded);
