@@ -40,10 +40,9 @@ namespace ELDENIA.ADK.UI
             {
                 throw new NotImplementedException("Unknown namespace or classname: " + NamespaceClassName);
             }
-            // Only the direct base type is compared here, unlike the overload taking an Assembly,
-            // which walks the whole chain.
+            // The whole base chain is compared here, as in the overload taking an Assembly.
             if (BaseType != null &&
-                t.BaseType.FullName != BaseType)
+                !InheritsClass(t, BaseType))
             {
                 throw new NotSupportedException("Class not supported. Assembly: " + assemblyString);
             }
