@@ -537,7 +537,7 @@ namespace ELDENIA.ADK.UI
             {
                 return;
             }
-            if ((m.Msg == 0x112) && (m.WParam.ToInt32() == 0xf060))
+            if ((m.Msg == 0x112) && (m.WParam.ToInt32() == 0xf060) && (base.CancelButton != null))
             {
                 base.DialogResult = base.CancelButton.DialogResult;
             }
