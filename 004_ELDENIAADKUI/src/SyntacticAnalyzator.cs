@@ -334,14 +334,12 @@ namespace ELDENIA.ADK.UI
                     //missing value in comparison
                     if (compared == null)
                     {
-                        // With evaluation on, a missing first value makes InStr false at once.
-                        // Note that this returns before the remaining arguments and the closing
-                        // bracket are consumed.
+                        // With evaluation on, a missing first value makes InStr false.
+                        // The remaining arguments and the closing bracket are still consumed below.
                         if (evaluate == true)
-                            return false;
+                            result = false;
                     }
-                    // During a parse-only pass a null first value falls through, so the argument
-                    // list is still consumed.
+                    // A null first value falls through, so the argument list is still consumed.
                     le.nextToken();
                     string curr = "";
                     while (le.lastToken != LexicalAnalyzer.Token.t_closeb)
