@@ -33,7 +33,7 @@ namespace ELDENIA.ADK.UI
 		{
             // handleExceptions is false, so syntax errors reach the caller as exceptions, and
             // evaluate is false, so no state values are read.
-            new TextExpressionChecker().EvaluateText(expression, false, true);
+            new TextExpressionChecker().EvaluateText(expression, false, false);
 			return true;
 		}
 
