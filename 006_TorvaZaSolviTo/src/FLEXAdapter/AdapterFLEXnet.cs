@@ -821,8 +821,8 @@ namespace TorvaZa.SolviTo.FLEXAdapter
                 {
                     // Each element's address is kept so the finally block can call
                     // DestroyStructure on it before the whole block is freed.
-                    pIs[i] = (IntPtr)(pClusterInfo.ToInt32() + offset);
-                    infos[i] = (AdapterFLEXnet.FLEXnet.FLEXFeatureInfo)Marshal.PtrToStructure((IntPtr)(pClusterInfo.ToInt32() + offset), typeof(AdapterFLEXnet.FLEXnet.FLEXFeatureInfo));
+                    pIs[i] = (IntPtr)(pClusterInfo.ToInt64() + offset);
+                    infos[i] = (AdapterFLEXnet.FLEXnet.FLEXFeatureInfo)Marshal.PtrToStructure((IntPtr)(pClusterInfo.ToInt64() + offset), typeof(AdapterFLEXnet.FLEXnet.FLEXFeatureInfo));
                     offset += Marshal.SizeOf(typeof(AdapterFLEXnet.FLEXnet.FLEXFeatureInfo));
                 }
             }
