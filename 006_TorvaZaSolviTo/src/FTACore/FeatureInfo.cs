@@ -220,12 +220,17 @@ namespace TorvaZa.SolviTo.FTACore
         /// </summary>
         public FeatureInfo(string featureName, long TIME_T_borrowStartTime, long TIME_T_borrowEndTime, BorrowContext borrowContext)
             : this(featureName,
-                TIME_T_ORIGIN.AddSeconds(TIME_T_borrowStartTime),
+                VerifiedOrigin(Assembly.GetCallingAssembly()).AddSeconds(TIME_T_borrowStartTime),
                 TIME_T_ORIGIN.AddSeconds(TIME_T_borrowEndTime),
                 borrowContext)
         {
         }
         private static DateTime TIME_T_ORIGIN = new DateTime(1970, 1, 1);
+        private static DateTime VerifiedOrigin(Assembly caller)
+        {
+            Model.VerifyCaller(caller);
+            return TIME_T_ORIGIN;
+        }
         public bool IsBorrowed { get { return isBorrowed; } }
         public BorrowContext BorrowContext { get { return borrowContext; } }
 
