@@ -207,8 +207,9 @@ namespace SoapExtensions
                             var xmldoc = doc.InnerXml;
 
                             _newStream.Position = 0;
-                            // Written over the old bytes without truncating; the length is not
-                            // reset, so a shorter text leaves the old tail in the stream.
+                            _newStream.SetLength(0);
+                            // The length is cleared before writing, so a shorter text leaves no
+                            // old tail in the stream.
                             var nsw = new StreamWriter(_newStream);
                             nsw.Write(xmldoc);
                             nsw.Flush();
