@@ -134,7 +134,7 @@ namespace TorvaZa.SolviTo.FTActivationBoost
             {
                 using( RegistryKey key = Registry.LocalMachine.OpenSubKey(subpath, RegistryKeyPermissionCheck.ReadWriteSubTree))
                 {
-                    key.DeleteSubKeyTree(subkey);
+                    if (null != key) { key.DeleteSubKeyTree(subkey); }
                 }
             }
             catch (ArgumentException)   // subkey missing
