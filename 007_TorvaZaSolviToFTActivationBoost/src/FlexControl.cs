@@ -118,11 +118,15 @@ internal class FlexControl : IFlexControl
         using (ServiceController sc = new ServiceController(FTAServiceName))
         {
             // Stop returns before the service has finished stopping, and Start fails while it is
-            // still stopping, so the wait is needed. The wait has no timeout; a failed Stop on a
-            // service that never stops blocks here.
+            // still stopping, so the wait is needed. The wait has no timeout, so it is skipped when
+            // a failed Stop leaves the service running.
             Stop(sc);
             //wait till FTA service stop.
-            sc.WaitForStatus(ServiceControllerStatus.Stopped);
+            sc.Refresh();
+            if (sc.Status != ServiceControllerStatus.Running)
+            {
+                sc.WaitForStatus(ServiceControllerStatus.Stopped);
+            }
 
             Start(sc);
         }

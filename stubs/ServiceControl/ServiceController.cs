@@ -59,6 +59,11 @@ namespace System.ServiceProcess
             SetStatus(ServiceControllerStatus.Stopped);
         }
 
+        // The state is kept live in this process, so there is nothing to reload.
+        public void Refresh()
+        {
+        }
+
         public void WaitForStatus(ServiceControllerStatus desiredStatus)
         {
             while (Status != desiredStatus)
