@@ -68,8 +68,11 @@ class LogonDetector
     }
     public void Stop()
     {
-        // Throws if Start failed before the watcher was created.
-        watcher.Stop();
+        // Skipped if Start failed before the watcher was created.
+        if (watcher != null)
+        {
+            watcher.Stop();
+        }
         tracer.Trace("LogonDetector stopped");
     }
 
