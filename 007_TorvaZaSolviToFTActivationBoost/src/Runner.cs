@@ -28,12 +28,19 @@ namespace TorvaZa.SolviTo.FTActivationBoost
             process.StartInfo.UseShellExecute = false;
             process.StartInfo.CreateNoWindow = true;
             process.StartInfo.WindowStyle = ProcessWindowStyle.Hidden;
+            process.StartInfo.RedirectStandardOutput = true;
+            process.OutputDataReceived += OutputHandler;
 
             try
             {
                 process.Start();
-                // exitCode 0 here means only that the process was started.
-                exitCode = 0;
+                process.BeginOutputReadLine();
+                // exitCode stays -1 if the process does not exit within the timeout.
+                if (process.WaitForExit(timeout))
+                {
+                    process.WaitForExit();
+                    exitCode = process.ExitCode;
+                }
             }
             finally
             {
