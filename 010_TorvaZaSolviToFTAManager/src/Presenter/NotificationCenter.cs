@@ -85,9 +85,14 @@ namespace TorvaZa.SolviTo.FTAManager.Presenter
         /// </summary>
         public static void PostNotification(object sender, string notificationName, NotificationEventArgs args)
         {
-            if (notificationDictionary.ContainsKey(notificationName))
+            NotificationHandler handler;
+            lock (notificationDictionary)
             {
-                notificationDictionary[notificationName](sender, args);
+                notificationDictionary.TryGetValue(notificationName, out handler);
+            }
+            if (handler != null)
+            {
+                handler(sender, args);
             }
             else
             {
