@@ -1245,8 +1245,8 @@ namespace TorvaZa.SolviTo.FTAManager.Presenter
             switch (rehostConnectionType)
             {
                 case ConnectionType.InternetOnThisComputer:
-                    // This path passes the full list, not selectedList, to the deletion.
-                    DoRehostDeletion(rehostList);
+                    // Like the other paths, only the entries not yet deleted are passed to the deletion.
+                    DoRehostDeletion(selectedList);
                     // The error is set by the worker thread and is read only after
                     // DoRehostDeletion has returned from EndInvoke.
                     if (!String.IsNullOrEmpty(errorMessageFromBackgroundRehost))
