@@ -205,8 +205,7 @@ namespace TorvaZa.SolviTo.FTAManager.View
 				Point ptCurrentCell = this.CurrentCellAddress;
 				RememberSelectedCells(ptCurrentCell.X, ptCurrentCell.Y);
 
-				// Marking Space as handled here comes before base.OnKeyDown runs in finally.
-				e.Handled = true;
+				// Space is left unhandled so base.OnKeyDown in finally can toggle the cell.
 			}
 			catch (Exception x)
 			{
@@ -439,15 +438,17 @@ namespace TorvaZa.SolviTo.FTAManager.View
 		private static void DrawHeaderCheckbox(string imageName, DataGridViewCellPaintingEventArgs e)
 		{
 			Assembly currentExe = Assembly.GetExecutingAssembly();
-			Stream stream = currentExe.GetManifestResourceStream(
-				string.Format("TorvaZa.SolviTo.FTAManager.View.{0}", imageName));
-			Bitmap im = new Bitmap(stream);
-			im.SetResolution(96, 96);	// 100% dpi
+			using (Stream stream = currentExe.GetManifestResourceStream(
+				string.Format("TorvaZa.SolviTo.FTAManager.View.{0}", imageName)))
+			using (Bitmap im = new Bitmap(stream))
+			{
+				im.SetResolution(96, 96);	// 100% dpi
 
-			// center the image
-			int centerLeft = e.CellBounds.Left + (e.CellBounds.Width - im.Width) / 2 - 1;
-			int centerTop = e.CellBounds.Top + (e.CellBounds.Height - im.Height) / 2 - 1;
-			e.Graphics.DrawImage(im, centerLeft, centerTop);
+				// center the image
+				int centerLeft = e.CellBounds.Left + (e.CellBounds.Width - im.Width) / 2 - 1;
+				int centerTop = e.CellBounds.Top + (e.CellBounds.Height - im.Height) / 2 - 1;
+				e.Graphics.DrawImage(im, centerLeft, centerTop);
+			}
 		}
 
 		#endregion// Multiselect checkbox support
