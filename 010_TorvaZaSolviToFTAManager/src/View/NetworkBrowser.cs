@@ -92,9 +92,9 @@ namespace TorvaZa.SolviTo.FTAManager.View
             BROWSEINFO bi = new BROWSEINFO();
             bi.hwndOwner = parent.Handle;
             bi.pidlRoot = IntPtr.Zero;
-            // Buffer of 256 bytes for the chosen name, freed in finally. It is zero-terminated
+            // Buffer of MAX_PATH characters for the chosen name, freed in finally. It is zero-terminated
             // first so that a cancelled dialog reads back as an empty string.
-            bi.pszDisplayName = Marshal.AllocHGlobal(256);
+            bi.pszDisplayName = Marshal.AllocHGlobal(260 * Marshal.SystemDefaultCharSize);
             Marshal.WriteInt16(bi.pszDisplayName, 0); // start with an empty string
             bi.lpszTitle = Strings.BrowseServerDialogPrompt;
             bi.ulFlags = this.BIF_BROWSEFORCOMPUTER;
