@@ -329,6 +329,7 @@ namespace TorvaZa.SolviTo.FTAManager.View
             if (comboBox == null) return;
 
             comboBox.DropDownStyle = ComboBoxStyle.DropDown;
+            comboBox.TextChanged -= new EventHandler(comboBox_TextChanged);
             comboBox.TextChanged += new EventHandler(comboBox_TextChanged);
         }
 
@@ -496,9 +497,9 @@ namespace TorvaZa.SolviTo.FTAManager.View
             DataGridViewRow row = dataGridActivationInfo.CurrentRow;
             if (row == null) return;
 
-            ValidateRow(row);
-
             dataGridActivationInfo.CommitEdit(DataGridViewDataErrorContexts.Commit);
+
+            ValidateRow(row);
         }
 
         private void dataGridActivationInfo_DataError(object sender, DataGridViewDataErrorEventArgs e)
