@@ -148,6 +148,12 @@ namespace TorvaZa.SolviTo.FTAManager.View
 
 		private void OnFeatureListRefreshBegin(object sender, NotificationEventArgs e)
 		{
+			if (this.InvokeRequired)
+			{
+				this.BeginInvoke(new MethodInvoker(delegate { this.OnFeatureListRefreshBegin(sender, e); }));
+				return;
+			}
+
 			// The bar is reset before it is shown, so it does not briefly show where the last
 			// refresh ended.
 			this.progressBar.Value = 0;
@@ -156,6 +162,12 @@ namespace TorvaZa.SolviTo.FTAManager.View
 
 		private void OnFeatureListRefreshEnd(object sender, NotificationEventArgs e)
 		{
+			if (this.InvokeRequired)
+			{
+				this.BeginInvoke(new MethodInvoker(delegate { this.OnFeatureListRefreshEnd(sender, e); }));
+				return;
+			}
+
 			this.progressBar.Visible = false;
 		}
 
