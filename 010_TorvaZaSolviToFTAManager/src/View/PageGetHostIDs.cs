@@ -180,13 +180,15 @@ namespace TorvaZa.SolviTo.FTAManager.View
             }
             
             // Clear the grid and populate the new host IDs
-            hostIDs = e["LocalHostIDs"] as HostIDList;
+            HostIDList newHostIDs = e["LocalHostIDs"] as HostIDList;
 
             // A missing or mistyped payload leaves the current grid and ticks untouched.
-            if (hostIDs == null)
+            if (newHostIDs == null)
             {
                 return;
             }
+
+            hostIDs = newHostIDs;
 
             dataGridHostIDs.Rows.Clear();
 
