@@ -96,8 +96,15 @@ namespace TorvaZa.SolviTo.FTAManager.View
                 // Path parsing of typed text can throw on invalid characters. The handler's stored
                 // path is then used instead.
                 ExceptionManager.SwallowException(ex);
-                saveDlg.FileName = System.IO.Path.GetFileName(actionHandler.OnGetRehostTransportFile());
-                saveDlg.InitialDirectory = System.IO.Path.GetDirectoryName(actionHandler.OnGetRehostTransportFile());
+                try
+                {
+                    saveDlg.FileName = System.IO.Path.GetFileName(actionHandler.OnGetRehostTransportFile());
+                    saveDlg.InitialDirectory = System.IO.Path.GetDirectoryName(actionHandler.OnGetRehostTransportFile());
+                }
+                catch (Exception innerEx)
+                {
+                    ExceptionManager.SwallowException(innerEx);
+                }
             }
 
             saveDlg.DefaultExt = "xml";
