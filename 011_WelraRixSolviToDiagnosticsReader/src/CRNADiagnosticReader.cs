@@ -160,14 +160,25 @@ namespace WelraRix.SolviTo.Diagnostics.Reader
 				m_eDir = m_eDir == RNADiagnosticDirection.rnaLATEST ? RNADiagnosticDirection.rnaFIRST : RNADiagnosticDirection.rnaLATEST;
 				}
 			
-			while(nOffset > 0)
+			try
 				{
-				RemoteNext(1, out rgvar, out ui);
-				if(ui == 0)
-					break;
-				--nOffset;
+				while(nOffset > 0)
+					{
+					RemoteNext(1, out rgvar, out ui);
+					if(ui == 0)
+						break;
+					--nOffset;
+					}
 				}
-			m_eDir = eSaveDir;
+			catch(COMException ex)
+				{
+				if(ex.ErrorCode != 1)
+					throw;
+				}
+			finally
+				{
+				m_eDir = eSaveDir;
+				}
 		}
 
 		public void SetDirection(RNADiagnosticDirection eDirection)
