@@ -85,7 +85,7 @@ namespace WelraRix.SolviTo.Diagnostics.Reader
 				if(m_scController.Status != ServiceControllerStatus.Running)
 					{
 					m_scController.Start();
-					System.TimeSpan timeout = new TimeSpan(0,0,5000);
+					System.TimeSpan timeout = new TimeSpan(0,0,0,0,5000);
 					m_scController.WaitForStatus(ServiceControllerStatus.Running,timeout);
 					}
 				}
