@@ -758,12 +758,12 @@ namespace SolvoTro.IxsaVex.Charting
 				if( true == isHorizontal )
 				{
 					// The hit rectangle pads the line by hitTestOffset on each side. Its width and
-					// height arguments are taken from the end point coordinates.
-					hitTestRect = new RectangleF( p1.X, p1.Y - GetHitTestOffset(), p2.X, p2.Y + GetHitTestOffset() );
+					// height arguments are the line length and twice the offset.
+					hitTestRect = new RectangleF( p1.X, p1.Y - GetHitTestOffset(), p2.X - p1.X, 2 * GetHitTestOffset() );
 				}
 				else
 				{
-					hitTestRect = new RectangleF( p1.X - GetHitTestOffset(), p1.Y, p2.X + GetHitTestOffset(), p2.Y );
+					hitTestRect = new RectangleF( p1.X - GetHitTestOffset(), p1.Y, 2 * GetHitTestOffset(), p2.Y - p1.Y );
 				}
 				draw = new AxisVisualLinear( this, p1, p2, hitTestRect );
 
