@@ -245,7 +245,8 @@ namespace SolvoTro.IxsaVex.Charting
 				// position.
 				double dbTransformMinValue = activeMinValue;		// start point of axis
 
-				float rotationDomain = propDegreesPerRevolution;
+				// One revolution in radians, whatever the axis units.
+				float rotationDomain = (float)( propDegreesPerRevolution * 0.017453292F );
 
 				// convert to radians
 				float g;
@@ -255,7 +256,6 @@ namespace SolvoTro.IxsaVex.Charting
 					g = 0.017453292F;
 					dbTransformAngle = (float)( angle * g );
 					dbTransformMinValue = (float)( activeMinValue * g );
-					rotationDomain = (float)( propDegreesPerRevolution * g);
 				}
 
 				// Takes the fraction of one revolution and turns it into radians. With 360 degrees
@@ -296,10 +296,10 @@ namespace SolvoTro.IxsaVex.Charting
 					mathAngle = mathAngle - tempAngle;
 				}
 
-				// Screen y grows downward, so counterclockwise keeps the sine sign and clockwise
-				// flips it.
-				float negativeMultiplier = -1 ;
-				if (propRotationDirection == RotationDirection.CounterClockwise ) negativeMultiplier = 1;
+				// Screen y grows downward, so counterclockwise flips the sine sign and clockwise
+				// keeps it.
+				float negativeMultiplier = 1 ;
+				if (propRotationDirection == RotationDirection.CounterClockwise ) negativeMultiplier = -1;
 
 				xPointModifier = (float)(Math.Cos(mathAngle));
 				yPointModifier = (float)(negativeMultiplier * Math.Sin(mathAngle));
@@ -360,9 +360,9 @@ namespace SolvoTro.IxsaVex.Charting
 				double totalUserAxisRange = propDegreesPerRevolution;
 				if (AngularUnits.Radians == AngularUnits)
 				{
-					// In radians mode the revolution is turned into degrees here, and the next
+					// In radians mode the revolution is turned into radians here, and the next
 					// step scales from 2 pi into that span.
-					totalUserAxisRange *= 180.0d / Math.PI;
+					totalUserAxisRange *= Math.PI / 180.0d;
 				}
 
 				// Maps radians onto the user range. With 360 per revolution the factor is 360 / (2
@@ -449,7 +449,7 @@ namespace SolvoTro.IxsaVex.Charting
 					if (propRotationDirection == RotationDirection.CounterClockwise)
 					{
 						if (1 == quadrantNumber ) // I
-							transformedValue = (activeMinValue + tempAngle + totalUserAxisRange + angleFromCosine);
+							transformedValue = (activeMinValue - tempAngle + totalUserAxisRange + angleFromCosine);
 						else if (2 == quadrantNumber) // II
 							transformedValue = (activeMinValue - tempAngle + angleFromCosine);
 						else // 3 == quadrantNumber || 4 == quadrantNumber
