@@ -98,11 +98,9 @@ namespace SolvoTro.IxsaVex.Charting
 			}
 			set
 			{
-				// The series is stored even if it has no label component, and a null value throws
-				// on the HasComponent call after the field is already set. A layout event fires
-				// only when the series carries labels.
-				labelSeries = value;
-				if(value.HasComponent(SeriesComponent.Label))
+				// The series is stored only if it carries labels, and a null value clears it.
+				// A layout event fires whenever the stored series changes.
+				if((null == value) || value.HasComponent(SeriesComponent.Label))
 				{
 					labelSeries = value;
 					FireRecalcLayoutEvent();
@@ -537,7 +535,7 @@ namespace SolvoTro.IxsaVex.Charting
 				writer.WriteElementString("gridLinesOn", GridLinesOn.ToString());
 				writer.WriteElementString("axisMode", AxisMode.ToString());
 				writer.WriteElementString("labelOffset", LabelOffset.ToString());
-				writer.WriteElementString("labelFormatMask", LabelFormatMask.ToString());
+				writer.WriteElementString("labelFormatMask", LabelFormatMask);
 				writer.WriteElementString("color", Color.ToArgb().ToString());
 				writer.WriteElementString("lineWidth", LineWidth.ToString());
 
@@ -546,6 +544,7 @@ namespace SolvoTro.IxsaVex.Charting
 			}
 			catch(System.Exception)
 			{
+				throw;
 			}
 		}
 
