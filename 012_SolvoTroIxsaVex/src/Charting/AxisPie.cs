@@ -198,8 +198,8 @@ namespace SolvoTro.IxsaVex.Charting
 			// a radius of 100.
 			int wh = System.Math.Min(rect.Width, rect.Height) ;
 			this.maxPieRadius = wh / 2 ;
-			this.worldExtent.X = this.originWorldPoint.X - wh ;
-			this.worldExtent.Y = this.originWorldPoint.Y - wh ;
+			this.worldExtent.X = this.originWorldPoint.X - this.maxPieRadius ;
+			this.worldExtent.Y = this.originWorldPoint.Y - this.maxPieRadius ;
 			this.worldExtent.Width  = wh ;
 			this.worldExtent.Height = wh ;
 
