@@ -349,7 +349,7 @@ namespace SolvoTro.IxsaVex.Charting
 						axisEnd.X = this.maxWorldExtent ;
 						break;
 				}
-				RectangleF titleBarRect = new RectangleF(axisStart.X, axisStart.Y - this.GetHitTestOffset() ,axisEnd.X , axisEnd.Y + this.GetHitTestOffset()) ;
+				RectangleF titleBarRect = new RectangleF(System.Math.Min(axisStart.X, axisEnd.X), System.Math.Min(axisStart.Y, axisEnd.Y) - this.GetHitTestOffset() ,System.Math.Abs(axisEnd.X - axisStart.X) , System.Math.Abs(axisEnd.Y - axisStart.Y) + 2 * this.GetHitTestOffset()) ;
 				AxisVisual2DRadial axisVisual = new AxisVisual2DRadial(this, axisStart,axisEnd, titleBarRect);
 				visualAxisList.Add(axisVisual);
 			}
@@ -474,6 +474,11 @@ namespace SolvoTro.IxsaVex.Charting
 
 				// Example: extents 200 and 300 with an active range of 0..50 give 100/50, which is
 				// 2 pixels per unit.
+				// An empty value range is widened to one data unit so the ratio stays finite.
+				if (activeMaxValue == activeMinValue)
+				{
+					activeMaxValue = activeMinValue + 1.0d ;
+				}
 				transformRatio = (this.maxWorldExtent - this.minWorldExtent) / (float)(activeMaxValue - activeMinValue) ;
 				
 				// This must run after transformRatio is set, because the span is measured through
