@@ -234,10 +234,11 @@ namespace SolvoTro.IxsaVex.Charting
 			{ 
 				if ( propImageFile != value )
 				{
+					// Every new non-empty file name loads a bitmap immediately; an empty name
+					// clears it. An invalid name throws before propImageFile is changed.
+					Bitmap newImage = ( value == null || value.Length == 0 ) ? null : new Bitmap( value );
 					propImageFile = value;
-					// Every new file name loads a bitmap immediately. An empty or invalid name
-					// throws and leaves propImageFile already changed.
-					image = new Bitmap( propImageFile );
+					image = newImage;
 					FireChangedEvent();
 				}
 			}
@@ -765,10 +766,10 @@ namespace SolvoTro.IxsaVex.Charting
 				int alphaStart = ((100-Transparency)*255) / 100;
 				// Color.Transparent as an end colour forces alpha 0, so the gradient fades out
 				// rather than blending towards the transparent colour's RGB.
-				if ( propGradientStartColor == Color.Transparent )
+				if ( propGradientStartColor.ToArgb() == Color.Transparent.ToArgb() )
 					alphaStart = 0;
 				int alphaEnd = ((100-Transparency)*255) / 100;
-				if ( propGradientEndColor == Color.Transparent )
+				if ( propGradientEndColor.ToArgb() == Color.Transparent.ToArgb() )
 					alphaEnd = 0;
 				Color c1 = Color.FromArgb( alphaStart, GradientStartColor );
 				Color c2 = Color.FromArgb( alphaEnd, GradientEndColor );
