@@ -1120,8 +1120,16 @@ namespace SolvoTro.IxsaVex.Charting
                 SimpleWidth = Convert.ToInt32(reader.ReadElementString("simpleWidth"));
                 SimpleTransparency = Convert.ToInt32(reader.ReadElementString("simpleTransparency"));
                 // Assigning the file name through the setter reloads the bitmap from disk. A
-                // missing file makes new Bitmap throw, which stops the load at this point.
-                TextureImageFile = reader.ReadElementString("textureImageFile");
+                // missing or unreadable file leaves no texture image, and the load continues.
+                string textureFile = reader.ReadElementString("textureImageFile");
+                try
+                {
+                    TextureImageFile = textureFile;
+                }
+                catch (Exception)
+                {
+                    textureImage = null;
+                }
                 TextureWidth = Convert.ToInt32(reader.ReadElementString("textureWidth"));
                 DropShadowColor = Color.FromArgb(Convert.ToInt32(reader.ReadElementString("dropShadowColor")));
                 ShadowTransparency = Convert.ToInt32(reader.ReadElementString("shadowTransparency"));
