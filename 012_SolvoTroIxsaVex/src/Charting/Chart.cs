@@ -682,13 +682,13 @@ namespace SolvoTro.IxsaVex.Charting
 			output.Write(' ');
 			output.Write("HREF=");
 			output.Write('"');
-			output.Write(ImageMapUrl);
+			output.Write(System.Web.HttpUtility.HtmlAttributeEncode(ImageMapUrl));
 			output.Write('"');
 
 			output.Write(' ');
 			output.Write("ALT=");
 			output.Write('"');
-			output.Write(TooltipText);
+			output.Write(System.Web.HttpUtility.HtmlAttributeEncode(TooltipText));
 			output.Write('"');
 
 			output.Write(ImageMapExtraString);
@@ -2184,19 +2184,23 @@ namespace SolvoTro.IxsaVex.Charting
 			switch (eventType)
 			{
 				case EventType.MouseClick:
-					ChartMouseEventClickDelegate(this, eventArgs);
+					if (ChartMouseEventClickDelegate != null)
+						ChartMouseEventClickDelegate(this, eventArgs);
 					break;
 
 				case EventType.MouseHover:
-					ChartMouseEventHoverDelegate(this, eventArgs);
+					if (ChartMouseEventHoverDelegate != null)
+						ChartMouseEventHoverDelegate(this, eventArgs);
 					break;
 
 				case EventType.MouseMove:
-					ChartMouseEventMoveDelegate(this, eventArgs);
+					if (ChartMouseEventMoveDelegate != null)
+						ChartMouseEventMoveDelegate(this, eventArgs);
 					break;
 				
 				case EventType.MouseWheel:
-					ChartMouseEventWheelDelegate(this, eventArgs);
+					if (ChartMouseEventWheelDelegate != null)
+						ChartMouseEventWheelDelegate(this, eventArgs);
 					break;
 			}
 		}
@@ -2206,19 +2210,23 @@ namespace SolvoTro.IxsaVex.Charting
 			switch (eventType)
 			{
 				case EventType.MouseClick:
-					ChartMarkerEventClickDelegate(this, eventArgs);
+					if (ChartMarkerEventClickDelegate != null)
+						ChartMarkerEventClickDelegate(this, eventArgs);
 					break;
 
 				case EventType.MouseHover:
-					ChartMarkerEventHoverDelegate(this, eventArgs);
+					if (ChartMarkerEventHoverDelegate != null)
+						ChartMarkerEventHoverDelegate(this, eventArgs);
 					break;
 
 				case EventType.MouseMove:
-					ChartMarkerEventMoveDelegate(this, eventArgs);
+					if (ChartMarkerEventMoveDelegate != null)
+						ChartMarkerEventMoveDelegate(this, eventArgs);
 					break;
 				
 				case EventType.MouseWheel:
-					ChartMarkerEventWheelDelegate(this, eventArgs);
+					if (ChartMarkerEventWheelDelegate != null)
+						ChartMarkerEventWheelDelegate(this, eventArgs);
 					break;
 			}
 		}
