@@ -79,12 +79,12 @@ namespace SolvoTro.IxsaVex.Charting
 		protected override void GenerateGridDrawingObjects3D(ref ChartGenerationContext ctx, out Marker3DSingleFile marker3DSingleFileCage)
 		{
 			marker3DSingleFileCage = CreateCage(ref ctx, AxisOrientation.zAxis);
-			// iSection counts every series in ctx.SeriesDrawingList, but the section count passed
-			// along is only the reconciled series count.
+			// iSection counts only the reconciled series, matching the section count passed
+			// along.
 			int iSection = 0;
 			SeriesDrawingCollection reconciledSeriesDrawingList = ctx.SeriesDrawingList.FetchAllReconciledSeriesDrawingObjects();
 			Marker3DSingleFile marker3DSingleFileSeriesTape;
-			foreach (SeriesDrawing seriesDrawing in ctx.SeriesDrawingList)
+			foreach (SeriesDrawing seriesDrawing in reconciledSeriesDrawingList)
 			{
 				marker3DSingleFileSeriesTape = ConstructSeriesAndItsTape(ref ctx, seriesDrawing, iSection, reconciledSeriesDrawingList.Count, marker3DSingleFileCage);
 				marker3DSingleFileCage.Add(marker3DSingleFileSeriesTape);
