@@ -155,9 +155,9 @@ namespace SolvoTro.IxsaVex.Charting
 					for(; nArea < areaList.Count; ++nArea)
 					{
 						double[] percentVal = (double[])percValue[nArea];
-						// When every value at a point is 0, the sum is 0 and 0/0 gives NaN instead
-						// of throwing.
-						percentVal[i] = (dValues[nArea] / dSum) * 100.0;
+						// When every value at a point is 0, the sum is 0 and the percentage is set
+						// to 0.
+						percentVal[i] = (dSum > 0.0) ? (dValues[nArea] / dSum) * 100.0 : 0.0;
 					}
 				}
 
