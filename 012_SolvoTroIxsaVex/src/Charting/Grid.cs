@@ -897,7 +897,7 @@ namespace SolvoTro.IxsaVex.Charting
 				//See if we are repainting axis
 				foreach(VisualGridObject o in visualAxisList)
 				{
-					if(o.IsPointInObject(p, chartArgs))
+					if(o.IsPointInObject(gridCoordPoint, chartArgs))
 					{
 						objectFound = true;
 						args = chartArgs;
