@@ -338,6 +338,7 @@ namespace SolvoTro.IxsaVex.Charting
 					this.GetRunTimeDirectory();
 					string tempFile = Path.GetTempFileName();
 					FileInfo tempInfo = new FileInfo(tempFile);
+					File.Delete(tempFile);
 					this.uniqueFilename = tempInfo.Name.Replace(".tmp", "");
 					// Only the temp file's name is reused, so each request gets a distinct image
 					// file and map name. The image itself goes into the run time directory under
@@ -475,12 +476,12 @@ namespace SolvoTro.IxsaVex.Charting
 							pageLevels++;
 					}
 					// The request path has one separator per folder plus one before the page name.
-					// For example, "/app/sub/page.aspx" has 3, and 3 - 2 = 1. With a relative app
-					// path of "app\" (1 level), the result is 2, giving "..\..\" + the image name.
+					// It already includes the application folders. For example, "/app/sub/page.aspx"
+					// has 3, and 3 - 1 = 2, giving "..\..\" + the image name.
 					// That climbs from /app/sub/ to the web root, where ExportChart saved the
 					// file.
-					pageLevels -= 2;
-					levels += pageLevels;
+					pageLevels -= 1;
+					levels = pageLevels;
 
 					for (int i = 0; i < levels; i++)
 						imageSrc += "..\\";
@@ -524,6 +525,16 @@ namespace SolvoTro.IxsaVex.Charting
 			// objects. It is turned back on after base.OnInit.
 			this.allowAutoSizeToOccur = false;
 			this.HasBeenInitialized = true;
+
+			if (this.theChart == null)
+			{
+				if (0 == this.Width.Value)
+					this.Width = 600;
+				if (0 == this.Height.Value)
+					this.Height = 400;
+				base.OnInit(e);
+				return;
+			}
 
 			if (0 == this.Width.Value)
 			{
@@ -653,6 +664,7 @@ namespace SolvoTro.IxsaVex.Charting
 			{
 				if (!this.InDesignTime)
 				{
+					this.GetRunTimeDirectory();
 					string imageDir = this.Context.Server.MapPath("/");
 					imageDir += this.runTimeImageDir;
 					string[] files = Directory.GetFiles(imageDir);
