@@ -272,8 +272,8 @@ namespace SolvoTro.IxsaVex.Charting
 		}
 
 		/// <summary>
-		/// The element order must match SerializeFromElement exactly. Any exception leaves a partly
-		/// written template with no error reported.
+		/// The element order must match SerializeFromElement exactly. Any exception is passed on to
+		/// the caller.
 		/// </summary>
 		protected override void SerializeToElement(XmlTextWriter writer, TemplateFlags flags)
 		{
@@ -293,7 +293,7 @@ namespace SolvoTro.IxsaVex.Charting
 				writer.WriteElementString("autoTextColor", this.AutoTextColor.ToString());
 				this.TextFormat.SerializeToTemplate(writer, flags, "text");
 			}
-			catch(Exception){}
+			catch(Exception){ throw; }
 		}
 		
 		/// <summary>
