@@ -71,6 +71,7 @@ namespace SolvoTro.IxsaVex.Charting {
 			marginTop.Value = chart.Legend.MarginTop;
 			marginRight.Value = chart.Legend.MarginRight;
 			marginBottom.Value = chart.Legend.MarginBottom;
+			numColumns.Value = chart.Legend.NumberOfColumns;
 			if (chart.Legend.AutoTextColor) {
 				autoTextColor.Checked = true;
 			} else {
@@ -675,7 +676,7 @@ namespace SolvoTro.IxsaVex.Charting {
 
     /// <summary>
     /// NumberOfColumns never goes below 1 here, because the control's Minimum is 1; numColumns is
-    /// not loaded in InitPage, so it starts at 1 whatever the legend holds.
+    /// loaded from the legend in InitPage.
     /// </summary>
     private void numColumns_Leave(object sender, System.EventArgs e) {
       chart.Legend.NumberOfColumns = (int)numColumns.Value;
