@@ -41,10 +41,10 @@ namespace SolvoTro.IxsaVex.Charting
 
 			for(int i=0; i < numLine ; i++) {
 				if ( i < numTop ) {
-					l.PaintLine( e, new PointF( i*(lineSpace), y+h ), new PointF( i*(lineSpace), yUp+i*dYup ));
+					l.PaintLine( e, new PointF( x+i*(lineSpace), y+h ), new PointF( x+i*(lineSpace), yUp+i*dYup ));
 				} else {
 					dYdn = dYup * 2;
-					l.PaintLine( e, new PointF( i*(lineSpace), y+h ), new PointF( i*(lineSpace), yUp+i*dYup-(i-numTop)*dYdn));
+					l.PaintLine( e, new PointF( x+i*(lineSpace), y+h ), new PointF( x+i*(lineSpace), yUp+i*dYup-(i-numTop)*dYdn));
 				}
 			}
 		}
