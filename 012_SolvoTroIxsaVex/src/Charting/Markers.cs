@@ -1289,15 +1289,15 @@ public class SeriesMarker2DBar : SeriesMarker2DLinear {
                     // just the Y text.
                     barPt.X     = (float)this.axisX.TransformPoint((float)(row+startAt));
                 }else{
-                    double  val = this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.X, (row+startAt));
+                    double  val = this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.X, this.axisX.GetSortedDataPoint(row+startAt));
                     barPt.X     = (float)this.axisX.TransformPoint(val);
                     
                     CreateMarkerLabel(val, this.seriesDrawing, this.axisX, markerLabelData);
                 }
 
                 
-                // The Y value is read at the axis' sorted index, while the X value above uses the
-                // raw index. Both must refer to the same point when the X axis reorders data.
+                // The Y value is read at the axis' sorted index, as is the X value above. Both
+                // must refer to the same point when the X axis reorders data.
                 double  yVal = this.seriesDrawing.GetSeries().GetValue(SolvoTro.IxsaVex.SeriesData.SeriesComponent.Y, this.axisX.GetSortedDataPoint(row+startAt));
                 barPt.Y     = (float)this.axisY.TransformPoint(yVal);
 
