@@ -3,6 +3,7 @@ using System.Xml;
 using System.Drawing;
 using System.ComponentModel;
 using System.Runtime.CompilerServices;
+using System.Globalization;
 
 namespace SolvoTro.IxsaVex.Charting
 {
@@ -113,10 +114,10 @@ namespace SolvoTro.IxsaVex.Charting
 				writer.WriteStartElement("font");
 				
 				writer.WriteElementString("fontFamilyName", font.FontFamily.Name.ToString());
-				// The size is written with the current culture, and SerializeFontFromTemplate
-				// reads it back with the current culture, so a template moved between cultures
-				// with different decimal separators may not read back.
-				writer.WriteElementString("size", font.Size.ToString());
+				// The size is written with the invariant culture, and SerializeFontFromTemplate
+				// reads it back with the invariant culture, falling back to the current culture
+				// for templates written before.
+				writer.WriteElementString("size", font.Size.ToString(CultureInfo.InvariantCulture));
 				writer.WriteElementString("style", font.Style.ToString());
 				writer.WriteElementString("unit", font.Unit.ToString());
 				
@@ -140,7 +141,10 @@ namespace SolvoTro.IxsaVex.Charting
 				reader.ReadStartElement("font");
 
 				String fontFamilyName = reader.ReadElementString("fontFamilyName");
-				float size = System.Convert.ToSingle(reader.ReadElementString("size"));
+				String sizeText = reader.ReadElementString("size");
+				float size;
+				if (!float.TryParse(sizeText, NumberStyles.Float, CultureInfo.InvariantCulture, out size))
+					size = System.Convert.ToSingle(sizeText);
 				// The style and unit are parsed ignoring case, and a combined style such as "Bold,
 				// Italic" parses back into the same flags.
 				FontStyle fontStyle = (FontStyle)Enum.Parse(typeof(FontStyle), reader.ReadElementString("style"), true);
