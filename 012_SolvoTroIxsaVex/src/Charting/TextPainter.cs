@@ -55,6 +55,9 @@ namespace SolvoTro.IxsaVex.Charting
 		/// </summary>
 		private Font	font	   = new System.Drawing.Font("Arial", 10);
 
+					// The font this painter created itself, the only one it disposes.
+		private Font	initialFont;
+
 					// Holds formatting information for the text.
 		internal StringFormat	format = new StringFormat();
 
@@ -83,13 +86,15 @@ namespace SolvoTro.IxsaVex.Charting
 		/// </summary>
 		public TextPainter()
 		{
+			initialFont = font;
 		}
 		/// <summary>
 		/// Ensure managed objects are disposed off.
 		/// </summary>
 		~TextPainter()
 		{
-			Font.Dispose();
+			if (font != null && font == initialFont)
+				font.Dispose();
 		}
 
 	#endregion
