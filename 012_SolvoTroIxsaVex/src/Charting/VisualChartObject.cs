@@ -336,11 +336,12 @@ namespace SolvoTro.IxsaVex.Charting
 				Border.SerializeFromTemplate(reader, flags, "border");
 
 				// An exception part way through leaves the fields restored so far in place and is
-				// swallowed silently.
+				// passed on to the caller.
 				ImageMapUrl = reader.ReadElementString("imageMapUrl");
 			}
 			catch(Exception)
 			{
+				throw;
 			}
 		}
 
