@@ -461,13 +461,13 @@ namespace SolvoTro.IxsaVex.Charting
 		{
 			url = System.Web.HttpUtility.HtmlAttributeEncode(url);
 			tooltipText = System.Web.HttpUtility.HtmlAttributeEncode(tooltipText);
-			Point p1 = new Point(rect.Location.X,                 rect.Location.Y);
-			// Writes the bounding-box corners as CIRCLE coordinates, although HTML circle areas
-			// expect a centre and a radius.
-			Point p2 = new Point(rect.Location.X + rect.Size.Width, rect.Location.Y + rect.Size.Height);
+			Point p1 = new Point(rect.Location.X + rect.Size.Width / 2, rect.Location.Y + rect.Size.Height / 2);
+			// Writes CIRCLE coordinates as the centre of the rectangle and half its larger
+			// dimension as the radius.
+			int radius = Math.Max(rect.Size.Width, rect.Size.Height) / 2;
 			StringBuilder sb = new StringBuilder();
 		
-			String parms = sb.AppendFormat("{0},{1} {2},{3}", p1.X, p1.Y, p2.X, p2.Y ).ToString();
+			String parms = sb.AppendFormat("{0},{1},{2}", p1.X, p1.Y, radius ).ToString();
 			sb.Length = 0;
 			if(url.Length == 0)
 				sb.AppendFormat( imageMapFormatter, "CIRCLE", parms, tooltipText, customText); 
