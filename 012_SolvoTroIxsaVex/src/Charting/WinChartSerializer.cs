@@ -99,8 +99,8 @@ namespace SolvoTro.IxsaVex.Charting
                     }
                 }
 
-                // sdCollection stays null when Chart is null, so Count here throws in that case.
-                for(int i = 0; i < sdCollection.Count; i++)
+                // sdCollection stays null when Chart is null; no bind statements are emitted then.
+                for(int i = 0; sdCollection != null && i < sdCollection.Count; i++)
                 {
                     SeriesDrawing sd = (SeriesDrawing)sdCollection[i];
                     SolvoTro.IxsaVex.SeriesData.Series series = sd.GetSeries();
