@@ -221,17 +221,17 @@ namespace SolvoTro.IxsaVex.Engine3D
 		// normal to the x-axis path.
 		public void IncludeSurface(Surface surface, bool bInclude)
 		{
-			Polygons[(int)surface].IncludeExterior = bInclude;
-			Polygons[(int)surface].IncludeInterior = bInclude;
+			Polygons[this.FindPolygonOffset(surface)].IncludeExterior = bInclude;
+			Polygons[this.FindPolygonOffset(surface)].IncludeInterior = bInclude;
 		}
 
 		// Includes or excludes a surface or rectangle.
 		public void IncludeSurface(Surface surface, Side side, bool bInclude)
 		{
 			if( side == Side.Exterior)
-				Polygons[(int)surface].IncludeExterior = bInclude;
+				Polygons[this.FindPolygonOffset(surface)].IncludeExterior = bInclude;
 			else
-				Polygons[(int)surface].IncludeInterior = bInclude;
+				Polygons[this.FindPolygonOffset(surface)].IncludeInterior = bInclude;
 		}
 
 		// Includes or excludes all surfaces of a side all at once.
@@ -414,13 +414,13 @@ namespace SolvoTro.IxsaVex.Engine3D
 		// Exterior fill color for a specific surface.
 		public void SetColorExterior(Surface surface, Color color)
 		{
-			this.Polygons[(int)surface].ColorExterior = color;
+			this.Polygons[this.FindPolygonOffset(surface)].ColorExterior = color;
 		}
 
 		// Interior fill color for a specific surface.
 		public void SetColorInterior(Surface surface, Color color)
 		{
-			this.Polygons[(int)surface].ColorInterior = color;
+			this.Polygons[this.FindPolygonOffset(surface)].ColorInterior = color;
 		}
 
 		// Translate world 3D coordinates into 2D window coordinates. It also resolves
