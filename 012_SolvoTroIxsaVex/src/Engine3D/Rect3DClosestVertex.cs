@@ -101,7 +101,7 @@ namespace SolvoTro.IxsaVex.Engine3D
 			for (int i=0; i<listChildren.Count; i++)
 			{
 				Fig3D child = (Fig3D)listChildren[i];
-				child.FlipXY();
+				child.FlipXYWithXDown(xExtentAdj);
 			}	
 		}
 
