@@ -54,6 +54,7 @@ namespace SolvoTro.IxsaVex.SeriesData
 			// since Random.Next excludes its upper bound.
 			if (fieldSource != null && String.Compare("@userData", fieldSource.ToString()) == 0)
 			{
+				RemoveComponent(seriesCompType);
 				this.RandomizeComponent(seriesCompType, 5, 1, 100);
 				return;
 			}
