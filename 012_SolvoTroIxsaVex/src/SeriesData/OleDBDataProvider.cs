@@ -124,10 +124,11 @@ namespace SolvoTro.IxsaVex.SeriesData
 				DPConnectionException cx = new DPConnectionException("The SelectString property has not been set.");
 				throw cx;
 			}
+			OleDbConnection oleConn = null;
 			try // to create a connection and populate table when successfull
 			{
 				// connect to a db
-				OleDbConnection oleConn = new OleDbConnection();
+				oleConn = new OleDbConnection();
 				oleConn.ConnectionString = connectionString;
 				// The connection is open only while Fill runs. After that all reads come from the
 				// in-memory data set, and connectionIsOpen means the data was loaded.
@@ -182,6 +183,13 @@ namespace SolvoTro.IxsaVex.SeriesData
 			catch (Exception ex)
 			{
 				throw ex;
+			}
+			finally
+			{
+				if (oleConn != null)
+				{
+					oleConn.Dispose();
+				}
 			}
 		}
 
