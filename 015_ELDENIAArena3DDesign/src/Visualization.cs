@@ -134,7 +134,8 @@ namespace ELDENIA.Arena3D.Design
         /// <summary>
         /// Whether playback is enabled.
         /// </summary>
-        [DataProperty(7)]
+        [DataProperty(7),
+         DefaultValue(false)]
         public bool Playback
         {
             get
