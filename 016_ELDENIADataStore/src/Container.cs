@@ -153,7 +153,7 @@ namespace ELDENIA.DataStore
         /// </summary>
         public void Close()
         {
-            if (IsLoaded)
+            if (IsLoaded || m_zipFile != null || m_Stream != null)
             {
                 if (m_zipFile != null) 
                 { 
