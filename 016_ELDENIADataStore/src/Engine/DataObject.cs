@@ -263,7 +263,15 @@ namespace ELDENIA.DataStore.Engine
 				UnRegisterExternalID(oldID);
 
 				//Set new ID
-				SetProperty(index,value);
+				try
+				{
+					SetProperty(index,value);
+				}
+				catch
+				{
+					RegisterExternalID(oldID);
+					throw;
+				}
 
 				//Register new ID 
 				RegisterExternalID((string)Properties[index]);
