@@ -409,9 +409,9 @@ namespace ELDENIA.DataStore.Engine
 				case DataPropertyType.Primitive:
 				case DataPropertyType.Header:
 				    // Bit 4 of the mask additionally copies header values to the root serializer
-				    // under the property alias. ToString is called on the value, so a null header
-				    // value throws here.
-				    if (dProperty.Type == DataPropertyType.Header && (serializationMask & 4) > 0)
+				    // under the property alias. A null header
+				    // value is not copied.
+				    if (dProperty.Type == DataPropertyType.Header && (serializationMask & 4) > 0 && Properties[dProperty.Index] != null)
 				    {
 				        RootSerializer.SetHeaderPropertyValue(dProperty.Alias, Properties[dProperty.Index].ToString());
 				    }
