@@ -22,6 +22,7 @@ namespace ELDENIA.Arena.SimanDataProvider
         private double _Distance;
 
         private bool _oldEntityStopped;
+        private bool _changed;
 
         #endregion
 
@@ -90,12 +91,14 @@ namespace ELDENIA.Arena.SimanDataProvider
             // and the grandparent is not filtered. Otherwise nothing changes, and true is still
             // returned.
             SegmentLink segment = entity.GetContainer<SegmentLink>();
+            _changed = false;
             if (segment != null
                 && segment.Parent != null
                 && segment.Parent.Parent != null
                 && !segment.Parent.Parent.Filtered)
             {
                 _oldEntityStopped = entity.EntityStopped;
+                _changed = true;
                 // Any nonzero Go sets EntityStopped to true, and zero sets it to false. For
                 // example, Go = 2 gives true.
                 entity.EntityStopped = (Go != 0);
@@ -106,7 +109,10 @@ namespace ELDENIA.Arena.SimanDataProvider
         protected override bool Undo(IRuntime rt)
         {
             Entity entity = rt.State.Entities[Entity];
-            entity.EntityStopped = _oldEntityStopped;
+            if (_changed)
+            {
+                entity.EntityStopped = _oldEntityStopped;
+            }
             return true;
         }
 
