@@ -56,6 +56,7 @@ namespace ELDENIA.Arena.SimanDataProvider
         }
 
         private Boolean _oldDisplayable;
+        private Boolean _containerAdded;
 
         /// <summary>
         /// Returns false only when the transporter is not known. A filtered transporter counts as
@@ -63,6 +64,7 @@ namespace ELDENIA.Arena.SimanDataProvider
         /// </summary>
         protected override bool Do(IRuntime rt)
         {
+            _containerAdded = false;
             if (rt.State.Transporters.ContainsKey(Transporter))
             {
                 Transporter trs = rt.State.Transporters[Transporter];
@@ -76,9 +78,10 @@ namespace ELDENIA.Arena.SimanDataProvider
                     // Only a display flag of exactly 1 makes the entity displayable. Any other
                     // value hides it.
                     entity.Displayable = (Display == 1);
+                    entity.AddContainer(unit, -1);
+                    _containerAdded = true;
                 }
 					
-				entity.AddContainer(unit, -1);
                 return true;
             }
 
@@ -91,14 +94,17 @@ namespace ELDENIA.Arena.SimanDataProvider
             
             // Removes the most recent container, so events must be undone in the reverse order of
             // Do.
-            entity.RemoveContainer(entity.LastContainer); 
+            if (entity != null && _containerAdded)
+            {
+                entity.RemoveContainer(entity.LastContainer);
+            }
             
             if (rt.State.Transporters.ContainsKey(Transporter))
             {
                 Transporter trs = rt.State.Transporters[Transporter];
                 TransporterUnit unit = trs.Units[Unit];
-                // Visibility is restored only while the transporter is still known.
-                if (entity != null) entity.Displayable = _oldDisplayable;
+                // Visibility is restored only while the transporter is still known and Do changed it.
+                if (entity != null && _containerAdded) entity.Displayable = _oldDisplayable;
             }
             return true;
         }
