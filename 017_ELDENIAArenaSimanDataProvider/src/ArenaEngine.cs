@@ -188,7 +188,7 @@ namespace ELDENIA.Arena.SimanDataProvider
             try
             {
                 // OpenExisting throws if the mapping or the events have not been created yet. The
-                // exception escapes the thread.
+                // exception puts the engine into the fail state.
                 mmf = MemoryMappedFile.OpenExisting("ArenaSimulation.MMF");
                 s = mmf.CreateViewStream();
                 r = new BinaryReader(s);
@@ -209,6 +209,16 @@ namespace ELDENIA.Arena.SimanDataProvider
                     read.Set();
                     ArenaEventListenerProcessEvent(evt);
                 }
+            }
+            catch (ThreadAbortException)
+            {
+                throw;
+            }
+            catch (Exception ex)
+            {
+                Trace.WriteLine(ex);
+                SetFailState();
+                CallForceSimulationStop();
             }
             finally
             {
