@@ -195,6 +195,20 @@ namespace ELDENIA.Arena.SimanDataProvider
 		/// </summary>
 		protected void InitArenaObject()
 		{
+			// Release the previous reference and its event sink...
+			if (m_arenaApp != null)
+			{
+				try
+				{
+					m_helper.Unsubscribe();
+				}
+				catch
+				{
+				}
+				Marshal.ReleaseComObject(m_arenaApp);
+				m_arenaApp = null;
+			}
+
 			// Try to obtain an Arena reference...
 			m_arenaApp = ObtainArenaApplication();
 
