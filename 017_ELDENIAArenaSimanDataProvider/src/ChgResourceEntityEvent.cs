@@ -19,6 +19,8 @@ namespace ELDENIA.Arena.SimanDataProvider
 
         private MoveInfo _oldMoveInfo;
 
+        private bool _Applied;
+
         /// <summary>
         /// Create a new object from <see cref="ChgResourceEntityEvent"/>
         /// class from the info provided
@@ -83,6 +85,7 @@ namespace ELDENIA.Arena.SimanDataProvider
                rt.State.Entities.ContainsKey(Entity))
             {
                 Resource r = rt.State.Resources[Resource];
+                _Applied = !r.Filtered;
 
                 if (!r.Filtered)
                 {
@@ -112,6 +115,11 @@ namespace ELDENIA.Arena.SimanDataProvider
 
         protected override bool Undo(IRuntime rt)
         {
+            if (!_Applied)
+            {
+                return true;
+            }
+
             Resource r = rt.State.Resources[Resource];
             Entity e = rt.State.Entities[Entity];
 
