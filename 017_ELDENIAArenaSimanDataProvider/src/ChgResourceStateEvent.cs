@@ -11,6 +11,7 @@ namespace ELDENIA.Arena.SimanDataProvider
 
         private int _State;
         private int _oldState;
+        private bool _stateChanged;
 
         #endregion
 
@@ -59,6 +60,7 @@ namespace ELDENIA.Arena.SimanDataProvider
             {
                 var res = rt.State.Resources[Resource];
 
+                _stateChanged = !res.Filtered;
                 if (!res.Filtered)
                 {
                     // Kept so Undo can put the previous state index back.
@@ -75,7 +77,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             var res = rt.State.Resources[Resource];
 
-            res.SetStateByIndex(_oldState);
+            if (_stateChanged)
+                res.SetStateByIndex(_oldState);
             return true;
         }
         #endregion
