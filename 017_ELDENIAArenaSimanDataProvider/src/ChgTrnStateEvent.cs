@@ -94,6 +94,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         protected override bool Undo(IRuntime rt)
         {
             Transporter transporter = rt.State.Transporters[Transporter];
+            if (transporter.Filtered)
+                return true;
             TransporterUnit unit = transporter.Units[Unit];
             // This check runs before the old state is restored, so it tests the same state that Do
             // tested. Restoring the state first would test the wrong value.
