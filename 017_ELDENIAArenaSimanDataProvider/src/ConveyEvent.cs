@@ -266,7 +266,7 @@ namespace ELDENIA.Arena.SimanDataProvider
 
             List<SegmentLink> links = SearchLink(cv, beg, end);
 
-            if (links.Count > 0)
+            if (!cv.Filtered && links.Count > 0)
             {
                 entity.AddContainer(_oldEntityContainer, -1);
                 entity.SetMoveInfo(_oldMoveInfo);
