@@ -88,8 +88,11 @@ namespace ELDENIA.Arena.SimanDataProvider
 			Entity ent = rt.State.Entities[this.Entity];
 			Conveyor cnv = rt.State.Conveyors[Conveyor];
 
-			ent.AddContainer(_oldEntityContainer, -1);
-			((SegmentLink)_oldEntityContainer).Add(ent);
+			if (cnv.Filtered == false)
+			{
+				// AddContainer also puts the entity back into the holding area or segment link.
+				ent.AddContainer(_oldEntityContainer, -1);
+			}
 
 			return true;
 		}
