@@ -85,6 +85,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             Entity entity = rt.State.Entities[Entity];
             Queue queue = rt.State.Queues[Queue];
+            if (queue.Filtered)
+                return true;
             entity.RemoveContainer(queue);
             entity.SetMoveInfo(_oldMoveInfo);
             return true;
