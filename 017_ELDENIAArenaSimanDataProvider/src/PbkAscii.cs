@@ -38,8 +38,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         public override bool ReadBool()
         {
             EatWhiteSpace();
-            // Consumes one character and returns true only when that character is '0'.
-            return (_data.Read() == 0x30);
+            // Consumes one character and returns true only when that character is '1'.
+            return (_data.Read() == 0x31);
         }
 
         public override string ReadString()
