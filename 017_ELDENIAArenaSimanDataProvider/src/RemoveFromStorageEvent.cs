@@ -88,8 +88,11 @@ namespace ELDENIA.Arena.SimanDataProvider
             var store = rt.State.Storages[Storage];
 
             // Reverses Do in the opposite order: container first, then move info.
-            entity.AddContainer(_oldEntityContainer, -1);
-            entity.SetMoveInfo(_oldMoveInfo);
+            if (!store.Filtered)
+            {
+                entity.AddContainer(_oldEntityContainer, -1);
+                entity.SetMoveInfo(_oldMoveInfo);
+            }
             return true;
         }
     }
@@ -199,6 +202,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             var entity = rt.State.Entities[Entity];
             var cnv = rt.State.Conveyors[Conveyor];
+            if (cnv.Filtered)
+                return true;
             var link = cnv.Segment.Links[Link];
 
             // Do added the link last, so the last container is that link.
