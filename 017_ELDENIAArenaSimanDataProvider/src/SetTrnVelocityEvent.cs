@@ -119,9 +119,12 @@ namespace ELDENIA.Arena.SimanDataProvider
             if (rt.State.Transporters.ContainsKey(key))
             {
                 Transporter transporter = rt.State.Transporters[key];
-                TransporterUnit unit = transporter.Units[Unit];
+                if (!transporter.Filtered)
+                {
+                    TransporterUnit unit = transporter.Units[Unit];
 
-                unit.Velocity = _oldVelocity;
+                    unit.Velocity = _oldVelocity;
+                }
 
                 return true;
             }
