@@ -75,6 +75,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             Conveyor conv = rt.State.Conveyors[Conveyor];
 
+            _oldVelocities = null;
+
             if (!conv.Filtered)
             {
                 // A fresh dictionary on each Do keeps repeated Do/Undo cycles from mixing saved
