@@ -126,6 +126,7 @@ namespace ELDENIA.Arena.SimanDataProvider {
             bool removed = base.Remove(key);
             if (removed) {
                 value.InvokeAnimationObjectChanged(this, new ObjectChangeEventArgs(value, ObjectChangeType.Removed));
+                this.OnObjectChanged(this, new ObjectChangeEventArgs(value, ObjectChangeType.Removed));
             }
             return removed;
         }
