@@ -100,6 +100,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             Entity entity = rt.State.Entities[Entity];
             Station station = rt.State.Stations[Station];
+            if (station.Filtered)
+                return true;
 
             if (Transporter > 0)
             {
