@@ -31,6 +31,7 @@ namespace ELDENIA.Arena.SimanDataProvider
         private SimanBlockType _oldBlock;
 
         private bool _removePath;
+        private bool _moved;
 
         /// <summary>
         /// Create a new object from <see cref="TransferEvent"/>
@@ -164,6 +165,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             Entity entity = rt.State.Entities[Entity];
 
+            _moved = false;
+
             // A zero or negative station ID on either side means no movement, and the event still
             // returns true.
             if (this.BegStation > 0 && EndStation > 0)
@@ -191,6 +194,7 @@ namespace ELDENIA.Arena.SimanDataProvider
                 // but the entity stays in place.
                 if (!p.Filtered && Path == 0)
                 {
+                    _moved = true;
                     _oldMoveInfo = entity.CloneMoveInfo();
                     entity.SetMoveInfo(Duration, Direction, Velocity);
 
@@ -218,11 +222,14 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             Entity entity = rt.State.Entities[Entity];
 
+            if (BegStation <= 0 || EndStation <= 0)
+                return true;
+
             Station begin = rt.State.Stations[BegStation];
             Station end = rt.State.Stations[EndStation];
             Path p = rt.State.Paths.GetPath(begin, end);
 
-            if (Transporter > 0)
+            if (Transporter > 0 && _oldTrnUnitContainer != null)
             {
                 Transporter trn = rt.State.Transporters[Transporter];
                 TransporterUnit unit = trn.Units[Unit];
@@ -250,13 +257,16 @@ namespace ELDENIA.Arena.SimanDataProvider
                 {
                     rt.State.Paths.Remove(p);
                 }
-                else
+                else if (_moved)
                 {
                     AssignAnimationPath(entity, _oldPath);
                 }
 
-                entity.SetMoveInfo(_oldMoveInfo);
-                entity.AddContainer(_oldEntityContainer, -1);
+                if (_moved)
+                {
+                    entity.SetMoveInfo(_oldMoveInfo);
+                    entity.AddContainer(_oldEntityContainer, -1);
+                }
             }
 
             return true;
