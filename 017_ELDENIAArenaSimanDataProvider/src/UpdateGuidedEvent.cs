@@ -175,6 +175,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             Entity entity = rt.State.Entities[Entity];
             Transporter transporter = rt.State.Transporters[Transporter];
+            if (transporter.Filtered)
+                return true;
             TransporterUnit unit = transporter.Units[Unit];
 
             switch (Action)
