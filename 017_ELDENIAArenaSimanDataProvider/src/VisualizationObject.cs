@@ -19,11 +19,25 @@ namespace ELDENIA.Arena.SimanDataProvider
         }
 
         /// <summary>
-        /// Swaps the wrapped object without releasing the previous one or resetting the cached
-        /// AnimationProxy, which keeps wrapping the proxy taken from the earlier object.
+        /// Swaps the wrapped object. A different object releases the previous one and disposes the
+        /// cached AnimationProxy, so that it is created again from the new object.
         /// </summary>
         public void Attach(IVisualization visualization)
         {
+            if (!ReferenceEquals(m_visualization, visualization))
+            {
+                if (m_animationProxy != null)
+                {
+                    m_animationProxy.Dispose();
+                    m_animationProxy = null;
+                }
+
+                if (m_visualization != null)
+                {
+                    Marshal.ReleaseComObject(m_visualization);
+                }
+            }
+
             m_visualization = visualization;
         }
 
