@@ -167,7 +167,7 @@ namespace ELDENIA.Arena.Logic
 
 		public BoundingBox GetBBox(string stateName)
 		{
-			if (m_boundigBoxes.ContainsKey(stateName))
+			if (m_boundigBoxes != null && m_boundigBoxes.ContainsKey(stateName))
 			{
 				return m_boundigBoxes[stateName];
 			}
