@@ -633,11 +633,14 @@ namespace ELDENIA.Arena.Logic
 
             // A point set is kept as a snapshot of its points.
             object oldPoints = null;
+            bool oldHasLine = storage.Line != null;
+            Vector oldLinePosition = Vector.Empty;
+            Vector oldLineRotation = Vector.Empty;
             if (storage.Line == null) {
                 oldPoints = ((PGWStorage)PGWObject).Snapshot;
             } else {
-                storage.Line.Position.ToString();
-                storage.Line.Rotation.ToString();
+                oldLinePosition = storage.Line.Position.Clone();
+                oldLineRotation = storage.Line.Rotation.Clone();
             }
 
             #endregion
@@ -708,14 +711,14 @@ namespace ELDENIA.Arena.Logic
                     // business object.
                     BCSceneObjectBase feStorage = AddToSceneObjectManager(newStorage, false);
                     
-                    if (newStorage.Line == null) {
+                    if (!oldHasLine) {
                         //force update...
                         ((PGWStorage)feStorage.PGWObject).Snapshot = oldPoints;
                     } else {
                         //explicitly assigned if a line
                         Arena3D.Design.Point linePoint = newStorage.SetLinePoint(0);
-                        linePoint.Position = oldPosition.Clone();
-                        linePoint.Rotation = oldRotation.Clone();
+                        linePoint.Position = oldLinePosition.Clone();
+                        linePoint.Rotation = oldLineRotation.Clone();
                     }
 
                     AddToScene(feStorage);
