@@ -252,6 +252,7 @@ namespace ELDENIA.Arena.Logic
             string oldName = obj.Name;
             Vector oldPosition = obj.Position.Clone();
             Vector oldRotation = obj.Rotation.Clone();
+            double oldScale = obj.Scale;
             bool oldLocked = obj.IsLocked;
             double oldMaxArrivalTime = obj.MaxArrivalTime;
             int oldColor = obj.Color;
@@ -316,6 +317,7 @@ namespace ELDENIA.Arena.Logic
                 newObj.Name = oldName;
                 newObj.Position = oldPosition.Clone();
                 newObj.Rotation = oldRotation.Clone();
+                newObj.Scale = oldScale;
                 newObj.IsLocked = oldLocked;
                 newObj.MaxArrivalTime = oldMaxArrivalTime;
                 newObj.Color = oldColor;
