@@ -454,7 +454,7 @@ namespace ELDENIA.Arena.Logic
                         }
 
                         //check if the mesh animation speed is >= frame rate of the scene
-                        if (sns.Mesh != null && sns.Mesh.Animation != null && sns.Mesh.Animation.Speed > designViz.SceneDesign.FrameRate)
+                        if (sns.Mesh != null && sns.Mesh.Animation != null && designViz.SceneDesign != null && sns.Mesh.Animation.Speed > designViz.SceneDesign.FrameRate)
                         {
                             items.Add(ELDENIA.Arena.UI.Visualization.ValidationHelper.CreateWarning(
                                    this.GetNavigationInfo(sns.ID), "W_SCENENODESTATE_ANIMATION_SPEED_TOO_HIGH_2", new string[] { sns.Name, this.Data.Name }));
