@@ -540,7 +540,7 @@ namespace ELDENIA.Arena.Logic
 					(
 						new List<Vector>()
 							{
-								elements[(elements.Length - 1)].Position,
+								basePosition + elements[(elements.Length - 1)].Position,
 								(elements[(elements.Length - 1)].Position - elements[(elements.Length - 2)].Position).HorizontalAngle2  - new Vector(0, 0, 90)
 							}
 					).ToArray();
@@ -550,13 +550,13 @@ namespace ELDENIA.Arena.Logic
 					(
 						new List<Vector>()
 							{
-								elements[(0)].Position,
+								basePosition + elements[(0)].Position,
 								(elements[(1)].Position - elements[(0)].Position).HorizontalAngle2  - new Vector(0, 0, 90)
 							}
 					).ToArray();
 			else
 			{			 // somewhere in between or outside
-				Vector[] vectors = ConnectorPart(basePosition, startPositionRelative, elements, reverse);
+				Vector[] vectors = ConnectorPart(basePosition, startPositionRelative, elements, false);
 				return new Vector[] { vectors[0], (vectors[1] - vectors[0]).HorizontalAngle2 - new Vector(0, 0, 90) };
 			}
 		}
