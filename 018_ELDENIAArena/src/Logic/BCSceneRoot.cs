@@ -571,11 +571,11 @@ namespace ELDENIA.Arena.Logic
                 tempAmbient = HSVToRGB(buffArray);
 
                 buffArray = RGBToHSV(Color.FromArgb(myLight.DiffuseColor));
-                buffArray[2] = ReTransform(ReTransform(buffArray[2], -contrast), brightness);
+                buffArray[2] = ReTransform(ReTransform(buffArray[2], contrast), brightness);
                 tempDiffuse = HSVToRGB(buffArray);
 
                 buffArray = RGBToHSV(Color.FromArgb(myLight.SpecularColor));
-                buffArray[2] = ReTransform(ReTransform(buffArray[2], -contrast), brightness);
+                buffArray[2] = ReTransform(ReTransform(buffArray[2], contrast), brightness);
                 tempSpecular = HSVToRGB(buffArray);
 
                 light = new Light(tempAmbient, tempDiffuse, tempSpecular, 
@@ -650,8 +650,7 @@ public void SetBaseLights()
                 buffArray = RGBToHSV(m_baseLights[index].ambientColor);
                 // Ambient uses the negated contrast while diffuse and specular use +contrast.
                 // Raising contrast therefore darkens the ambient part and brightens the direct
-                // parts. CountBaseLights inverts only the -contrast form for all three colours, so
-                // it recovers the diffuse and specular bases exactly only when contrast is 0.
+                // parts. CountBaseLights inverts the matching contrast form for each colour.
                 buffArray[2] = Transform(Transform(buffArray[2], brightness), -contrast);
                 tempAmbient = HSVToRGB(buffArray);
 
