@@ -19,8 +19,8 @@ namespace ELDENIA.Arena.Logic
             m_maxEdge = maxEdge;
             // Abs keeps the width non-negative even when the corners arrive swapped.
             m_width = Math.Abs(m_maxEdge.Y - m_minEdge.Y);
-            // With Y from -1 to 3, width is 4 and offset is 3 - 4/2 = 1.
-            m_offset = Math.Abs(m_maxEdge.Y) - m_width/2;
+            // With Y from -1 to 3, width is 4 and offset is (3 + -1)/2 = 1.
+            m_offset = (m_maxEdge.Y + m_minEdge.Y)/2;
         }
 
         public double Width
