@@ -603,11 +603,23 @@ namespace ELDENIA.Arena.UI.Services.Visualization
         public void Dispose()
         {
             // The maker is nulled after disposal, so a second Dispose does nothing. Later requests
-            // would then fail on a null maker. Worker threads are not stopped here.
-            if (m_snapshotMaker != null)
+            // would then fail on a null maker. A running worker batch is waited for, and workers
+            // that get the lock afterwards skip their work.
+            while (!Monitor.TryEnter(lockit))
             {
-                m_snapshotMaker.Dispose();
-                m_snapshotMaker = null;
+                Application.DoEvents();
+            }
+            try
+            {
+                if (m_snapshotMaker != null)
+                {
+                    m_snapshotMaker.Dispose();
+                    m_snapshotMaker = null;
+                }
+            }
+            finally
+            {
+                Monitor.Exit(lockit);
             }
         }
 
@@ -776,6 +788,10 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                 // every file in it has been rendered.
                 lock (lockit)
                 {
+                    if (m_snapshotMaker == null)
+                    {
+                        return;
+                    }
                     switch (cmdParams.Action)
                     {
                         case SnapshotAction.Snapshot:
