@@ -73,7 +73,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 		{
 			foreach (SceneNodeState sn in omTemplate.States)
 			{
-				if (sn.Mesh.Index == index)
+				if (sn.Mesh != null && sn.Mesh.Index == index)
 				{
 					return sn.Mesh;
 				}
