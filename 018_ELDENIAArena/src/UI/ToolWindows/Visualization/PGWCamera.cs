@@ -138,9 +138,9 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization {
                 if (!(value < 9999999d)) {
                     throw new Exception("A positive number (smaller than 9999999) is expected.");
                 }
-                // Read through the getter before the change, so the stored undo value is in
-                // display units, not raw data units.
-                double oldVal = this.Far;
+                // Read from the data before the change, so the stored undo value is in raw data
+                // units, not display units.
+                double oldVal = this.Data.Far;
                 ActionHistoryPath path = this.GetRootPath();
                 // Both lambdas look the wrapper up again through the root path instead of
                 // capturing this. That way undo and redo still work after the grid has made a new
@@ -185,7 +185,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization {
                 if (!(value >= minValue)) {
                     throw new Exception(string.Format("A positive number (greater or equal to {0}) is expected.", minValue));
                 }
-                double oldVal = this.Near;
+                double oldVal = this.Data.Near;
                 ActionHistoryPath path = this.GetRootPath();
                 History.DoAction((ActionState s) => {
                     PGWCamera camera = (PGWCamera)this.GetContextByRootPath(path);
@@ -214,13 +214,14 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization {
         public Vector Target {
             get { return GraphicResourceProvider.DisplayUnitConversionRate * this.Data.Target; }
             set {
-                Vector oldVal = this.Target;
+                Vector oldVal = this.Data.Target;
+                bool ignoreRate = IgnoreDisplayUnitConversionRate;
                 ActionHistoryPath path = this.GetRootPath();
                 History.DoAction((ActionState s) => {
                     PGWCamera camera = (PGWCamera)this.GetContextByRootPath(path);
                     if (camera != null) {
                         Camera data = camera.Data;
-                        data.Target = IgnoreDisplayUnitConversionRate ? value : value / GraphicResourceProvider.DisplayUnitConversionRate;
+                        data.Target = ignoreRate ? value : value / GraphicResourceProvider.DisplayUnitConversionRate;
                         camera.OnPropertyChanged(new PropertyChangedArgs(PROPERTY_TARGET_PERSPECTIVE));
                         return true;
                     }
@@ -243,9 +244,9 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization {
         public Vector2D Target2D {
             // The 2D target keeps only X and Y of the 3D target. When it is written back, Z is set
             // to 0.
-            get { return GraphicResourceProvider.DisplayUnitConversionRate * new Vector2D(this.Target); }
+            get { return GraphicResourceProvider.DisplayUnitConversionRate * new Vector2D(this.Data.Target); }
             set {
-                Vector2D oldVal = this.Target2D;
+                Vector2D oldVal = new Vector2D(this.Data.Target);
                 ActionHistoryPath path = this.GetRootPath();
                 History.DoAction((ActionState s) => {
                     PGWCamera camera = (PGWCamera)this.GetContextByRootPath(path);
@@ -327,7 +328,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization {
                 if (!(value > 0d)) {
                     throw new Exception("A positive number (greater than 0) is expected.");
                 }
-                double oldVal = Width;
+                double oldVal = this.Data.Width;
                 ActionHistoryPath path = this.GetRootPath();
                 History.DoAction((ActionState s) => {
                     PGWCamera camera = (PGWCamera)this.GetContextByRootPath(path);
