@@ -551,9 +551,9 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
             }
             set
             {
-                // oldVal is the displayed, converted value, yet undo writes it straight into the
+                // oldVal is the stored, unconverted value, so undo writes it straight back into the
                 // stored field with no division.
-                double oldVal = this.LinePatternWidth;
+                double oldVal = this.Data.LinePatternWidth;
                 ActionHistoryPath path = GetRootPath();
                 History.DoAction(
                     delegate(ActionState s)
@@ -593,8 +593,8 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
             }
             set
             {
-                // Same unit handling as LinePatternWidth. oldVal is also in display units here.
-                double oldVal = this.LinePatternOffset;
+                // Same unit handling as LinePatternWidth. oldVal is also in stored units here.
+                double oldVal = this.Data.LinePatternOffset;
                 ActionHistoryPath path = GetRootPath();
                 History.DoAction(
                     delegate(ActionState s)
