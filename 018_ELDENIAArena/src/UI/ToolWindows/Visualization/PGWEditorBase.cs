@@ -194,13 +194,13 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                                          if (context != null)
                                          {
                                              var leadData = context.SceneNodeData;
-                                             // This reverses the getter. The owner's position is
-                                             // subtracted, then the result is divided by the rate:
-                                             // (30,0,0) minus owner (2,0,0) gives (28,0,0), and
-                                             // dividing by 10 gives (2.8,0,0). The owner offset is
-                                             // only subtracted when the conversion rate applies.
+                                             // This reverses the getter. The owner's position, scaled
+                                             // by the rate, is subtracted, then the result is divided
+                                             // by the rate: (30,0,0) minus owner (2,0,0) * 10 gives
+                                             // (10,0,0), and dividing by 10 gives (1,0,0). The owner
+                                             // offset is only subtracted when the conversion rate applies.
                                              if (!IgnoreDisplayUnitConversionRate && leadData.Owner is Resource)
-                                                 leadData.Position = value - ((Resource)leadData.Owner).Position;
+                                                 leadData.Position = value - GraphicResourceProvider.DisplayUnitConversionRate * ((Resource)leadData.Owner).Position;
                                              else
                                                  leadData.Position = value;
                                              // This must run after the owner offset has been
