@@ -268,7 +268,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 							if (id > -1)
 							{
 								omElm = GetElementByID(omHoldingArea, elementIDs[i]);
-								omElm.Rotation.Z = newRot[i];
+								if (omElm != null)
+								{
+									omElm.Rotation.Z = newRot[i];
+								}
 							}
 						}
 						ia.OnPropertyChanged(new PropertyChangedArgs(PROPERTY_ELEMENT_ROTATION));
@@ -289,7 +292,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 							if (id > -1)
 							{
 								omElm = GetElementByID(omHoldingArea, id);
-								omElm.Rotation.Z = oldRot[i];
+								if (omElm != null)
+								{
+									omElm.Rotation.Z = oldRot[i];
+								}
 							}
 						}
 						ia.OnPropertyChanged(new PropertyChangedArgs(PROPERTY_ELEMENT_ROTATION));
@@ -413,7 +419,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 						{
 							HoldingArea omHoldingArea = ia.Data;
 							SetItemsPositionType(omHoldingArea, value);
-							EnableLineProperties(value == HoldingAreaItemsPositionType.Line);
+							ia.EnableLineProperties(value == HoldingAreaItemsPositionType.Line);
 							ia.OnPropertyChanged(new PropertyChangedArgs(PROPERTY_TYPE));
 							return true;
 						}
@@ -448,7 +454,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 									omHoldingArea.Line.Position = omPos;
 									break;
 							}
-							EnableLineProperties(oldVal == HoldingAreaItemsPositionType.Line);
+							ia.EnableLineProperties(oldVal == HoldingAreaItemsPositionType.Line);
 							ia.OnPropertyChanged(new PropertyChangedArgs(PROPERTY_TYPE));
 							return true;
 						}
@@ -594,14 +600,14 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 								{
 									if (omHoldingArea.Owner is Resource)
 									{
-										omHoldingArea.Line.Position = value - omHoldingArea.Position - ((Resource)omHoldingArea.Owner).Position;
+										omHoldingArea.Line.Position = value - GraphicResourceProvider.DisplayUnitConversionRate * (omHoldingArea.Position + ((Resource)omHoldingArea.Owner).Position);
 									}
 									else
 									{
-										omHoldingArea.Line.Position = value - omHoldingArea.Position;
+										omHoldingArea.Line.Position = value - GraphicResourceProvider.DisplayUnitConversionRate * omHoldingArea.Position;
 									}
 									Point omPoint = omHoldingArea.Line;
-									// This reverses the getter: parent offsets are subtracted and
+									// This reverses the getter: scaled parent offsets are subtracted and
 									// the result is divided by the conversion rate to get local
 									// model units.
 									omPoint.Position = omPoint.Position / GraphicResourceProvider.DisplayUnitConversionRate;
