@@ -195,7 +195,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
             {
                 // The browse entry opens a file editor; a cancelled dialog returns null and
                 // nothing changes. An empty result assigns the default application mesh for the
-                // owner's scene node type.
+                // template's scene node type.
                 if (value == "<Browse folders...>")
                 {
                   var p = new HistorySnapshotUITypeEditor.EditValueProvider(PGWSceneNodeTemplateRoot.PROPERTY_FILE);
@@ -218,7 +218,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 
                       if (String.IsNullOrEmpty(value))
                       {
-                        this.ActionFileToAll(GraphicResourceProvider.GetApplicationResourceFileIdBySceneNodeType(((SceneNodeTemplate)Data.Owner).Type));
+                        this.ActionFileToAll(GraphicResourceProvider.GetApplicationResourceFileIdBySceneNodeType(Data.Type));
                       }
                       else
                       {
