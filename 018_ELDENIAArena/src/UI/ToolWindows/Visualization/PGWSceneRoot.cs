@@ -403,6 +403,14 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 
               newResFileID = toBackTexture.ID;
             }
+            else
+            {
+              ELDENIA.Arena3D.Design.ResourceFile texture =
+                ((ELDENIA.Arena3D.Design.Visualization)Data.Root).Library.GraphicResources.GetByName( value );
+
+              if( texture != null )
+                newResFileID = texture.ID;
+            }
             libraryBrowserDlg.Dispose();
           }
           else
@@ -463,9 +471,8 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
             if( oldResFileID == null ) {
               scene.BackTexture = null;
             } else {
-              // Here the library is reached through the scene's owner's owner. In the do step it
-              // is reached through scene.Owner directly.
-              var oldLibrary = ((ELDENIA.Arena3D.Design.Visualization)((Scene)scene.Owner).Owner).Library;
+              // Here the library is reached through scene.Owner directly, as in the do step.
+              var oldLibrary = ((ELDENIA.Arena3D.Design.Visualization)scene.Owner).Library;
               ELDENIA.Arena3D.Design.ResourceFile oldTexture = null;
               try {
                 oldTexture = oldLibrary.GraphicResources[ oldResFileID ];
