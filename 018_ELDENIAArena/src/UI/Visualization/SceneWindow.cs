@@ -418,6 +418,7 @@ namespace ELDENIA.Arena.UI.Visualization
                                 CReports.ReportError(x);
                             }
                         }
+                        b.IgnoreVrlUpdate = false;
                     }
                     break;
             }
@@ -1827,7 +1828,7 @@ namespace ELDENIA.Arena.UI.Visualization
             // When a "SceneLayout" editor is open, its own close result decides whether this
             // window closes.
             EditorWindow[] ewA = EditorWindowsServiceProvider.Instance.EditorWindows.GetEditorsByID("SceneLayout");
-            if(ewA.Length>0)
+            if(ewA.Length>0 && !e.Cancel)
                 e.Cancel = !ewA[0].CloseEditor(m_closePrompt);
             base.OnClosing(e);
         }
