@@ -460,7 +460,7 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
             foreach (StructSceneNodeItem structure in this.m_editStateVisibleItems)
             {
                 // Always we have to update list, because AGX Mesh update can cause animation task addition.
-                if (structure.nodeItemType != EDT_GO_TYPE.EDT_GO_MESH || (structure.nodeItemType == EDT_GO_TYPE.EDT_GO_MESH && structure.index == this.m_MeshStates[this.m_currentState]))
+                if (structure.nodeItemType != EDT_GO_TYPE.EDT_GO_MESH || (structure.nodeItemType == EDT_GO_TYPE.EDT_GO_MESH && this.m_MeshStates.ContainsKey(this.m_currentState) && structure.index == this.m_MeshStates[this.m_currentState]))
                 {
                     CNodeItemVisibility itemVisibility = new CNodeItemVisibility();
                     itemVisibility.partIndex = structure.index;
