@@ -119,9 +119,8 @@ namespace ELDENIA.Arena.UI.Visualization.VisualizationRenderingLogic
                 SetPosition(batch, node.Position, false);
                 SetRotation(batch, node.Rotation);
 
-                // The loop runs to Points.Count inclusive, which is one more than the number of
-                // points.
-                for (int i = 0; i <= (node as HoldingArea).Points.Count; i++)
+                // The loop runs once for each of the points.
+                for (int i = 0; i < (node as HoldingArea).Points.Count; i++)
                     SetElementScale(batch, EDT_GO_TYPE.EDT_ELEMENT, i, 
                         (Vector)GraphicResourceProvider.ApplicationMeshesScale);
             }
