@@ -427,7 +427,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 				{
 					sb.Append(String.Format("<{0}>{1}</{0}>",
 						XML_ITEM_TAG,
-						dirInfo.FullName));
+						System.Security.SecurityElement.Escape(dirInfo.FullName)));
 				}
 
 				m_lssp.SetLocalSettingsXml("Visualization", ID, sb.ToString());
@@ -1132,7 +1132,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 				{
 					// Each string is written as the inner text of one <item> element, most recent
 					// first.
-					sb.Append(String.Format("<{0}>{1}</{0}>", XML_ITEM_TAG, item));
+					sb.Append(String.Format("<{0}>{1}</{0}>", XML_ITEM_TAG, System.Security.SecurityElement.Escape(item)));
 				}
 
 				LocalSettingsServiceProvider.Instance.SetLocalSettingsXml("Visualization", ID, sb.ToString());
