@@ -119,6 +119,7 @@ namespace ELDENIA.Arena.UI.Visualization
                             Vector trans = new Vector();
                             trans.X = -m_Mesh.Position.X;
                             trans.Y = -m_Mesh.Position.Y;
+                            trans.Z = -m_Mesh.Position.Z;
 
                             image = m_createCommand(stream, trans, m_Mesh.Rotation, sizeInPixel, sizeInPixel,
                                 CurrentFrame, m_Mesh.Scale, (EnumSMCameraPosition)orientation, backColor, true);
