@@ -149,6 +149,9 @@ namespace IISHelpers
                 Wow64RedirectionHelper.Wow64DisableWow64FsRedirection(ref ptrValue);
             }
 
+            try
+            {
+
 
             XmlDocument xDoc = new XmlDocument();
 
@@ -187,10 +190,10 @@ namespace IISHelpers
                         //build a new ServerWrapper
                         sw = new ServerWrapper(siteName);
                         string[] bindings = bind.Split(delims);
-                        sw._ip = bindings[0];
+                        sw._ip = string.Join(":", bindings, 0, bindings.Length - 2);
                         // For example, "*:80:" gives IP "*", port 80 and host "".
-                        sw._port = UInt16.Parse(bindings[1]);
-                        sw._host = bindings[2];
+                        sw._port = UInt16.Parse(bindings[bindings.Length - 2]);
+                        sw._host = bindings[bindings.Length - 1];
                         al.Add(sw);
 
                     }
@@ -207,11 +210,14 @@ namespace IISHelpers
             {
                 results = (ServerWrapper[])al.ToArray(sw.GetType());
             }
-
+            }
+            finally
+            {
             if (Wow64RedirectionHelper.Is64BitOS())
             {
                 // Revert the redirection to the old pointer (undo the diable from above).
                 Wow64RedirectionHelper.Wow64RevertWow64FsRedirection(ptrValue);
+            }
             }
 
             return results;
