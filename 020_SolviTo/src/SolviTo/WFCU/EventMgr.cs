@@ -270,7 +270,10 @@ namespace SolviTo.WFCU
 				}
 			}
 			//close it up
-			sw.Close();
+			if (null != sw)
+			{
+				sw.Close();
+			}
 
 			//prepend original file to the end of the new file just created
 			PrependFileToFile(sTempFile, m_sLogPathAndName);
