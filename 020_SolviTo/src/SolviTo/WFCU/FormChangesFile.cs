@@ -1,5 +1,6 @@
 using System;
 using System.Xml;
+using System.Linq;
 using System.Security.Principal;
 
 namespace SolviTo.WFCU
@@ -112,7 +113,7 @@ namespace SolviTo.WFCU
 				//If there are any nodes to consider
 				if(authNodeList.Count != 0)		
 				{
-					foreach(XmlNode xmlNode in authNodeList)
+					foreach(XmlNode xmlNode in authNodeList.Cast<XmlNode>().ToList())
 					{
 						//Obtain whats in the pathname attribute of the XML node
 						authApp = xmlNode.Attributes.GetNamedItem("pathName").Value;
@@ -181,7 +182,7 @@ namespace SolviTo.WFCU
 
 					//Loop thru them obtaining attributes and verify
 					//That possible port number and type match exist in the local computer
-					foreach(XmlNode xmlNode in portNodeList)
+					foreach(XmlNode xmlNode in portNodeList.Cast<XmlNode>().ToList())
 					{
 						//Obtain whats in the portNumber and portProtocols attribute of the XML node
 						portNum = xmlNode.Attributes.GetNamedItem("portNumber").Value;
