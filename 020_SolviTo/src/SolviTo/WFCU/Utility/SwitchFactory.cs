@@ -206,7 +206,7 @@ namespace SolviTo.WFCU.Utility
 								if (nNoSpace == -1) // If the Switch doesn't allow no space arguments.
 								{
 									// The argument is the next element. When the switch is last,
-									// sArg stays empty and no error is raised.
+									// sArg stays empty and MissingRequiredArgumentInSwitch is raised.
 									if (i + 1 < sLen)
 									{	
 										//...move on to check
@@ -226,6 +226,12 @@ namespace SolviTo.WFCU.Utility
 											mgr.RecordEvent("ERR_OPTIONS_NOARG", WFCUEventType.ERROR, saS[i-1]);
 											bErr = true;
 										}
+									}
+									else
+									{
+										m_eError = ErrorEnum.MissingRequiredArgumentInSwitch;
+										mgr.RecordEvent("ERR_OPTIONS_NOARG", WFCUEventType.ERROR, saS[i]);
+										bErr = true;
 									}
 								}
 								else // Well if the arg to the switch is always configured to cuddle the switch....
