@@ -1177,7 +1177,7 @@ namespace SolviTo.WFCU
                     foreach (string message in _badPaths)
                     {
                         logOutput.AppendFormat(" {0}", message);
-                        markupString.AppendFormat("<li>{0}</li>", message);
+                        markupString.AppendFormat("<li>{0}</li>", System.Security.SecurityElement.Escape(message));
                     }
                     markupString.AppendFormat("</ul>");
                     markupString.AppendFormat("</ul>");
@@ -1195,7 +1195,7 @@ namespace SolviTo.WFCU
                     foreach (string message in _badRegKeys)
                     {
                         logOutput.AppendFormat(" {0}", message);
-                        markupString.AppendFormat("<li>{0}</li>", message);
+                        markupString.AppendFormat("<li>{0}</li>", System.Security.SecurityElement.Escape(message));
                     }
                     markupString.AppendFormat("</ul>");
                     markupString.AppendFormat("</ul>");
@@ -1215,8 +1215,7 @@ namespace SolviTo.WFCU
                     insertionNode.PrependChild(qnode);
 
                     df = doc.CreateDocumentFragment();
-                    // Paths and key names are inserted as raw markup, so a message containing '&'
-                    // or '<' makes this assignment throw XmlException.
+                    // Paths and key names are escaped before they are added to this markup.
                     df.InnerXml = markupString.ToString();
 
                     anode = doc.CreateElement(WFCUHelpers.FAQNamespacePrefix, WFCUHelpers.tagAnswer,
