@@ -142,6 +142,30 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 		}
 
+		// Task List: a task added to a document that had none and deleted again (Delete key) is gone
+		// from the document too.
+		[Fact]
+		public void TaskListStoresTheDeletionOfTheOnlyTask()
+		{
+			TestDocument doc = LoadDocument(null);
+			try
+			{
+				TaskListControl taskList = ShowTaskList();
+				taskList.LogManager.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Normal, false));
+				Assert.Contains("Move the station", doc.TaskListItems);
+				ListView list = ShellFixture.Find<ListView>(taskList);
+				foreach (ListViewItem item in list.Items)
+					item.Selected = item.Tag is UserTaskListItem;
+				typeof(Control).GetMethod("OnKeyDown", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+					.Invoke(list, new object[] { new KeyEventArgs(Keys.Delete) });
+				Assert.DoesNotContain("Move the station", doc.TaskListItems);
+			}
+			finally
+			{
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
 		// 1.13: the row of a task in the shown Task List has its text drawn on the screen.
 		[Fact]
 		public void TaskListRowsShowTheirTasks()
