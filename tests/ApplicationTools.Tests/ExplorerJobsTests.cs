@@ -11,7 +11,7 @@ using Xunit;
 namespace ELDENIA.ADK.UI.Tests
 {
 	/// <summary>
-	/// The explorer with a document open, and job 1.15: navigating to an object from a task.
+	/// The explorer with a document open, and navigating to an object from a task.
 	/// </summary>
 	[Collection("Shell")]
 	public class ExplorerJobsTests

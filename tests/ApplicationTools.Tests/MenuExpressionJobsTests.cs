@@ -35,7 +35,7 @@ namespace ELDENIA.ADK.UI.Tests
 	}
 
 	/// <summary>
-	/// Job 1.11 in the started shell: menu and toolbar condition expressions.
+	/// Menu and toolbar condition expressions in the started shell.
 	/// </summary>
 	[Collection("Shell")]
 	public class MenuExpressionJobsTests
@@ -47,7 +47,7 @@ namespace ELDENIA.ADK.UI.Tests
 			m_shell = shell;
 		}
 
-		// 1.11: a registered item is enabled, shown and checked by the state of the open document
+		// A registered item is enabled, shown and checked by the state of the open document
 		// and the Output window; its toolbar button's tool tip follows the same state.
 		[Fact]
 		public void ItemsFollowTheStatesAndToolWindowsOfTheirExpressions()

@@ -13,7 +13,7 @@ using Xunit;
 namespace ELDENIA.ADK.UI.Tests
 {
 	/// <summary>
-	/// Jobs 1.13 and 1.16 and the tool windows' content, in the started shell.
+	/// The tool windows, their resources and their content, in the started shell.
 	/// </summary>
 	[Collection("Shell")]
 	public class ToolWindowJobsTests
@@ -44,7 +44,7 @@ namespace ELDENIA.ADK.UI.Tests
 			return taskList;
 		}
 
-		// 1.13: every registered tool window has a View menu item (with its shortcut) that shows it
+		// Every registered tool window has a View menu item (with its shortcut) that shows it
 		// as a tab of the main window; the item of the shown tab hides it, and its neighbour is
 		// selected; development tools only with /debug.
 		[Fact]
@@ -72,7 +72,7 @@ namespace ELDENIA.ADK.UI.Tests
 			Assert.True(((ToolWindow)toolbox.Tag).IsToolVisible);
 		}
 
-		// 1.16: the windows' strings come from the package's text table and their icons from its
+		// The windows' strings come from the package's text table and their icons from its
 		// icon library.
 		[Fact]
 		public void StringsAndIconsComeFromThePackageResources()
@@ -100,7 +100,7 @@ namespace ELDENIA.ADK.UI.Tests
 				PGWTestItem editor = Assert.IsType<PGWTestItem>(grid.SelectedObject);
 
 				PropertyDescriptor name = TypeDescriptor.GetProperties(editor)["Name"];
-				// 1.16: the wrapper's property texts come from its resource file.
+				// The wrapper's property texts come from its resource file.
 				Assert.Equal("Item name", name.DisplayName);
 				Assert.Equal("The name of the item.", name.Description);
 				name.SetValue(editor, "Queue 2");
@@ -166,7 +166,7 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 		}
 
-		// 1.13: the row of a task in the shown Task List has its text drawn on the screen.
+		// The row of a task in the shown Task List has its text drawn on the screen.
 		[Fact]
 		public void TaskListRowsShowTheirTasks()
 		{
@@ -197,7 +197,7 @@ namespace ELDENIA.ADK.UI.Tests
 			}
 		}
 
-		// 1.14: the task list is a drag source: the selected tasks go out as text, as copies; its Copy
+		// The task list is a drag source: the selected tasks go out as text, as copies; its Copy
 		// puts the same on the clipboard.
 		[Fact]
 		public void TaskListDragsItsSelectedTasksAsText()

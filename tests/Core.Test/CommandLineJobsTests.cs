@@ -5,7 +5,7 @@ using Xunit;
 namespace ELDENIA.ADK.UI.Tests
 {
 	/// <summary>
-	/// Jobs 1.3 to 1.6: the program's command line switches, run as processes.
+	/// The program's command line switches, run as processes.
 	/// </summary>
 	public class CommandLineJobsTests
 	{

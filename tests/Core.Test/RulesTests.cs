@@ -11,9 +11,9 @@ using Xunit;
 namespace ELDENIA.ADK.UI.Tests
 {
 	/// <summary>
-	/// The rules the jobs rest on: command line parsing and priorities (1.2, 1.6), registry
-	/// elements, encryption and checksum (1.3, 1.9), expressions (1.11), service start order (1.1),
-	/// logging (1.10), reports (1.7) and the edition gate (1.12).
+	/// The rules the jobs rest on: command line parsing and priorities, registry
+	/// elements, encryption and checksum, expressions, service start order,
+	/// logging, reports and the edition gate.
 	/// </summary>
 	public class RulesTests
 	{

@@ -10,7 +10,7 @@ using Xunit;
 namespace ELDENIA.ADK.UI.Tests
 {
 	/// <summary>
-	/// Jobs 1.1, 1.8 and 1.11: the shell started in this process the way Executor starts it in its
+	/// The shell started in this process the way Executor starts it in its
 	/// domain (execution driver, service manager, manager driver), on the registry that the
 	/// program's /register wrote for the assemblies beside this test.
 	/// </summary>
@@ -26,7 +26,7 @@ namespace ELDENIA.ADK.UI.Tests
 			List<string> stopped = new List<string>();
 			try
 			{
-				// 1.1: the main window with menu bar, toolbar, status bar and tool window area.
+				// The main window with menu bar, toolbar, status bar and tool window area.
 				ShellForm shell = Assert.IsType<ShellForm>(manager.Parent);
 				Assert.NotNull(shell.ToolBar);
 				Assert.NotNull(shell.StatusBar);
@@ -37,7 +37,7 @@ namespace ELDENIA.ADK.UI.Tests
 				Assert.True(manager.ServiceWrappers["CRegistryServiceProvider"].IsStarted);
 				Assert.Contains("Application", manager.LoadedPackages);
 
-				// 1.11: the item's expressions decide its state when its menu opens.
+				// The item's expressions decide its state when its menu opens.
 				XmlDocument doc = new XmlDocument();
 				doc.LoadXml("<menuItem id='x' enableState='!SERVICE.MenuServiceProvider.Started' checkState='COMMAND.debug.Specified' visibilityState='service.MenuServiceProvider.Started OR COMMAND.debug.Specified'/>");
 				MenuItem item = new MenuItem("x");
@@ -51,7 +51,7 @@ namespace ELDENIA.ADK.UI.Tests
 				shell.MainMenu.MenuItems[1].MenuItems[0].PerformSelect();
 				Assert.Equal("Lists the services, starts and stops them", shell.StatusText);
 
-				// 1.8: Tools/Services opens the services overview listing every service.
+				// Tools/Services opens the services overview listing every service.
 				int listed = -1;
 				Shell.OnDialog(f =>
 				{

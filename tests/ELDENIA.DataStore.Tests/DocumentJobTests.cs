@@ -10,7 +10,7 @@ using Xunit;
 namespace ELDENIA.DataStore.Tests
 {
 	/// <summary>
-	/// The document jobs of issue 5 through the calls 018 makes on 015 (Visualization, Scene and
+	/// The document jobs through the calls 018 makes on 015 (Visualization, Scene and
 	/// its collections, Library) over the 016 bases.
 	/// </summary>
 	public class DocumentJobTests
