@@ -71,7 +71,7 @@ namespace ELDENIA.Arena3D.Design
 			{
 				// The cast uses "as", so a value in slot 3 that is not a string array reads as
 				// null rather than throwing.
-				return ((object[])Properties)[3] as string[];
+				return Properties[3] as string[];
 			}
 			set
 			{
@@ -87,7 +87,7 @@ namespace ELDENIA.Arena3D.Design
 			get
 			{
 				// Unboxing with a direct cast throws if slot 4 holds null or a non-int value.
-				return (int)((object[])Properties)[4];
+				return (int)Properties[4];
 			}
 			set
 			{
@@ -102,7 +102,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (string)((object[])Properties)[5];
+				return (string)Properties[5];
 			}
 			set
 			{
@@ -118,7 +118,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (string)((object[])Properties)[6];
+				return (string)Properties[6];
 			}
 			set
 			{
@@ -133,7 +133,7 @@ namespace ELDENIA.Arena3D.Design
         {
             get
             {
-                return (string)((object[])Properties)[7];
+                return (string)Properties[7];
             }
             set
             {

@@ -75,7 +75,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (string)((object[])Properties)[3];
+				return (string)Properties[3];
 			}
 			set
 			{
@@ -90,7 +90,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (string)((object[])Properties)[4];
+				return (string)Properties[4];
 			}
 			set
 			{
@@ -108,7 +108,7 @@ namespace ELDENIA.Arena3D.Design
 			{
 				// A direct unboxing cast, so slot 5 must always hold a bool; the DefaultValue
 				// attribute is what keeps a fresh document from holding null here.
-				return (bool)((object[])Properties)[5];
+				return (bool)Properties[5];
 			}
 			set
 			{
@@ -123,7 +123,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (string)((object[])Properties)[6];
+				return (string)Properties[6];
 			}
 			set
 			{
@@ -140,7 +140,7 @@ namespace ELDENIA.Arena3D.Design
         {
             get
             {
-                return (bool)((object[])Properties)[7];
+                return (bool)Properties[7];
             }
             set
             {
@@ -156,7 +156,7 @@ namespace ELDENIA.Arena3D.Design
         {
             get
             {
-                return (string)((object[])Properties)[8];
+                return (string)Properties[8];
             }
             set
             {
@@ -172,7 +172,7 @@ namespace ELDENIA.Arena3D.Design
         {
             get
             {
-                return (string)((object[])Properties)[9];
+                return (string)Properties[9];
             }
             set
             {
@@ -188,7 +188,7 @@ namespace ELDENIA.Arena3D.Design
         {
             get
             {
-                return (string)((object[])Properties)[10];
+                return (string)Properties[10];
             }
             set
             {
@@ -206,7 +206,7 @@ namespace ELDENIA.Arena3D.Design
             {
                 // Slot 11 must hold a double; a boxed int or float here would make this cast
                 // throw.
-                return (double)((object[])Properties)[11];
+                return (double)Properties[11];
             }
             set
             {
@@ -222,7 +222,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (VisualizationDashboards)((object[])Properties)[12];
+				return (VisualizationDashboards)Properties[12];
 			}
 		}
 
@@ -251,7 +251,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (Library)((object[])Properties)[13];
+				return (Library)Properties[13];
 			}
 		}
 		/// <summary>
@@ -264,7 +264,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (Scene)((object[])Properties)[14];
+				return (Scene)Properties[14];
 			}
 		}
 
@@ -590,7 +590,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (string)((object[])Properties)[15];
+				return (string)Properties[15];
 			}
 			set
 			{
@@ -606,7 +606,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			get
 			{
-				return (string)((object[])Properties)[16];
+				return (string)Properties[16];
 			}
 			set
 			{

@@ -180,7 +180,7 @@ namespace ELDENIA.Arena3D.Design
 		{
 			// The layout panel has a single owner, and the property has no setter, so the panel is
 			// reached only through the stored slot.
-			get{return (Panel)((object[])Properties)[3];}
+			get{return (Panel)Properties[3];}
 		}
 	}
 }
@@ -222,42 +222,42 @@ namespace ELDENIA.Arena3D.Design
 		[DataProperty(3), DefaultValue(0)]
 		public int Ambient
 		{
-			get{return (int)((object[])Properties)[3];}
+			get{return (int)Properties[3];}
 			set{SetProperty(3, value);}
 		}
 		//------
 		[DataProperty(4), DefaultValue(0)]
 		public int Brightness
 		{
-			get{return (int)((object[])Properties)[4];}
+			get{return (int)Properties[4];}
 			set{SetProperty(4, value);}
 		}
 		//------
 		[DefaultValue(0), DataProperty(5)]
 		public int Contrast
 		{
-			get{return (int)((object[])Properties)[5];}
+			get{return (int)Properties[5];}
 			set{SetProperty(5, value);}
 		}
 		//------
 		[DataProperty(6), DefaultValue(0)]
 		public int Diffuse
 		{
-			get{return (int)((object[])Properties)[6];}
+			get{return (int)Properties[6];}
 			set{SetProperty(6, value);}
 		}
 		//------
 		[EnumProperty(7)]
 		public LightTheme LightTheme
 		{
-			get{return (LightTheme)((object[])Properties)[7];}
+			get{return (LightTheme)Properties[7];}
 			set{SetProperty(7, value);}
 		}
 		//------
 		[DataProperty(8), DefaultValue(0)]
 		public int Specular
 		{
-			get{return (int)((object[])Properties)[8];}
+			get{return (int)Properties[8];}
 			set{SetProperty(8, value);}
 		}
 		//------
@@ -266,9 +266,9 @@ namespace ELDENIA.Arena3D.Design
             // An enum slot can be null when the stored data had no value for it, and the
             // LightTheme getter casts it unboxed, so it is set to zero before base validation to
             // keep that cast from failing.
-            if (((object[])Properties)[TypeProperties.GetIndex("LightTheme")] == null)
+            if (Properties[TypeProperties.GetIndex("LightTheme")] == null)
             {
-                ((object[])Properties)[TypeProperties.GetIndex("LightTheme")] = (int)0;
+                Properties[TypeProperties.GetIndex("LightTheme")] = (int)0;
             }
             base.Validate();
         }
@@ -667,14 +667,14 @@ namespace ELDENIA.Arena3D.Design
 		[DataProperty(3)]
 		public override string Name
 		{
-			get{return (string)((object[])Properties)[3];}
+			get{return (string)Properties[3];}
 			set{SetProperty(3, value);}
 		}
 		//------
 		[ObjectProperty(4)]
 		public LibraryDocumentFolders Folders
 		{
-			get{return (LibraryDocumentFolders)((object[])Properties)[4];}
+			get{return (LibraryDocumentFolders)Properties[4];}
 		}
 
         //------
@@ -817,7 +817,7 @@ namespace ELDENIA.Arena3D.Design
 		[DataProperty(5)]
 		public string TaskListItems
 		{
-			get{return (string)((object[])Properties)[5];}
+			get{return (string)Properties[5];}
 			set{SetProperty(5, value);}
 		}
 		//------
@@ -825,7 +825,7 @@ namespace ELDENIA.Arena3D.Design
 		[ELDENIA.DataStore.Engine.XmlAttribute]
 		public string DocumentMemo
 		{
-			get{return (string)((object[])Properties)[6];}
+			get{return (string)Properties[6];}
 			set{SetProperty(6, value);}
 		}
 		//------
