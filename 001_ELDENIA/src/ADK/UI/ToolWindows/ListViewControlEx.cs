@@ -184,15 +184,15 @@ namespace ELDENIA.ADK.UI.ToolWindows
             {                
                 switch (col)
                 {
-                    // Case 2 intentionally draws nothing, so on the template row the focus cell
+                    // The focus column draws nothing, so on the template row the focus cell
                     // shows only the background fill.
-                    case 2: // Always do focus col, in case it has changed 
+                    case TASKFOCUS_COLUMN: // Always do focus col, in case it has changed 
                         break;
 
-                    case 3: // Only do descriptiopn col, in case the text has changed
+                    case TASKDESCRIPTION_COLUMN: // Only do descriptiopn col, in case the text has changed
                         StringFormat sf = new StringFormat();
                         sf.Trimming = StringTrimming.EllipsisCharacter;
-                        g.DrawString(lvi.SubItems[3].Text, lvi.Font, darkGrayBrush, cellBounds, sf);                       
+                        g.DrawString(lvi.SubItems[TASKDESCRIPTION_COLUMN].Text, lvi.Font, darkGrayBrush, cellBounds, sf);                       
                         break;
 
                     default:
@@ -235,7 +235,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
                         // Starts the strike-through x at the sum of the widths of columns 0
                         // through 2 plus the row origin, while the text itself is drawn inside
                         // cellBounds.
-                        startx = Columns[0].Width + Columns[1].Width + Columns[2].Width;
+                        startx = Columns[EMPTY_COLUMN].Width + Columns[TASKTYPE_COLUMN].Width + Columns[TASKFOCUS_COLUMN].Width;
                         startx += lvi.Bounds.X;
                         // The width of the strike-through line equals the measured width of the
                         // description text.
@@ -288,25 +288,25 @@ namespace ELDENIA.ADK.UI.ToolWindows
             int descrWidth = ClientSize.Width - totalColWidth;
             if (descrWidth > 0)
             {
-                Columns[3].Width += descrWidth;
+                Columns[TASKDESCRIPTION_COLUMN].Width += descrWidth;
             }
             else if (descrWidth < 0)
             {
                 // With 150 px of description and -80 px of slack, 70 would be under 100, so the
                 // width is clamped to 100 instead.
-                if (Columns[3].Width + descrWidth >= MINIMUM_DESCRIPTION_WIDTH)
+                if (Columns[TASKDESCRIPTION_COLUMN].Width + descrWidth >= MINIMUM_DESCRIPTION_WIDTH)
                 {
-                    Columns[3].Width += descrWidth;
+                    Columns[TASKDESCRIPTION_COLUMN].Width += descrWidth;
                 }
-                else if (Columns[3].Width > MINIMUM_DESCRIPTION_WIDTH)
+                else if (Columns[TASKDESCRIPTION_COLUMN].Width > MINIMUM_DESCRIPTION_WIDTH)
                 {
-                    Columns[3].Width = MINIMUM_DESCRIPTION_WIDTH;
+                    Columns[TASKDESCRIPTION_COLUMN].Width = MINIMUM_DESCRIPTION_WIDTH;
                 }
             }
             if (m_HeaderEx != null)
             {
                 // Keeps the header hook's grip check in step with the description width.
-                m_HeaderEx.CurrentDescriptionWidth = Columns[3].Width;
+                m_HeaderEx.CurrentDescriptionWidth = Columns[TASKDESCRIPTION_COLUMN].Width;
             }
         }
 
@@ -432,7 +432,7 @@ namespace ELDENIA.ADK.UI.ToolWindows
                         // The focus column reports "1" or "0" as text instead of drawing an image
                         // for the native text queries.
                         case TASKFOCUS_COLUMN: text = (firstLineFocusChecked) ? "1" : "0"; break;
-                        case TASKDESCRIPTION_COLUMN: text = lvi.SubItems[3].Text; break;
+                        case TASKDESCRIPTION_COLUMN: text = lvi.SubItems[TASKDESCRIPTION_COLUMN].Text; break;
                         default: break;
                     }
                 }
