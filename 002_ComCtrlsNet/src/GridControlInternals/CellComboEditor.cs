@@ -60,7 +60,7 @@ namespace ComCtrlsNet.GridControlInternals
         /// <summary>
         /// Picks the first string item whose text starts with the typed key, or with the initial
         /// value, ignoring case. Non-string items are skipped, and a null InitValue with no key
-        /// char throws on sText.Length.
+        /// char matches the first string item.
         /// </summary>
         public void Initialize(CellEditInitArgs e)
         {
@@ -71,7 +71,7 @@ namespace ComCtrlsNet.GridControlInternals
             }
             else
             {
-                sText = (string)e.InitValue;
+                sText = (string)e.InitValue ?? string.Empty;
             }
             bool bFound = false;
             foreach (Object o in this.Items)
@@ -137,14 +137,14 @@ namespace ComCtrlsNet.GridControlInternals
             }
             set
             {
-                // A null value throws here, because value.ToString() is called on it.
+                // A null value is shown as empty text.
                 if (value is string)
                 {
                     this.Text = (string)value;
                 }
                 else
                 {
-                    this.Text = value.ToString();
+                    this.Text = value == null ? string.Empty : value.ToString();
                 }
             }
         }
