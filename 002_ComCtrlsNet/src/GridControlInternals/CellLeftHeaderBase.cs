@@ -20,12 +20,13 @@ namespace ComCtrlsNet.GridControlInternals
 		}
 
 		/// <summary>
-		/// The behavior and draw arguments are not stored, so the lazy defaults below are used
-		/// until the properties are set.
+		/// Null behavior and draw arguments leave the lazy defaults below in use.
 		/// </summary>
 		public CellLeftHeaderBase(string caption, ICellBehavior cellBehavior, ICellDraw cellDraw) : base()
 		{
 			_value = caption;
+			_cellBehavior = cellBehavior;
+			_cellDraw = cellDraw;
 			this.CanSelect = false;
 			this.ReadOnly = true;
 		}
