@@ -70,7 +70,7 @@ namespace ComCtrlsNet.GridControlInternals
 			// Same instance as the argument, so the caller's document-to-control matrix is changed
 			// by the Multiply below.
 			Matrix cellToViewMatrix = documentToControlTransformationMatrix;
-			cellToViewMatrix.Multiply(cellToDocumentMatrix,MatrixOrder.Append);
+			cellToViewMatrix.Multiply(cellToDocumentMatrix,MatrixOrder.Prepend);
 			
 			// Cloned so inverting leaves the cell-to-control matrix that is stored in the result
 			// unchanged.
