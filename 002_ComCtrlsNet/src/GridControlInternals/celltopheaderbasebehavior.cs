@@ -89,6 +89,7 @@ namespace ComCtrlsNet.GridControlInternals
               m.TransformPoints(pt);
               using (Pen p4 = new Pen(Brushes.Black, 5))
                 g.DrawLine(p4, pt[0], pt[1]);
+              g.Dispose();
             }
 
             // Dragging past the left or right edge of the scrollable area scrolls by 5 small
