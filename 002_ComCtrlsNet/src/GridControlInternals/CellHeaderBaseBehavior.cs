@@ -90,6 +90,7 @@ namespace ComCtrlsNet.GridControlInternals
 							{
 								drawingGraphics.DrawLine(pen, drawingPoints[0], drawingPoints[1]);
 							}
+							drawingGraphics.Dispose();
 						}
 						
 						// auto scroll
