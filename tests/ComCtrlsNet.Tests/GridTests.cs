@@ -105,6 +105,32 @@ namespace ComCtrlsNet.Tests
         }
 
         [Fact]
+        public void Grid_opens_the_combo_editor_on_a_cleared_cell()
+        {
+            TestGrid grid = new TestGrid();
+            using (Form form = Ui.Host(grid))
+            {
+                grid.CurrentCellPos.SetPosition(new Position(2, 2));
+                Ui.KeyDown(grid, Keys.Delete);
+                Ui.KeyDown(grid, Keys.F2);
+                Assert.Equal("Process", ((Control)grid.GetCellEditors()[0]).Text);
+            }
+        }
+
+        [Fact]
+        public void Grid_extends_a_selection_sideways_from_a_hidden_last_row()
+        {
+            TestGrid grid = new TestGrid();
+            using (Form form = Ui.Host(grid))
+            {
+                grid.Rows[6].Hidden = true;
+                grid.CurrentCellPos.SetPosition(new Position(1, 2));
+                grid.Selections.Add(new GridControlInternals.Range(new Position(1, 2), new Position(6, 3)));
+                Assert.True(System.Threading.Tasks.Task.Run(() => Ui.KeyDown(grid, Keys.Shift | Keys.Right)).Wait(5000));
+            }
+        }
+
+        [Fact]
         public void Grid_selects_ranges_and_copies_them_as_tab_separated_text()
         {
             TestGrid grid = new TestGrid();

@@ -25,11 +25,19 @@ namespace ComCtrlsNet.Tests
             Assert.Equal(4, kept.GetLength(0));
             Assert.Null(kept[2, 0]);
 
-            // Column-major arrays are written column by column; only fields holding the
-            // delimiter are qualified.
+            // Column-major arrays are written column by column; a field holding the delimiter
+            // is qualified.
             string[,] byColumn = { { "a", "b" }, { "c,d", "e" } };
             Assert.Equal("a,\"c,d\"\nb,e", ConvertCsv.ArrayToCsv(byColumn, ",", "\n", '"', false));
             Assert.Equal(0, ConvertCsv.CSVToArray("", ",", "\n", '"').Length);
+        }
+
+        [Fact]
+        public void Csv_round_trip_keeps_line_breaks_and_empty_last_fields()
+        {
+            string[,] table = { { "two\nlines", "x", "" }, { ",", "", "" } };
+            string csv = ConvertCsv.ArrayToCsv(table, ",", "\n", '"', true);
+            Assert.Equal(table, ConvertCsv.CSVToArray(csv, ",", "\n", '"', true, null));
         }
 
         [Fact]
