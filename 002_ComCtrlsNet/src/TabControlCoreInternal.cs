@@ -321,7 +321,7 @@ namespace ComCtrlsNet
             }
         }
 
-        private struct myResult
+        private struct AbsCoordResult
         {
             public Point p;
             public bool OK;
@@ -332,7 +332,7 @@ namespace ComCtrlsNet
         /// the tabs before it to leftOffset. Example: leftOffset 4, padding 0, earlier widths 60
         /// and 80, x 10 gives 154.
         /// </summary>
-        private myResult getAbsCoord(
+        private AbsCoordResult getAbsCoord(
             TabControlCoreItem DADItem,
             int x,
             int y)
@@ -350,7 +350,7 @@ namespace ComCtrlsNet
                 item = (TabControlCoreItem)this.Controls[i];
                 xOffset += item.Width + padding;
             }
-            myResult r = new myResult();
+            AbsCoordResult r = new AbsCoordResult();
             //Absoluter Punkt:
 
             r.p = new Point(xOffset + x, y);
@@ -415,7 +415,7 @@ namespace ComCtrlsNet
         {
             if (this.dragDropItem != null)
             {
-                myResult P = this.getAbsCoord(dragDropItem, e.X, e.Y);
+                AbsCoordResult P = this.getAbsCoord(dragDropItem, e.X, e.Y);
                 if (P.OK)
                 {
 
