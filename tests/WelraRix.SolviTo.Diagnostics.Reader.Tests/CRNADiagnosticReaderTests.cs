@@ -73,6 +73,16 @@ namespace WelraRix.SolviTo.Diagnostics.Reader.Tests
 		}
 
 		[Fact]
+		public void AnOffsetPastTheFirstRecordStopsThereAndKeepsTheDirection()
+		{
+			CRNADiagnosticReader reader = new CRNADiagnosticReader();
+			reader.Bind(TwoMachines, null, 1033);
+			reader.SetPosition(RNADiagnosticPosition.rnaEND, -10);
+			Assert.Equal(new[] { "Service started", "WFCU has started", "Licence server slow", "No control file", "Activated 2.5 seats", "<end>" },
+				Read(reader, 10));
+		}
+
+		[Fact]
 		public void FilterAndLocaleGoToTheService()
 		{
 			CRNADiagnosticReader reader = new CRNADiagnosticReader();
