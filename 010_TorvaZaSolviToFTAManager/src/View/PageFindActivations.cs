@@ -132,6 +132,12 @@ namespace TorvaZa.SolviTo.FTAManager.View
 
 		private void OnFeatureListRefreshUpdate(object sender, NotificationEventArgs e)
 		{
+			if (this.InvokeRequired)
+			{
+				this.BeginInvoke(new MethodInvoker(delegate { this.OnFeatureListRefreshUpdate(sender, e); }));
+				return;
+			}
+
 			try
 			{
 				// A missing entry or a value that is not a boxed int throws, and the empty catch
