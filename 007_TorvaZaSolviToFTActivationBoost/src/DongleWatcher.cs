@@ -46,7 +46,10 @@ namespace TorvaZa.SolviTo.FTActivationBoost
 
         public void Stop()
         {
-            watcher.Stop();
+            if (watcher != null)
+            {
+                watcher.Stop();
+            }
             tracer.Trace("Dongle watcher stopped");
         }
 
