@@ -13,7 +13,7 @@ using Xunit;
 namespace FTAManager.Tests
 {
     /// <summary>
-    /// Jobs 4.1-4.15 of the activation manager, from its start: the Model, the Presenter and the main
+    /// The activation manager's jobs, from its start: the Model, the Presenter and the main
     /// window joined as Program.Main joins them, against the helper and the stand-ins.
     /// </summary>
     [Collection("manager")]
@@ -60,7 +60,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J01_StartsOnHomeAndNavigatesThePagesAndPassesOnDeviceChanges()
+        public void StartsOnHomeAndNavigatesThePagesAndPassesOnDeviceChanges()
         {
             Assert.Equal(PageID.Home, form.CurrentPage.GetPageID);
             foreach (PageID top in new[] { PageID.FindAvailableActivations, PageID.GetNewActivations, PageID.BorrowActivations,
@@ -116,7 +116,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J02_QueryIsRefusedByTheServiceWithTheProgramsMessage()
+        public void QueryIsRefusedByTheServiceWithTheProgramsMessage()
         {
             ActRequestList requests = presenter.OnGetActivationRequestList();
             requests.Clear();
@@ -128,7 +128,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J03_NewActivationOnlineIsRefused()
+        public void NewActivationOnlineIsRefused()
         {
             ActRequestList requests = presenter.OnGetActivationRequestList();
             requests.Clear();
@@ -140,7 +140,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J04_HostIDFileIsWrittenAndReadAndLicenceFilesMoveToTheActivationFolder()
+        public void HostIDFileIsWrittenAndReadAndLicenceFilesMoveToTheActivationFolder()
         {
             // "Internet near" keeps its phase page among the steps, and the "complete" phase leads on
             // to the licence files brought back
@@ -174,7 +174,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J05_ManualActivationWritesTheLicenceFile()
+        public void ManualActivationWritesTheLicenceFile()
         {
             ManualActivationInfo info = FillManualActivation(presenter.OnCreateManualActivationRequest(), "MAN0000001", "0a1b2c3d4e5f");
             string error = presenter.OnManualActivationCommit(info);
@@ -188,7 +188,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J06_RehostOfflineRemovesTheLinesAndOnlineIsRefused()
+        public void RehostOfflineRemovesTheLinesAndOnlineIsRefused()
         {
             string licence = Path.Combine(work, "rehost.lic");
             File.WriteAllText(licence,
@@ -229,7 +229,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J07_FeatureListHoldsTheQueuedBorrowWithoutALicenceServer()
+        public void FeatureListHoldsTheQueuedBorrowWithoutALicenceServer()
         {
             // a borrow in this user's queue of the helper (Mono has no SIDs: the client names the user)
             string feature = "f" + Guid.NewGuid().ToString("N");
@@ -261,7 +261,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J08_BorrowAndReturnAreRefused()
+        public void BorrowAndReturnAreRefused()
         {
             FeatureInfo feature = new FeatureInfo();
             feature.FeatureName = "sim.pro";
@@ -282,7 +282,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J09_HostIDsOfThisComputer()
+        public void HostIDsOfThisComputer()
         {
             HostIDList ids = null;
             NotificationHandler observer = delegate(object s, NotificationEventArgs e) { ids = e["LocalHostIDs"] as HostIDList; };
@@ -294,7 +294,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J10_LicenceServerStatusStartStopReread()
+        public void LicenceServerStatusStartStopReread()
         {
             // no lmgrd and flexsvr here: never running (Unknown when the process list can't be read)
             Assert.NotEqual(ServerStatus.Running, presenter.OnServerGetStatus());
@@ -305,7 +305,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J11_SearchPathEditGoesThroughTheHelper()
+        public void SearchPathEditGoesThroughTheHelper()
         {
             string folder = Path.Combine(work, "more");
             Directory.CreateDirectory(folder);
@@ -334,7 +334,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J12_HelperServiceStatusRestartAndVersionCheck()
+        public void HelperServiceStatusRestartAndVersionCheck()
         {
             Assert.Equal(HelperServiceStatus.OK, model.GetHelperServiceStatus());
             Assert.NotEqual("?", model.FTABoostVersion);
@@ -345,7 +345,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J13_LogLicenceFileAndFolderViewsReportWhatCantBeOpened()
+        public void LogLicenceFileAndFolderViewsReportWhatCantBeOpened()
         {
             Directory.CreateDirectory(presenter.LocalActivationFolder);
             List<string> seen = Dialogs.Run(() => presenter.OnBrowseActivationDirectory(form));
@@ -355,7 +355,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J14_ScriptAccess()
+        public void ScriptAccess()
         {
             global::FTACore.FTAScript script = new global::FTACore.FTAScript();
             try
@@ -376,7 +376,7 @@ namespace FTAManager.Tests
         }
 
         [Fact]
-        public void J15_AuditRecordsGoToTheDiagnosticsLog()
+        public void AuditRecordsGoToTheDiagnosticsLog()
         {
             File.WriteAllText(Path.Combine(work, "audit.lic"),
                 "INCREMENT sim.pro flexsvr 14.0 permanent uncounted VENDOR_STRING=AUD0000001 HOSTID=0a1b2c3d4e5f SIGN=\"1\"\r\n");

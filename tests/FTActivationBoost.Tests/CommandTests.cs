@@ -7,7 +7,7 @@ using Xunit;
 namespace FTActivationBoost.Tests
 {
     /// <summary>
-    /// Job 3.3: each packet command sent to the running helper over loopback.
+    /// Each packet command sent to the running helper over loopback.
     /// </summary>
     public class CommandTests : IClassFixture<HelperProcess>, IDisposable
     {

@@ -8,7 +8,7 @@ using Xunit;
 namespace FTActivationBoost.Tests
 {
     /// <summary>
-    /// Jobs 3.1, 3.2 and 3.4: the helper's start in console and service mode, its port and its background work.
+    /// The helper's start in console and service mode, its port and its background work.
     /// </summary>
     public class StartTests
     {
