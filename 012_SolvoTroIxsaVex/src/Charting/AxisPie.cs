@@ -221,7 +221,7 @@ namespace SolvoTro.IxsaVex.Charting
 
 				writer.WriteElementString("startPosition", this.StartPosition.ToString()) ;
 				writer.WriteElementString("direction", this.Direction.ToString()) ;
-				writer.WriteElementString("labelFormatMask", this.LabelFormatMask.ToString()) ;	
+				writer.WriteElementString("labelFormatMask", this.LabelFormatMask) ;	
 			}
 			catch (System.Exception )
 			{
