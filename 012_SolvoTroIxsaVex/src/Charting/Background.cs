@@ -459,9 +459,11 @@ namespace SolvoTro.IxsaVex.Charting
 			{ 
 				if ( propTextureImageFile != value )
 				{
+					// Same eager load as ImageFile: an empty name clears it, and a bad name throws
+					// before the field is updated.
+					Bitmap newTexture = ( value == null || value.Length == 0 ) ? null : new Bitmap( value );
 					propTextureImageFile = value;
-					// Same eager load as ImageFile: a bad name throws after the field is updated.
-					textureImage = new Bitmap( propTextureImageFile );
+					textureImage = newTexture;
 					FireChangedEvent();
 				}
 			}
