@@ -611,15 +611,15 @@ namespace SolvoTro.IxsaVex.Charting
 			str += " ";
 			str += "HREF=";
 			str += "\"";
-			// The URL and the tooltip are inserted as they are, without escaping. The extra string
-			// is appended inside the AREA tag right after ALT.
-			str += ImageMapUrl;
+			// The URL and the tooltip are attribute-encoded. The extra string is appended inside
+			// the AREA tag right after ALT.
+			str += System.Web.HttpUtility.HtmlAttributeEncode(ImageMapUrl);
 			str += "\"";
 
 			str += " ";
 			str += "ALT=";
 			str += "\"";
-			str += TooltipText;
+			str += System.Web.HttpUtility.HtmlAttributeEncode(TooltipText);
 			str += "\"";
 
 			str += ImageMapExtraString;
