@@ -159,9 +159,9 @@ namespace SolvoTro.IxsaVex.Charting
 					nBar2 = 0;
 					for(; nBar2 < barList.Count; ++nBar2)
 					{
-						// When all values at a point are 0, the sum is 0 and the percentages come
-						// out as NaN.
-						dPercentVals[nBar2] = (dValues[nBar2] / dValueSum) * 100.0;
+						// When all values at a point are 0, the sum is 0 and the percentages are
+						// set to 0.
+						dPercentVals[nBar2] = (dValueSum > 0.0) ? (dValues[nBar2] / dValueSum) * 100.0 : 0.0;
 					}
 					nBar2 = 0;
 					// Each bar starts where the previous one ended; for example, 20, 30 and 50
