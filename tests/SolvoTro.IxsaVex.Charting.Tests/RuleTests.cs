@@ -129,6 +129,20 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Same(chart.GetSeriesDrawing(0), hit.SeriesDrawing);
         }
 
+        // Hit testing: a click with the chart and marker click events enabled but no handler
+        // subscribed raises nothing and does not throw.
+        [Fact]
+        public void EnabledClickEventsWithoutHandlersDoNotThrow()
+        {
+            Chart chart = ChartHelper.NewChart(ChartType.Pie2D, ChartHelper.YSeries("S", 1, 1, 2));
+            chart.ChartEventsToEnable.EnableChartMouseClickEvent = true;
+            chart.ChartEventsToEnable.EnableMarkerMouseClickEvent = true;
+            using (Bitmap b = ChartHelper.Render(chart)) { }
+            Rectangle grid = chart.Grid.Rectangle;
+            Click(chart, new Point(grid.X + grid.Width / 2, grid.Y + grid.Height / 2 - 40));
+            Click(chart, new Point(grid.X + 2, grid.Y + 2));
+        }
+
         private static void Click(Chart chart, Point p)
         {
             typeof(Chart).GetMethod("ctrlEvent_MouseUp", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
@@ -149,6 +163,27 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(ChartType.Bar2D, chart.ChartType);
             Assert.Equal("kept", chart.ChartTitle.Text);
             Assert.Equal(new Size(600, 400), chart.Size);
+        }
+
+        // Templates: a template without a background image, read into a chart whose background
+        // has one, clears the image and reads on.
+        [Fact]
+        public void TemplateWithoutImageClearsTheBackgroundImage()
+        {
+            string file = Path.Combine(Path.GetTempPath(), "ixsavex-plain-template.xml");
+            string image = Path.Combine(Path.GetTempPath(), "ixsavex-background.png");
+            Chart source = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 1, 2));
+            source.ChartTitle.Text = "from template";
+            source.WriteTemplate(file, new TemplateFlags());
+            using (Bitmap b = new Bitmap(4, 4)) b.Save(image);
+
+            Chart chart = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 1, 2));
+            chart.Background.ImageFile = image;
+            chart.ReadTemplate(file, new TemplateFlags());
+            File.Delete(file);
+            File.Delete(image);
+            Assert.Equal("", chart.Background.ImageFile);
+            Assert.Equal("from template", chart.ChartTitle.Text);
         }
     }
 }
