@@ -211,18 +211,18 @@ namespace SolvoTro.IxsaVex.Charting
 		}
 
 		/// <summary>
-		/// Y and Z scales are taken relative to the viewport aspect and the data extents, and X is
-		/// fixed at 1. The viewport width feeds nHeight and the height feeds nWidth.
+		/// X and Z scales are taken relative to the viewport aspect and the data extents, and Y is
+		/// fixed at 1, as in the base class.
 		/// </summary>
 		protected override void SetAxisScalingFactor(ref ChartGenerationContext ctx, ref RectangleF rectViewport, out Pt3D ptScale)
 		{
-			float nHeight = rectViewport.Width - ctx.Grid.Cage.WallThickness;
-			float nWidth = rectViewport.Height - ctx.Grid.Cage.WallThickness;
+			float viewportEffWidth = rectViewport.Width - ctx.Grid.Cage.WallThickness;
+			float viewportEffHeight = rectViewport.Height - ctx.Grid.Cage.WallThickness;
 
-			float yScaleFactor = nHeight * ctx.YExtent / (nWidth * ctx.XExtent);
-			float zScaleFactor  = nHeight * ctx.YExtent / (nWidth * ctx.ZExtent);
+			float xScaleFactor = viewportEffWidth * ctx.YExtent / (viewportEffHeight * ctx.XExtent);
+			float zScaleFactor  = viewportEffWidth * ctx.YExtent / (viewportEffHeight * ctx.ZExtent);
 
-			ptScale = new Pt3D(yScaleFactor, 1, zScaleFactor);
+			ptScale = new Pt3D(xScaleFactor, 1, zScaleFactor);
 		}
 
 		public override MarkerIconBase CreateMarkerIcon(LegendObject legendObjPtr, MarkerType seriesMarkerType)
