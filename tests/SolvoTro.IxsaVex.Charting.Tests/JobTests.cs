@@ -26,7 +26,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
 
     public class JobTests
     {
-        // 7.1: every chart type, 2D and 3D, draws its series (pie slices in their legend entries'
+        // Every chart type, 2D and 3D, draws its series (pie slices in their legend entries'
         // colours); export to a file and a stream, the clipboard and a printer page.
         [Fact]
         public void EveryChartTypeDrawsItsSeriesToEveryOutput()
@@ -84,7 +84,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             }
         }
 
-        // 7.2: the control selects the title on a click, drags it, resizes it by its corner handle,
+        // The control selects the title on a click, drags it, resizes it by its corner handle,
         // offers the property items in its context menu and raises chart and marker mouse events.
         [Fact]
         public void ControlSelectsDragsResizesAndRaisesMouseEvents()
@@ -145,7 +145,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             }
         }
 
-        // 7.3: a page holding the web control gets an image of the chart, written under the web
+        // A page holding the web control gets an image of the chart, written under the web
         // root, and the image map with a hot spot per marker linking to the series' url.
         [Fact]
         public void WebChartRendersImageAndImageMap()
@@ -188,7 +188,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(3, chart.GetImageMap("m").Split(new[] { "HREF=\"detail.aspx\"" }, StringSplitOptions.None).Length - 1);
         }
 
-        // 7.4: a template written by one chart and read by another carries the chart type, the
+        // A template written by one chart and read by another carries the chart type, the
         // title, the legend and the series' look.
         [Fact]
         public void TemplateWrittenIsReadBack()
@@ -214,7 +214,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(4.5, target.Grid.LimitLines.HighValue);
         }
 
-        // 7.5: series bind to memory, DataSet, DataView and random data; an OleDB provider that is
+        // Series bind to memory, DataSet, DataView and random data; an OleDB provider that is
         // not connected is refused.
         [Fact]
         public void SeriesBindToEachDataProvider()
@@ -249,7 +249,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Throws<ArgumentException>(() => fromOleDb.BindComponent(SeriesComponent.Y, chart.OleDBConnect.OleDBDataProvider, "v"));
         }
 
-        // 7.6: a mean trend, standard error bars and a limit line are calculated and drawn.
+        // A mean trend, standard error bars and a limit line are calculated and drawn.
         [Fact]
         public void TrendsErrorBarsAndLimitLinesAreDrawn()
         {
@@ -288,7 +288,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             return count;
         }
 
-        // 7.7: quick layout moves title, legend and grid to the layout's places; best fit puts
+        // Quick layout moves title, legend and grid to the layout's places; best fit puts
         // them back to the default places for the size.
         [Fact]
         public void QuickLayoutAndBestFitPlaceTheObjects()
@@ -304,7 +304,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(new Rectangle(800 * 3 / 100, 500 * 15 / 100, 800 * 7 / 10, 500 * 80 / 100), chart.Grid.Rectangle);
         }
 
-        // 7.8: the property sheet shows the pages the run-time settings ask for, and the gallery
+        // The property sheet shows the pages the run-time settings ask for, and the gallery
         // page changes the chart type; the designer serializer emits the series bindings.
         [Fact]
         public void PropertySheetPagesEditTheChart()
@@ -411,7 +411,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             }
         }
 
-        // 7.9: at run time the licence provider hands out a licence; in a design-time context
+        // At run time the licence provider hands out a licence; in a design-time context
         // without the licence file the control is refused and has no chart.
         [Fact]
         public void LicenceProviderStaysInForce()

@@ -61,7 +61,6 @@ namespace SolvoTro.IxsaVex.Charting
 			}
 		}
 
-		//	See FB24513
 		public override void GetAxisData(AxisBase axis, SeriesDrawingCollection seriesDrawingList, int startDataPoint, int endDataPoint, out double minValue, out double maxValue, out int points)
 		{
 			// Only the Y axis is overridden. It is always fixed to 0..100, whatever the data.

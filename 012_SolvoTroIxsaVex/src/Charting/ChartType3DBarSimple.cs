@@ -73,7 +73,7 @@ namespace SolvoTro.IxsaVex.Charting
 		public override void GetAxisData(AxisBase axis, SeriesDrawingCollection seriesDrawingList, int startDataPoint, int endDataPoint, out double minValue, out double maxValue, out int points)
 		{
 			// Z holds only one row of bars, so it is fixed to a single category from 0 to 1.
-			if (AxisTypes.Z3D == axis.GetAxisType())	//	See FB23955
+			if (AxisTypes.Z3D == axis.GetAxisType())
 			{
 				axis.AxisMode = AxisMode.Category;
 				((Axis3DZ) axis).AxisScale = AxisScaleType.ZeroOrigin;

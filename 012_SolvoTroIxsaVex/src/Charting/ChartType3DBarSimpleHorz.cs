@@ -29,7 +29,7 @@ namespace SolvoTro.IxsaVex.Charting
 		{
 			base.GenerateGridDrawingObjects3D(ref ctx, out marker3DSingleFileCage);
 			ctx.IsFlipXYWithXDown = true;
-			marker3DSingleFileCage.FlipXYWithXDown(ctx.XExtentMax);	//	See FB23321
+			marker3DSingleFileCage.FlipXYWithXDown(ctx.XExtentMax);
 		}
 
 		/// <summary>

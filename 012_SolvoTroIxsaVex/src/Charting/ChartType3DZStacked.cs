@@ -58,7 +58,7 @@ namespace SolvoTro.IxsaVex.Charting
 			maxValue = 0;
 			points = 0;
 
-			if (AxisTypes.X3D == axis.GetAxisType())	//	See FB23955, and FB24014
+			if (AxisTypes.X3D == axis.GetAxisType())
 			{
 				axis.AxisMode = AxisMode.Category;
 				base.GetAxisData(axis, seriesDrawingList, startDataPoint, endDataPoint, out minValue, out maxValue, out points);
@@ -66,7 +66,7 @@ namespace SolvoTro.IxsaVex.Charting
 			}
 			else
 			{
-				if (AxisTypes.Z3D == axis.GetAxisType())	//	See FB23955, and FB24014
+				if (AxisTypes.Z3D == axis.GetAxisType())
 				{
 					axis.AxisMode = AxisMode.Category;
 					minValue = 0;
