@@ -18,7 +18,7 @@ namespace SolvoTro.IxsaVex.Charting
 		/// the array order.
 		/// </summary>
 		ArrayList handleArray = new ArrayList();
-		private const int magicNumber = 5;
+		private const int handleHalfSize = 5;
 
 		/// <summary>
 		/// Constructor initializes items.
@@ -38,27 +38,27 @@ namespace SolvoTro.IxsaVex.Charting
 		public void CalcHandles(Point p, Size s)
 		{
 			// Handles start 2 pixels in from the origin, and each corner moves by size minus
-			// magicNumber. Example: p=(0,0), s=(100,60) gives UpperLeft (2,2), UpperRight (97,2),
+			// handleHalfSize. Example: p=(0,0), s=(100,60) gives UpperLeft (2,2), UpperRight (97,2),
 			// LowerRight (97,57), LowerLeft (2,57).
 			Point l = new Point(p.X + 2, p.Y + 2);
 			CreatePath(l, SizeHandle.UpperLeft);
-			l.X += s.Width - magicNumber;
+			l.X += s.Width - handleHalfSize;
 			CreatePath(l, SizeHandle.UpperRight);
-			l.Y += s.Height - magicNumber;
+			l.Y += s.Height - handleHalfSize;
 			CreatePath(l, SizeHandle.LowerRight);
-			l.X -= s.Width - magicNumber;
+			l.X -= s.Width - handleHalfSize;
 			CreatePath(l, SizeHandle.LowerLeft);
 			// Edge handles are centred. With the same example: Top (49,1), Bottom (49,59), Left
 			// (1,29), Right (99,29).
-			l.X = p.X + 2 + (s.Width - magicNumber)/2;        // Center
+			l.X = p.X + 2 + (s.Width - handleHalfSize)/2;        // Center
 			l.Y = p.Y + 2 - 1;
 			CreatePath(l, SizeHandle.Top);
-			l.Y += s.Height - magicNumber + 3;
+			l.Y += s.Height - handleHalfSize + 3;
 			CreatePath(l, SizeHandle.Bottom);
 			l.X = p.X + 2 - 1;
-			l.Y = p.Y + 2 + (s.Height - magicNumber)/2;
+			l.Y = p.Y + 2 + (s.Height - handleHalfSize)/2;
 			CreatePath(l, SizeHandle.Left);
-			l.X += s.Width - magicNumber + 3;
+			l.X += s.Width - handleHalfSize + 3;
 			CreatePath(l, SizeHandle.Right);
 		}
 		/// <summary>
@@ -77,25 +77,25 @@ namespace SolvoTro.IxsaVex.Charting
 				case SizeHandle.UpperRight:
 				case SizeHandle.LowerRight:
 				case SizeHandle.LowerLeft:
-					path.AddLine(p.X - magicNumber, p.Y - magicNumber, p.X + magicNumber, p.Y - magicNumber);
-					path.AddLine(p.X + magicNumber, p.Y - magicNumber, p.X + magicNumber, p.Y + magicNumber);
-					path.AddLine(p.X + magicNumber, p.Y + magicNumber, p.X - magicNumber, p.Y + magicNumber);
+					path.AddLine(p.X - handleHalfSize, p.Y - handleHalfSize, p.X + handleHalfSize, p.Y - handleHalfSize);
+					path.AddLine(p.X + handleHalfSize, p.Y - handleHalfSize, p.X + handleHalfSize, p.Y + handleHalfSize);
+					path.AddLine(p.X + handleHalfSize, p.Y + handleHalfSize, p.X - handleHalfSize, p.Y + handleHalfSize);
 					break;
 				case SizeHandle.Top:
-					path.AddLine(p.X, p.Y - magicNumber - 2, p.X + magicNumber, p.Y + magicNumber);
-					path.AddLine(p.X + magicNumber, p.Y + magicNumber, p.X - magicNumber, p.Y + magicNumber);
+					path.AddLine(p.X, p.Y - handleHalfSize - 2, p.X + handleHalfSize, p.Y + handleHalfSize);
+					path.AddLine(p.X + handleHalfSize, p.Y + handleHalfSize, p.X - handleHalfSize, p.Y + handleHalfSize);
 					break;
 				case SizeHandle.Bottom:
-					path.AddLine(p.X, p.Y + magicNumber + 2, p.X - magicNumber, p.Y - magicNumber);
-					path.AddLine(p.X - magicNumber, p.Y - magicNumber, p.X + magicNumber, p.Y - magicNumber);
+					path.AddLine(p.X, p.Y + handleHalfSize + 2, p.X - handleHalfSize, p.Y - handleHalfSize);
+					path.AddLine(p.X - handleHalfSize, p.Y - handleHalfSize, p.X + handleHalfSize, p.Y - handleHalfSize);
 					break;
 				case SizeHandle.Right:
-					path.AddLine(p.X + magicNumber + 2, p.Y, p.X - magicNumber, p.Y + magicNumber);
-					path.AddLine(p.X - magicNumber, p.Y + magicNumber, p.X - magicNumber, p.Y - magicNumber);
+					path.AddLine(p.X + handleHalfSize + 2, p.Y, p.X - handleHalfSize, p.Y + handleHalfSize);
+					path.AddLine(p.X - handleHalfSize, p.Y + handleHalfSize, p.X - handleHalfSize, p.Y - handleHalfSize);
 					break;
 				case SizeHandle.Left:
-					path.AddLine(p.X - magicNumber - 2, p.Y, p.X + magicNumber, p.Y + magicNumber);
-					path.AddLine(p.X + magicNumber, p.Y + magicNumber,p.X + magicNumber, p.Y - magicNumber);
+					path.AddLine(p.X - handleHalfSize - 2, p.Y, p.X + handleHalfSize, p.Y + handleHalfSize);
+					path.AddLine(p.X + handleHalfSize, p.Y + handleHalfSize,p.X + handleHalfSize, p.Y - handleHalfSize);
 					break;
 			}
 			path.CloseFigure();
