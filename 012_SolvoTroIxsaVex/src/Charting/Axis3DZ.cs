@@ -144,9 +144,9 @@ namespace SolvoTro.IxsaVex.Charting
 			{
 				// write all Axis3DZ properties here.
 				writer.WriteElementString("barGap", BarGap.ToString());
-				// The float is written with the current culture and read back with
-				// Convert.ToSingle, so the template must be read under the same culture.
-				writer.WriteElementString("barDepthToWidthRatio", BarDepthToWidthRatio.ToString() );
+				// The float is written with the invariant culture and read back with ReadNumber,
+				// which also reads templates written before under the current culture.
+				writer.WriteElementString("barDepthToWidthRatio", BarDepthToWidthRatio.ToString(System.Globalization.CultureInfo.InvariantCulture) );
 			}
 			catch(Exception)
 			{
@@ -164,7 +164,7 @@ namespace SolvoTro.IxsaVex.Charting
 			{
 				// read all Axis3DZ properties here.
 				BarGap = System.Convert.ToInt32(reader.ReadElementString("barGap"));
-				BarDepthToWidthRatio = System.Convert.ToSingle(reader.ReadElementString("barDepthToWidthRatio"));
+				BarDepthToWidthRatio = (float)ReadNumber(reader.ReadElementString("barDepthToWidthRatio"));
 			}
 			catch(Exception)
 			{

@@ -791,10 +791,10 @@ namespace SolvoTro.IxsaVex.Charting
 				writer.WriteElementString("startPosition", StartPosition.ToString());
 				writer.WriteElementString("rotationDirection", RotationDirection.ToString());
 				writer.WriteElementString("angularUnits", AngularUnits.ToString() );
-				writer.WriteElementString("degreesPerRevolution", DegreesPerRevolution.ToString() );
-				writer.WriteElementString("minAxisValueUser", MinAxisValueUser.ToString() );
-				writer.WriteElementString("maxAxisValueUser", MaxAxisValueUser.ToString() );
-				writer.WriteElementString("majorTickInterval", MajorTickInterval.ToString() );
+				writer.WriteElementString("degreesPerRevolution", DegreesPerRevolution.ToString(System.Globalization.CultureInfo.InvariantCulture) );
+				writer.WriteElementString("minAxisValueUser", MinAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture) );
+				writer.WriteElementString("maxAxisValueUser", MaxAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture) );
+				writer.WriteElementString("majorTickInterval", MajorTickInterval.ToString(System.Globalization.CultureInfo.InvariantCulture) );
 				writer.WriteElementString("minorTicks", MinorTicks.ToString() );
 				writer.WriteElementString("tickDrawStyle", TickDrawStyle.ToString() );
 				writer.WriteElementString("tickMode", TickMode.ToString() );
@@ -823,10 +823,10 @@ namespace SolvoTro.IxsaVex.Charting
 				RotationDirection = (RotationDirection)Enum.Parse(typeof(RotationDirection), reader.ReadElementString("rotationDirection"), true);
 				AngularUnits = (AngularUnits)Enum.Parse(typeof(AngularUnits), reader.ReadElementString("angularUnits"), true);
 				// Goes through the setter, so a zero or negative value in a template is ignored.
-				DegreesPerRevolution = System.Convert.ToSingle(reader.ReadElementString("degreesPerRevolution"));
-				MinAxisValueUser = System.Convert.ToDouble(reader.ReadElementString("minAxisValueUser"));
-				MaxAxisValueUser = System.Convert.ToDouble(reader.ReadElementString("maxAxisValueUser"));
-				MajorTickInterval = System.Convert.ToDouble(reader.ReadElementString("majorTickInterval"));
+				DegreesPerRevolution = (float)ReadNumber(reader.ReadElementString("degreesPerRevolution"));
+				MinAxisValueUser = ReadNumber(reader.ReadElementString("minAxisValueUser"));
+				MaxAxisValueUser = ReadNumber(reader.ReadElementString("maxAxisValueUser"));
+				MajorTickInterval = ReadNumber(reader.ReadElementString("majorTickInterval"));
 				MinorTicks = System.Convert.ToInt32(reader.ReadElementString("minorTicks"));
 				TickDrawStyle = (TickDrawStyle)Enum.Parse(typeof(TickDrawStyle), reader.ReadElementString("tickDrawStyle"), true);
 				TickMode = (TickMode)Enum.Parse(typeof(TickMode), reader.ReadElementString("tickMode"), true);

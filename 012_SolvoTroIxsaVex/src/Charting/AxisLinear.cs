@@ -419,10 +419,10 @@ namespace SolvoTro.IxsaVex.Charting
 				base.SerializeToElement(writer, flags);
 
 				writer.WriteElementString("axisScale", AxisScale.ToString());
-				writer.WriteElementString("minAxisValueUser", MinAxisValueUser.ToString());
-				writer.WriteElementString("maxAxisValueUser", MaxAxisValueUser.ToString());
+				writer.WriteElementString("minAxisValueUser", MinAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture));
+				writer.WriteElementString("maxAxisValueUser", MaxAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture));
 
-				writer.WriteElementString("majorTickInterval", MajorTickInterval.ToString());
+				writer.WriteElementString("majorTickInterval", MajorTickInterval.ToString(System.Globalization.CultureInfo.InvariantCulture));
 				writer.WriteElementString("majorTickCount", MajorTickCount.ToString());
 				writer.WriteElementString("minorTicks", MinorTicks.ToString());
 				writer.WriteElementString("tickMode", TickMode.ToString());
@@ -449,10 +449,10 @@ namespace SolvoTro.IxsaVex.Charting
 				base.SerializeFromElement(reader, flags);
 
 				AxisScale = (AxisScaleType)Enum.Parse(typeof(AxisScaleType), reader.ReadElementString("axisScale"), true);
-				MinAxisValueUser = System.Convert.ToDouble(reader.ReadElementString("minAxisValueUser"));
-				MaxAxisValueUser = System.Convert.ToDouble(reader.ReadElementString("maxAxisValueUser"));
+				MinAxisValueUser = ReadNumber(reader.ReadElementString("minAxisValueUser"));
+				MaxAxisValueUser = ReadNumber(reader.ReadElementString("maxAxisValueUser"));
 
-				MajorTickInterval = System.Convert.ToDouble(reader.ReadElementString("majorTickInterval"));
+				MajorTickInterval = ReadNumber(reader.ReadElementString("majorTickInterval"));
 				MajorTickCount = System.Convert.ToInt32(reader.ReadElementString("majorTickCount"));
 				MinorTicks = System.Convert.ToInt32(reader.ReadElementString("minorTicks"));
 				TickMode = (TickMode)Enum.Parse(typeof(TickMode), reader.ReadElementString("tickMode"), true);

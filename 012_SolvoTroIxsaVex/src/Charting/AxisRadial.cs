@@ -623,9 +623,9 @@ namespace SolvoTro.IxsaVex.Charting
 				// Element order must match the reads in SerializeFromElement.
 				writer.WriteElementString("axisPosition", this.AxisPosition.ToString()) ;
 				writer.WriteElementString("axisScale", this.AxisScale.ToString()) ;
-				writer.WriteElementString("minAxisValueUser", this.MinAxisValueUser.ToString()) ;
-				writer.WriteElementString("maxAxisValueUser", this.MaxAxisValueUser.ToString()) ;
-				writer.WriteElementString("majorTickInterval", this.MajorTickInterval.ToString()) ;
+				writer.WriteElementString("minAxisValueUser", this.MinAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture)) ;
+				writer.WriteElementString("maxAxisValueUser", this.MaxAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture)) ;
+				writer.WriteElementString("majorTickInterval", this.MajorTickInterval.ToString(System.Globalization.CultureInfo.InvariantCulture)) ;
 				writer.WriteElementString("minorTicks", this.MinorTicks.ToString()) ;
 
 				writer.WriteElementString("tickDrawStyle", this.TickDrawStyle.ToString()) ;
@@ -651,9 +651,9 @@ namespace SolvoTro.IxsaVex.Charting
 
 				this.AxisPosition = (PolarAxisPositionType)Enum.Parse(typeof(PolarAxisPositionType), reader.ReadElementString("axisPosition"), true);
 				this.AxisScale = (AxisScaleType)Enum.Parse(typeof(AxisScaleType), reader.ReadElementString("axisScale"), true);
-				this.MinAxisValueUser = Convert.ToDouble(reader.ReadElementString("minAxisValueUser"));
-				this.MaxAxisValueUser = Convert.ToDouble(reader.ReadElementString("maxAxisValueUser"));
-				this.MajorTickInterval = Convert.ToDouble(reader.ReadElementString("majorTickInterval"));
+				this.MinAxisValueUser = ReadNumber(reader.ReadElementString("minAxisValueUser"));
+				this.MaxAxisValueUser = ReadNumber(reader.ReadElementString("maxAxisValueUser"));
+				this.MajorTickInterval = ReadNumber(reader.ReadElementString("majorTickInterval"));
 				this.MinorTicks = Convert.ToInt32(reader.ReadElementString("minorTicks"));
 
 				this.TickDrawStyle = (TickDrawStyle)Enum.Parse(typeof(TickDrawStyle), reader.ReadElementString("tickDrawStyle"), true);

@@ -539,11 +539,11 @@ namespace SolvoTro.IxsaVex.Charting
 			try	{
 				writer.WriteElementString("errorBarType", this.ErrorBarType.ToString());
 				writer.WriteElementString("crossBarWidth", CrossBarWidth.ToString());
-				writer.WriteElementString("fixedValue", FixedValue.ToString());
+				writer.WriteElementString("fixedValue", FixedValue.ToString(System.Globalization.CultureInfo.InvariantCulture));
 				writer.WriteElementString("displayPlusBar", DisplayPlusBar.ToString());
 				writer.WriteElementString("displayMinusBar", DisplayMinusBar.ToString());
-				writer.WriteElementString("percent", Percent.ToString());
-				writer.WriteElementString("numberOfStdDev", NumberOfStdDev.ToString());
+				writer.WriteElementString("percent", Percent.ToString(System.Globalization.CultureInfo.InvariantCulture));
+				writer.WriteElementString("numberOfStdDev", NumberOfStdDev.ToString(System.Globalization.CultureInfo.InvariantCulture));
 
 				LineProperties.SerializeToTemplate(writer, flags, "lineProperties");
 			}
@@ -564,11 +564,11 @@ namespace SolvoTro.IxsaVex.Charting
 				// Enum names are parsed ignoring case.
 				this.ErrorBarType = (ErrorBarType)Enum.Parse(typeof(ErrorBarType), reader.ReadElementString("errorBarType"), true);
 				CrossBarWidth = Convert.ToInt32(reader.ReadElementString("crossBarWidth"));
-				FixedValue = Convert.ToDouble(reader.ReadElementString("fixedValue"));
+				FixedValue = ReadNumber(reader.ReadElementString("fixedValue"));
 				DisplayPlusBar = Convert.ToBoolean(reader.ReadElementString("displayPlusBar"));
 				DisplayMinusBar = Convert.ToBoolean(reader.ReadElementString("displayMinusBar"));
-				Percent = Convert.ToDouble(reader.ReadElementString("percent"));
-				NumberOfStdDev = Convert.ToDouble(reader.ReadElementString("numberOfStdDev"));
+				Percent = ReadNumber(reader.ReadElementString("percent"));
+				NumberOfStdDev = ReadNumber(reader.ReadElementString("numberOfStdDev"));
 
 				LineProperties.SerializeFromTemplate(reader,flags, "lineProperties");
 			}

@@ -87,8 +87,8 @@ namespace SolvoTro.IxsaVex.Charting
 		{
 			try
 			{
-				writer.WriteElementString("highValue", HighValue.ToString());
-				writer.WriteElementString("lowValue", LowValue.ToString());
+				writer.WriteElementString("highValue", HighValue.ToString(System.Globalization.CultureInfo.InvariantCulture));
+				writer.WriteElementString("lowValue", LowValue.ToString(System.Globalization.CultureInfo.InvariantCulture));
 				writer.WriteElementString("limitLineMode", LimitLineMode.ToString());
 				writer.WriteElementString("limitFillMode", LimitFillMode.ToString());
 				LineProperties.SerializeToTemplate(writer, flags, "lineProperties");
@@ -101,8 +101,8 @@ namespace SolvoTro.IxsaVex.Charting
 		{
 			try
 			{
-				HighValue = Convert.ToDouble(reader.ReadElementString("highValue"));
-				LowValue = Convert.ToDouble(reader.ReadElementString("lowValue"));
+				HighValue = ReadNumber(reader.ReadElementString("highValue"));
+				LowValue = ReadNumber(reader.ReadElementString("lowValue"));
 				LimitLineMode = (LimitLineMode)Enum.Parse(typeof(LimitLineMode), reader.ReadElementString("limitLineMode"), true);
 				LimitFillMode = (LimitFillMode)Enum.Parse(typeof(LimitFillMode), reader.ReadElementString("limitFillMode"), true);
 				LineProperties.SerializeFromTemplate(reader, flags, "lineProperties");

@@ -380,10 +380,9 @@ namespace SolvoTro.IxsaVex.Charting
         {
             try
             {
-                // Thickness uses the current culture's number format, and the reader uses the
-                // current culture too. Loading on a machine with a different decimal separator can
-                // give another value or fail.
-                writer.WriteElementString("thickness", this.Thickness.ToString());
+                // Thickness is written with the invariant culture; the reader also takes templates
+                // written before under the current culture.
+                writer.WriteElementString("thickness", this.Thickness.ToString(System.Globalization.CultureInfo.InvariantCulture));
                 writer.WriteElementString("transparency", this.Transparency.ToString());
                 // The colour is stored as a signed ARGB integer that includes alpha. For example,
                 // opaque Black is written as -16777216.
@@ -404,7 +403,7 @@ namespace SolvoTro.IxsaVex.Charting
         {
             try
             {
-                this.Thickness = Convert.ToSingle(reader.ReadElementString("thickness"));
+                this.Thickness = (float)ReadNumber(reader.ReadElementString("thickness"));
                 // Transparency is read before the colour, so the colour setter then forces the
                 // saved alpha to match this transparency.
                 this.Transparency = Convert.ToInt32(reader.ReadElementString("transparency"));

@@ -166,6 +166,18 @@ namespace SolvoTro.IxsaVex.Charting
 			// element.
 			return new Font("arial", 10);
 		}
+
+		/// <summary>
+		/// Reads a number written with the invariant culture, falling back to the current culture
+		/// for templates written before.
+		/// </summary>
+		protected static double ReadNumber(String text)
+		{
+			double value;
+			if (!double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out value))
+				value = System.Convert.ToDouble(text);
+			return value;
+		}
 		#endregion
 
 

@@ -49,9 +49,9 @@ namespace SolvoTro.IxsaVex.Charting
 		{
 			try
 			{
-				writer.WriteElementString("xAxisRotation", XAxisRotation.ToString());
-				writer.WriteElementString("yAxisRotation", YAxisRotation.ToString());
-				writer.WriteElementString("zAxisRotation", ZAxisRotation.ToString());
+				writer.WriteElementString("xAxisRotation", XAxisRotation.ToString(System.Globalization.CultureInfo.InvariantCulture));
+				writer.WriteElementString("yAxisRotation", YAxisRotation.ToString(System.Globalization.CultureInfo.InvariantCulture));
+				writer.WriteElementString("zAxisRotation", ZAxisRotation.ToString(System.Globalization.CultureInfo.InvariantCulture));
 				writer.WriteElementString("projectionType", ProjectionType.ToString());
 			}
 			catch(Exception){}
@@ -61,9 +61,9 @@ namespace SolvoTro.IxsaVex.Charting
 		{
 			try
 			{
-				XAxisRotation = Convert.ToSingle(reader.ReadElementString("xAxisRotation"));
-				YAxisRotation = Convert.ToSingle(reader.ReadElementString("yAxisRotation"));
-				ZAxisRotation = Convert.ToSingle(reader.ReadElementString("zAxisRotation"));
+				XAxisRotation = (float)ReadNumber(reader.ReadElementString("xAxisRotation"));
+				YAxisRotation = (float)ReadNumber(reader.ReadElementString("yAxisRotation"));
+				ZAxisRotation = (float)ReadNumber(reader.ReadElementString("zAxisRotation"));
 				ProjectionType = (Projection)Enum.Parse(typeof(Projection), reader.ReadElementString("projectionType"), true);
 			}
 			catch(Exception){}

@@ -1027,7 +1027,7 @@ namespace SolvoTro.IxsaVex.Charting
 				writer.WriteElementString("horizontalAlignment", format.Alignment.ToString());
 				writer.WriteElementString("verticalAlignment", format.LineAlignment.ToString());
 				writer.WriteElementString("textTransparency", TextTransparency.ToString());
-				writer.WriteElementString("rotateAngle", RotateAngle.ToString());
+				writer.WriteElementString("rotateAngle", RotateAngle.ToString(System.Globalization.CultureInfo.InvariantCulture));
                 // ToArgb packs alpha and RGB into one signed int. Opaque colors therefore come out
                 // negative, and Color.FromArgb restores them on load.
                 writer.WriteElementString("color", Color.ToArgb().ToString());
@@ -1061,7 +1061,7 @@ namespace SolvoTro.IxsaVex.Charting
 				TextTransparency = Convert.ToInt32(reader.ReadElementString("textTransparency"));
 				// Also goes through the setter, so an angle outside -359..359 is ignored and the
 				// current angle kept.
-				RotateAngle = Convert.ToSingle(reader.ReadElementString("rotateAngle"));
+				RotateAngle = (float)ReadNumber(reader.ReadElementString("rotateAngle"));
 				// The color is stored as a single ARGB integer, so its alpha channel round-trips
 				// along with R, G and B.
 				Color = Color.FromArgb(Convert.ToInt32(reader.ReadElementString("color")));
