@@ -1,7 +1,9 @@
 using System;
 using System.Collections;
 using System.Drawing;
+using System.Globalization;
 using System.IO;
+using System.Threading;
 using SolvoTro.IxsaVex.Engine3D;
 using SolvoTro.IxsaVex.SeriesData;
 using Xunit;
@@ -163,6 +165,33 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(ChartType.Bar2D, chart.ChartType);
             Assert.Equal("kept", chart.ChartTitle.Text);
             Assert.Equal(new Size(600, 400), chart.Size);
+        }
+
+        // Templates: numbers saved under a culture with a decimal comma read back the same under
+        // one with a decimal point.
+        [Fact]
+        public void TemplateNumbersSurviveAChangeOfCulture()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            string file = Path.Combine(Path.GetTempPath(), "ixsavex-culture-template.xml");
+            Chart chart = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 1, 2));
+            try
+            {
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+                Chart source = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 3, 5));
+                source.Grid.LimitLines.HighValue = 4.5;
+                source.ChartTitle.TextFormat.Font = new Font("Arial", 10.5f);
+                source.WriteTemplate(file, new TemplateFlags());
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+                chart.ReadTemplate(file, new TemplateFlags());
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+                File.Delete(file);
+            }
+            Assert.Equal(4.5, chart.Grid.LimitLines.HighValue);
+            Assert.Equal(10.5f, chart.ChartTitle.TextFormat.Font.Size);
         }
 
         // Templates: a template without a background image, read into a chart whose background
