@@ -218,6 +218,34 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
+		/// <summary>Job 1.19: undo of a delete brings back a storage with its line and a queue with its size.</summary>
+		[Fact]
+		public void UndoOfADeleteKeepsAStoragesLineAndAQueuesScale()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Undo.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+			try
+			{
+				Scene scene = bc.Data.SceneDesign;
+				string storage = BCStorage.ActionAdd(window, window.BCScene, "Storage", true, new Vector(9, 0, 0), Vector.Empty, 1);
+				string queue = BCQueue.ActionAdd(window, window.BCScene, "Queue", true, Vector.Empty.Clone(), Vector.Empty, 2);
+				double lineX = scene.Storages[0].Line.Position.X;
+				Assert.True(window.SceneObjectManager.GetBClass(storage).ActionRemove());
+				Assert.True(window.SceneObjectManager.GetBClass(queue).ActionRemove());
+				Assert.True(window.History.Undo());
+				Assert.True(window.History.Undo());
+				Assert.Equal(2, scene.Queues[0].Scale);
+				Assert.Equal(lineX, scene.Storages[0].Line.Position.X);
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
 		private static PropertyGrid FindGrid(System.Windows.Forms.Control parent)
 		{
 			foreach (System.Windows.Forms.Control c in parent.Controls)
