@@ -246,6 +246,32 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
+		/// <summary>Job 1.20: the scene's background image, changed from one library bitmap to another, is undone.</summary>
+		[Fact]
+		public void AChangeOfTheBackgroundImageIsUndone()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Back.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+			try
+			{
+				ResourceFile sky = bc.Data.Library.GraphicResources.Add("sky.png", ResourceType.Bitmap);
+				ResourceFile floor = bc.Data.Library.GraphicResources.Add("floor.png", ResourceType.Bitmap);
+				PGWSceneRoot wrapper = (PGWSceneRoot)window.BCScene.PGWObject;
+				wrapper.BackImageFile = sky.Name;
+				wrapper.BackImageFile = floor.Name;
+				Assert.Same(floor, bc.Data.SceneDesign.BackTexture);
+				Assert.True(window.History.Undo());
+				Assert.Same(sky, bc.Data.SceneDesign.BackTexture);
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
 		private static PropertyGrid FindGrid(System.Windows.Forms.Control parent)
 		{
 			foreach (System.Windows.Forms.Control c in parent.Controls)
