@@ -130,7 +130,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                             if (id > -1)
                             {
                                 omElm = GetStateElementByIndex(data.Template, id);
-                                omElm.Scale = newScales[i];
+                                if (omElm != null)
+                                {
+                                    omElm.Scale = newScales[i];
+                                }
                             }
                         }
 
@@ -162,7 +165,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                         if (id > -1)
                         {
                             omElm = GetStateElementByIndex(data.Template, id);
-                            omElm.Scale = oldScales[i];
+                            if (omElm != null)
+                            {
+                                omElm.Scale = oldScales[i];
+                            }
                         }
                     }
 
