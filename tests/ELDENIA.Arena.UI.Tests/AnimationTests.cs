@@ -19,7 +19,7 @@ using SceneNodeState = EngineLibrary.SceneNodeState;
 
 namespace ELDENIA.Arena.UI.Tests
 {
-	/// <summary>Jobs 1.24 and 1.25: runs handed to the package are animated in the open scene window, whose objects
+	/// <summary>Runs handed to the package are animated in the open scene window, whose objects
 	/// bind to the model's objects by name.</summary>
 	[Collection("Shell")]
 	public class AnimationTests
@@ -28,7 +28,7 @@ namespace ELDENIA.Arena.UI.Tests
 		{
 		}
 
-		/// <summary>Job 1.24: a playback file (the bank's tables; customer 1 comes in at the entrance and walks to the exit
+		/// <summary>A playback file (the bank's tables; customer 1 comes in at the entrance and walks to the exit
 		/// in 2 time units while the Teller turns busy; time goes on to 5) is animated in the open scene window: the customer is created on the
 		/// engine and walks from the entrance to the exit along the route between the two stations, and the Teller
 		/// turns busy (its busy mesh shows).</summary>
@@ -57,7 +57,7 @@ namespace ELDENIA.Arena.UI.Tests
 			});
 		}
 
-		/// <summary>Job 1.25: the scene's objects bind to the model's objects of their kind by name (any case); a
+		/// <summary>The scene's objects bind to the model's objects of their kind by name (any case); a
 		/// scene object the model lacks is unbound, and each model object no scene object shows is listed as a proxy.</summary>
 		[Fact]
 		public void SceneObjectsBindToModelObjectsByName()
@@ -73,7 +73,7 @@ namespace ELDENIA.Arena.UI.Tests
 			});
 		}
 
-		/// <summary>Job 1.24: Run/Go runs the simulation program's model (its stand-in's bank) and animates it live: a
+		/// <summary>Run/Go runs the simulation program's model (its stand-in's bank) and animates it live: a
 		/// customer walks from the entrance to the counter along the route, and the Teller turns busy.</summary>
 		[Fact]
 		public void ALiveRunIsAnimatedInTheSceneWindow()

@@ -48,7 +48,7 @@ namespace ELDENIA.Arena.UI.Tests
 			return (SceneLayoutEditor)EditorWindowsServiceProvider.Instance.EditorWindows.GetEditorsByID("SceneLayout").Single();
 		}
 
-		/// <summary>Job 1.22: the layout editor closed by its window's close box (Form.Close) keeps its layout in the
+		/// <summary>The layout editor closed by its window's close box (Form.Close) keeps its layout in the
 		/// scene's Views Config, and shows it again when it is opened again.</summary>
 		[Fact]
 		public void ClosingTheLayoutEditorsWindowAppliesItsLayout()
@@ -98,7 +98,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.18: with the scene window maximized, the menu bar Mono shows (clones of the shell's items) opens
+		/// <summary>With the scene window maximized, the menu bar Mono shows (clones of the shell's items) opens
 		/// its menus with their states and runs their items: View > Split View splits the scene window.</summary>
 		[Fact]
 		public void TheMenusOfAMaximizedSceneWindowRunTheirItems()

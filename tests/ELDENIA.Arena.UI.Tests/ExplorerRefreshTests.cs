@@ -29,7 +29,7 @@ namespace ELDENIA.Arena.UI.Tests
 		{
 		}
 
-		/// <summary>Jobs 1.19 and 1.21: a storage dropped from the toolbox, its name changed in the Properties window and
+		/// <summary>A storage dropped from the toolbox, its name changed in the Properties window and
 		/// a view saved with View > Save View show in the Editor Explorer; Set Active View on the saved view's node
 		/// shows that view.</summary>
 		[Fact]
@@ -78,7 +78,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.25: when a playback starts, the Editor Explorer shows the scene's station bound or unbound to
+		/// <summary>When a playback starts, the Editor Explorer shows the scene's station bound or unbound to
 		/// the file's stations and the model objects that no scene object shows as proxies.</summary>
 		[Fact]
 		public void TheModelsUnboundObjectsShowAsProxiesWhenARunStarts()
@@ -108,7 +108,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Jobs 1.17 and 1.23: the Explorer shows the document's node with its library's Style Classes folder, in
+		/// <summary>The Explorer shows the document's node with its library's Style Classes folder, in
 		/// which the default style class made for a resource added to the scene shows.</summary>
 		[Fact]
 		public void TheDocumentsNodeShowsItsLibrarysStyleClasses()

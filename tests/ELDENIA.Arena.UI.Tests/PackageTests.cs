@@ -18,7 +18,7 @@ namespace ELDENIA.Arena.UI.Tests
 {
     public class PackageTests
     {
-        /// <summary>Job 1.25: the names scene objects bind to come from the model; for a playback file, its tables.</summary>
+        /// <summary>The names scene objects bind to come from the model; for a playback file, its tables.</summary>
         [Fact]
         public void ModelNamesComeFromThePlaybackFileTables()
         {
@@ -52,7 +52,7 @@ namespace ELDENIA.Arena.UI.Tests
             }
         }
 
-        /// <summary>Job 1.22: a split layout with a view in each half goes into the view configuration and back.</summary>
+        /// <summary>A split layout with a view in each half goes into the view configuration and back.</summary>
         [Fact]
         public void TheViewLayoutIsStoredAndReadBack()
         {
@@ -82,7 +82,7 @@ namespace ELDENIA.Arena.UI.Tests
             }
         }
 
-        /// <summary>Job 1.26: a thumbnail dragged into the scene carries its origin and ID as XML.</summary>
+        /// <summary>A thumbnail dragged into the scene carries its origin and ID as XML.</summary>
         [Fact]
         public void AThumbnailDragIsReadBack()
         {
@@ -94,7 +94,7 @@ namespace ELDENIA.Arena.UI.Tests
             Assert.Equal(@"C:\meshes\box.obj", info.FileId);
         }
 
-        /// <summary>Job 1.26: the preview steps the package asks for are the snapshot maker's steps.</summary>
+        /// <summary>The preview steps the package asks for are the snapshot maker's steps.</summary>
         [Fact]
         public void PreviewStepsAreTheSnapshotMakersSteps()
         {
@@ -107,7 +107,7 @@ namespace ELDENIA.Arena.UI.Tests
             Assert.Equal((int)MultiactionParams.Masks.MeshUnit, (int)SnapshotAction.DefaultUnits);
         }
 
-        /// <summary>Job 1.27: validation findings reach the task list as texts of the message table.</summary>
+        /// <summary>Validation findings reach the task list as texts of the message table.</summary>
         [Fact]
         public void ValidationFindingsAreWordedFromTheMessageTable()
         {
@@ -116,7 +116,7 @@ namespace ELDENIA.Arena.UI.Tests
             Assert.Equal(ELDENIA.ADK.UI.Logging.TaskListItemPriority.High, item.Priority);
         }
 
-        /// <summary>Job 1.23: a sub-state's name groups it under its state.</summary>
+        /// <summary>A sub-state's name groups it under its state.</summary>
         [Fact]
         public void SubStateNamesSplitAtTheFirstSeparator()
         {

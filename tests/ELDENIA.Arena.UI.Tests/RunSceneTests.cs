@@ -21,7 +21,7 @@ using SceneNodeState = EngineLibrary.SceneNodeState;
 
 namespace ELDENIA.Arena.UI.Tests
 {
-	/// <summary>Jobs 1.24 and 1.19 in the scene window: an entity queued in a run, a route drawn with the Path tool.</summary>
+	/// <summary>In the scene window: an entity queued in a run, a route drawn with the Path tool.</summary>
 	[Collection("Shell")]
 	public class RunSceneTests
 	{
@@ -29,7 +29,7 @@ namespace ELDENIA.Arena.UI.Tests
 		{
 		}
 
-		/// <summary>Job 1.24: a customer that a playback file puts in the queue Teller.Queue shows in the scene's queue of
+		/// <summary>A customer that a playback file puts in the queue Teller.Queue shows in the scene's queue of
 		/// that name: at the head of the queue's line, which runs from the queue's place 50 mesh units back along X.</summary>
 		[Fact]
 		public void AnEntityPutInAQueueShowsInTheScenesQueue()
@@ -59,7 +59,7 @@ namespace ELDENIA.Arena.UI.Tests
 			});
 		}
 
-		/// <summary>Job 1.19: with the toolbox's Path, a click on a station, a click in the middle of the view and a click on
+		/// <summary>With the toolbox's Path, a click on a station, a click in the middle of the view and a click on
 		/// the other station draw a route through the floor point under the middle of the view. The stations stand on the
 		/// floor under the points clicked on them.</summary>
 		[Fact]

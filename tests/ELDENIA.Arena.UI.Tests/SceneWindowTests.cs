@@ -25,7 +25,7 @@ namespace ELDENIA.Arena.UI.Tests
 			m_shell = shell;
 		}
 
-		/// <summary>Jobs 1.17 and 1.18: a new "3D" document gets a scene with its lights, and the scene window's object
+		/// <summary>A new "3D" document gets a scene with its lights, and the scene window's object
 		/// manager builds that scene on the engine control.</summary>
 		[Fact]
 		public void ANew3DDocumentsSceneIsBuiltOnTheEngine()
@@ -57,7 +57,7 @@ namespace ELDENIA.Arena.UI.Tests
 		    }
 		}
 
-		/// <summary>Jobs 1.17, 1.18 and 1.19: a new "3D" visualization opens its scene in the scene window, which builds the
+		/// <summary>A new "3D" visualization opens its scene in the scene window, which builds the
 		/// scene (lights, a station) on the engine control; an object added from the toolbox is built on the engine.</summary>
 		[Fact]
 		public void ANew3DVisualizationOpensItsSceneWindow()
@@ -77,7 +77,7 @@ namespace ELDENIA.Arena.UI.Tests
 				EngineLibraryControl engine = window.GetEngineLibraryControl();
 				Assert.True(engine.Scene.Nodes.Count >= 4, "nodes " + engine.Scene.Nodes.Count + ", batches " + engine.BatchCount + ", visible " + window.Visible);
 
-				// Job 1.19: a 3D image dropped from the toolbox is added to the scene, built on the engine, and kept
+				// A 3D image dropped from the toolbox is added to the scene, built on the engine, and kept
 				// as one undoable action.
 				string id = BCStaticGraphicsObject.ActionAdd(window, window.BCScene, "3D Image", ResourceType.Mesh,
 					Vector.Empty.Clone(), Vector.Empty, 1, null);
@@ -107,7 +107,7 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.True(window.History.Redo(), "redo of the move");
 				Assert.Equal(5, bc.Data.SceneDesign.StaticGraphicObjects[0].Position.X);
 
-				// Job 1.20: the current object shows its wrapper in the Properties window; a name typed there
+				// The current object shows its wrapper in the Properties window; a name typed there
 				// renames the object, as one more undoable action.
 				StaticGraphicsObject shown = bc.Data.SceneDesign.StaticGraphicObjects[0];
 				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(ELDENIA.ADK.UI.ToolWindows.PropertyToolWindow));
@@ -127,7 +127,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.17 from the shell's menu: File/New/3D makes the document of the "3D" template the open document
+		/// <summary>From the shell's menu: File/New/3D makes the document of the "3D" template the open document
 		/// and opens its scene window; a second New closes the first document's window; File/Close closes both.</summary>
 		[Fact]
 		public void FileNew3DOpensTheSceneWindowAndFileCloseClosesIt()
@@ -161,7 +161,7 @@ namespace ELDENIA.Arena.UI.Tests
 			Assert.Empty(EditorWindowsServiceProvider.Instance.EditorWindows);
 		}
 
-		/// <summary>Job 1.19: the toolbox's Station dropped on the scene window adds a station, which the editor explorer
+		/// <summary>The toolbox's Station dropped on the scene window adds a station, which the editor explorer
 		/// shows in the Stations folder (the add notice refreshes the folder's node).</summary>
 		[Fact]
 		public void AStationDroppedFromTheToolboxShowsInTheEditorExplorer()
@@ -190,7 +190,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.19: a resource selected in the Editor Explorer goes with Edit/Delete, and Edit/Undo brings it back.</summary>
+		/// <summary>A resource selected in the Editor Explorer goes with Edit/Delete, and Edit/Undo brings it back.</summary>
 		[Fact]
 		public void AResourceIsDeletedAndUndoBringsItBack()
 		{
@@ -218,7 +218,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.19: undo of a delete brings back a storage with its line and a queue with its size.</summary>
+		/// <summary>Undo of a delete brings back a storage with its line and a queue with its size.</summary>
 		[Fact]
 		public void UndoOfADeleteKeepsAStoragesLineAndAQueuesScale()
 		{
@@ -246,7 +246,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.20: the scene's background image, changed from one library bitmap to another, is undone.</summary>
+		/// <summary>The scene's background image, changed from one library bitmap to another, is undone.</summary>
 		[Fact]
 		public void AChangeOfTheBackgroundImageIsUndone()
 		{

@@ -18,7 +18,7 @@ using Xunit;
 
 namespace ELDENIA.Arena.UI.Tests
 {
-	/// <summary>Jobs 1.23, 1.26 and 1.27 run from the shell's commands on an open 3D document.</summary>
+	/// <summary>Style classes, thumbnails and previews, find and validation, run from the shell's commands on an open 3D document.</summary>
 	[Collection("Shell")]
 	public class StyleResourceFindTests
 	{
@@ -69,7 +69,7 @@ namespace ELDENIA.Arena.UI.Tests
 			return path;
 		}
 
-		/// <summary>Job 1.23: "Edit Style Class" on an entity with the default style gives it a style class of its own
+		/// <summary>"Edit Style Class" on an entity with the default style gives it a style class of its own
 		/// and opens the style class editor; its state "Image" is split into the animation's sub-states (one group in
 		/// the editor's explorer), merged back, and both undone; a sub-state gets a mesh of its own.</summary>
 		[Fact]
@@ -127,7 +127,7 @@ namespace ELDENIA.Arena.UI.Tests
 		}
 	
 
-		/// <summary>Job 1.23, states of a resource's style class: the toolbox offers the built-in states not yet there, a
+		/// <summary>States of a resource's style class: the toolbox offers the built-in states not yet there, a
 		/// dropped state item adds a state, Edit/Delete removes one; both are undone (the removed state comes back with
 		/// its mesh).</summary>
 		[Fact]
@@ -167,7 +167,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.27: View/Find Object in Scene selects the current explorer object in the scene window; View/Open Link
+		/// <summary>View/Find Object in Scene selects the current explorer object in the scene window; View/Open Link
 		/// on its style class link opens the style class editor; the validation before a run puts the style class's
 		/// findings and the view configuration's into the Task List and closes the style class editor.</summary>
 		[Fact]
@@ -205,7 +205,7 @@ namespace ELDENIA.Arena.UI.Tests
 		}
 	
 
-		/// <summary>Job 1.26: a folder's meshes and bitmaps show as thumbnails, and their previews (the snapshot maker's
+		/// <summary>A folder's meshes and bitmaps show as thumbnails, and their previews (the snapshot maker's
 		/// for a mesh) give the picture and size.</summary>
 		[Fact]
 		public void AFoldersGraphicFilesShowAsThumbnailsWithPreviews()

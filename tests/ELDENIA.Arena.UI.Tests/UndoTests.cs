@@ -4,7 +4,7 @@ using Xunit;
 
 namespace ELDENIA.Arena.UI.Tests
 {
-    /// <summary>The undo history every scene edit goes through (job 1.19).</summary>
+    /// <summary>The undo history every scene edit goes through.</summary>
     public class UndoTests
     {
         [Fact]

@@ -80,7 +80,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.21: the View menu commands on an open scene window.</summary>
+		/// <summary>The View menu commands on an open scene window.</summary>
 		[Fact]
 		public void ViewMenuCommandsSetTheSceneWindowsViewsAndCameras()
 		{
@@ -174,7 +174,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.21: View All on a scene with a station at -20|-10 and a queue whose line ends at 30|20 aims the
+		/// <summary>View All on a scene with a station at -20|-10 and a queue whose line ends at 30|20 aims the
 		/// perspective camera at the middle of the scene, not at the far start point of the queue's drawing.</summary>
 		[Fact]
 		public void ViewAllAimsAtASceneWithAQueue()
@@ -207,7 +207,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.13 with a 3D document: View/Cross References shows the references of the current object, the
+		/// <summary>With a 3D document: View/Cross References shows the references of the current object, the
 		/// scene window's scene root (a virtual data class).</summary>
 		[Fact]
 		public void CrossReferencesShowTheSceneRoot()
@@ -234,7 +234,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-			/// <summary>Job 1.22: the view layout editor of the scene's ViewConfig, opened from the Explorer: a panel split
+			/// <summary>The view layout editor of the scene's ViewConfig, opened from the Explorer: a panel split
 		/// in two with a camera view from the toolbox in each half, applied to the ViewConfig, from which the scene window lays out its views.</summary>
 		[Fact]
 		public void TheLayoutEditorSplitsAPanelWithACameraViewInEachHalf()
