@@ -25,7 +25,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job213_EditMenuCutsCopiesAndPastesAGridCell()
+    Public Sub EditMenuCutsCopiesAndPastesAGridCell()
         Dim explorer As StudyExplorer = NewStudy()
         Try
             Dim con As Constraint = explorer.Problem.AddConstraint()
@@ -56,7 +56,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job24_AddArrayAddsTheChosenElement()
+    Public Sub AddArrayAddsTheChosenElement()
         Dim explorer As StudyExplorer = NewStudy()
         Try
             ' In the controls list the array's row is clicked, then Add Array, and the element
@@ -78,7 +78,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job28_SuggestedSolutionOfANewStudyHasTheIncludedControls()
+    Public Sub SuggestedSolutionOfANewStudyHasTheIncludedControls()
         Dim explorer As StudyExplorer = NewStudy()
         Try
             ' The controls ticked in the controls list, then Suggested Solutions, Add, a name and OK.
@@ -107,7 +107,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job214_PrintShowsThePreviewOfTheGrid()
+    Public Sub PrintShowsThePreviewOfTheGrid()
         Dim explorer As StudyExplorer = NewStudy()
         Try
             Dim windows As List(Of String) = Answering(DialogResult.OK, Sub() explorer.MenuItem("File", "Print...").PerformClick())
@@ -149,7 +149,7 @@ Public Class ExplorerTests
     End Function
 
     <Fact>
-    Public Sub Job214_ExportButtonWritesTheBestSolutions()
+    Public Sub ExportButtonWritesTheBestSolutions()
         Dim explorer As StudyExplorer = NewStudy()
         Try
             Dim problem As ProblemDefinition = StartRun(explorer, "[Customer.WaitTime] <= 30")
@@ -175,7 +175,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job213_CopyButtonCopiesACellOfTheBestSolutions()
+    Public Sub CopyButtonCopiesACellOfTheBestSolutions()
         Dim explorer As StudyExplorer = NewStudy()
         Try
             Dim problem As ProblemDefinition = StartRun(explorer, "[Customer.WaitTime] <= 30")
@@ -193,7 +193,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job212_EfficientFrontierOfAVaryingBound()
+    Public Sub EfficientFrontierOfAVaryingBound()
         Dim explorer As StudyExplorer = NewStudy()
         Try
             Dim problem As ProblemDefinition = StartRun(explorer, "[Customer.WaitTime] <= 5..30")
@@ -208,7 +208,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job216_ExitAsksToSaveAndRestoresTheModelsRunSettings()
+    Public Sub ExitAsksToSaveAndRestoresTheModelsRunSettings()
         Dim model As Object = CType(GetObject("", "Arena.Application"), Arena.Application).ActiveModel
         model.RunInFullScreenMode = True
         Dim explorer As StudyExplorer = NewStudy()
@@ -228,7 +228,7 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
-    Public Sub Job216_IncludeTickBeforeExitAsksToSave()
+    Public Sub IncludeTickBeforeExitAsksToSave()
         Dim explorer As StudyExplorer = NewStudy()
         ' The new study saved under a file name (File > Save), so that only the tick changes it.
         explorer.CurrentFile = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N") & ".opt")

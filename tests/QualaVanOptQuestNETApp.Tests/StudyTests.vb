@@ -45,14 +45,14 @@ Public Class StudyTests
     End Function
 
     <Fact>
-    Public Sub Job21_ConnectFindsTheSimulationProgramInDemoMode()
+    Public Sub ConnectFindsTheSimulationProgramInDemoMode()
         Dim simIF As New SimulationIF(New ProblemDefinition())
         simIF.Connect()
         Assert.True(simIF.DemoVersion)
     End Sub
 
     <Fact>
-    Public Sub Job22_NewStudyHasTheModelsControlsAndResponses()
+    Public Sub NewStudyHasTheModelsControlsAndResponses()
         Dim simIF As SimulationIF = Nothing
         Dim problem As ProblemDefinition = NewStudy(simIF)
         Assert.Equal("Bank.doe", problem.ModelName)
@@ -70,7 +70,7 @@ Public Class StudyTests
     End Sub
 
     <Fact>
-    Public Sub Job23_StudyFileRoundTripAndLegacyTextFile()
+    Public Sub StudyFileRoundTripAndLegacyTextFile()
         Dim simIF As SimulationIF = Nothing
         Dim problem As ProblemDefinition = CostStudy(simIF, 5)
         Dim file As String = Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N") & ".opt")
@@ -99,7 +99,7 @@ Public Class StudyTests
     End Sub
 
     <Fact>
-    Public Sub Job26_ConstraintsAreChecked()
+    Public Sub ConstraintsAreChecked()
         Dim simIF As SimulationIF = Nothing
         Dim problem As ProblemDefinition = CostStudy(simIF, 5)
         Dim con As Constraint = problem.AddConstraint()
@@ -121,7 +121,7 @@ Public Class StudyTests
     End Sub
 
     <Fact>
-    Public Sub Job27_ObjectivesAreChecked()
+    Public Sub ObjectivesAreChecked()
         Dim simIF As SimulationIF = Nothing
         Dim problem As ProblemDefinition = CostStudy(simIF, 5)
         Dim obj As Objective = problem.Objectives(0)
@@ -138,7 +138,7 @@ Public Class StudyTests
     End Sub
 
     <Fact>
-    Public Sub Job24_BoundsAreCheckedPerVariableType()
+    Public Sub BoundsAreCheckedPerVariableType()
         Dim simIF As SimulationIF = Nothing
         Dim problem As ProblemDefinition = CostStudy(simIF, 5)
         Dim teller As DecisionVariable = problem.FindVariableByName("Teller")
@@ -154,7 +154,7 @@ Public Class StudyTests
     End Sub
 
     <Fact>
-    Public Sub Job210To212_RunWriteBackAndRefine()
+    Public Sub RunWriteBackAndRefine()
         Dim simIF As SimulationIF = Nothing
         Dim problem As ProblemDefinition = CostStudy(simIF, 9)
         Dim opt As New Optimization(problem, simIF)
@@ -215,7 +215,7 @@ Public Class StudyTests
     End Sub
 
     <Fact>
-    Public Sub Job213_UndoRestoresAModifiedControl()
+    Public Sub UndoRestoresAModifiedControl()
         Dim stack As New UndoObjectCollection(New System.Windows.Forms.ContextMenu(New System.Windows.Forms.MenuItem() {New System.Windows.Forms.MenuItem()}))
         Dim var As New DecisionVariable()
         var.Name = "Teller"
@@ -230,7 +230,7 @@ Public Class StudyTests
     End Sub
 
     <Fact>
-    Public Sub Job216_ConfigFileKeepsRecentFilesAndWindow()
+    Public Sub ConfigFileKeepsRecentFilesAndWindow()
         ' The configuration goes to the local application data folder, here a folder of the test.
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Path.GetTempPath(), "oqtest-" & Guid.NewGuid().ToString("N")))
         Dim settings As New ConfigSettings()
