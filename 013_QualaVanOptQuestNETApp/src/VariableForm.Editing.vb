@@ -278,7 +278,7 @@ Partial Public Class VariableForm
 				LBoundLbl.Enabled = True
 				NumericHighBound.Enabled = True
 				UBoundLbl.Enabled = True
-				' fix to Q10914 below.  Show and enable the step control for discrete variables.
+				' Show and enable the step control for discrete variables.
 				NumericStep.Visible = True
 				NumericStep.Enabled = True
 				StepSizeLbl.Visible = True
