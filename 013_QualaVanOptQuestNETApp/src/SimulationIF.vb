@@ -417,7 +417,7 @@ Public Class SimulationIF
             ' Cleared before Go so a completion flag left from an earlier replication cannot end
             ' the wait at once.
             _EventReplicationComplete = False
-            _oModel.Go(CType(2, Arena.smGoType))
+            _oModel.Go(Arena.smGoType.smGoReturn)
 
             ' There is no timeout. The loop exits only when StopOpt is set, a SIMAN error or
             ' exception sets the error flag, or the status handler reports a replication end (case
@@ -513,7 +513,7 @@ Public Class SimulationIF
             For Each oModel As Arena.Model In m_oArena.Models
                 ' Only the first model found with a non-zero state is handled. Answering No
                 ' cancels the load, and Yes ends that one model.
-                If oModel.State <> 0 Then
+                If oModel.State <> Arena.smStateType.smStateModelEdit Then
                     If MessageBox.Show(oModel.Name & rm.GetString("STR_MODELRUNNING"), rm.GetString("STR_ERROR"), MessageBoxButtons.YesNo, MessageBoxIcon.Hand) = DialogResult.Yes Then
                         oModel.End()
                         Application.DoEvents()
@@ -528,7 +528,7 @@ Public Class SimulationIF
             Application.DoEvents()
 
             ' Quiet the event stream (saves some processing)
-            m_oArena.EventFilter(CType(2, Arena.smEventFilterOption), 1)
+            m_oArena.EventFilter(Arena.smEventFilterOption.smSetEventMask, 1)
 
             'Initialize the Arena model object
             _oModel = m_oArena.ActiveModel
@@ -560,11 +560,11 @@ Public Class SimulationIF
 
             ' The model is polled until it leaves states 5 and 3. Any state other than 4
             ' afterwards is reported as a model error.
-            Do While _oModel.State = 5 Or _oModel.State = 3
+            Do While _oModel.State = Arena.smStateType.smStateChecking Or _oModel.State = Arena.smStateType.smStateInitializing
                 Application.DoEvents()
             Loop
 
-            If _oModel.State <> 4 Then
+            If _oModel.State <> Arena.smStateType.smStateInitialized Then
                 MessageBox.Show(_oModel.Name & rm.GetString("STR_MODELERRORS"), rm.GetString("STR_ERROR"), MessageBoxButtons.OK, MessageBoxIcon.Hand)
                 _problem.LoadFailed = True
                 Return
@@ -959,13 +959,13 @@ Public Class SimulationIF
             arenaState = _oModel.State
 
             ' If not started, nothing to do here
-            If CInt(arenaState) = DISPID_RunBeginSimulation Then
+            If arenaState = Arena.smStateType.smStateReplicationComplete Then
                 Return
             End If
 
             ' In state 4 one Step is issued, then up to 10000 message-pump cycles wait for the
             ' step-done notification. The method returns whether or not that notification arrives.
-            If CInt(arenaState) = 4 Then
+            If arenaState = Arena.smStateType.smStateInitialized Then
                 _EventStepDone = False
                 _oModel.Step()
                 For terminating = 1 To 10000
@@ -977,7 +977,7 @@ Public Class SimulationIF
             Else
 
                 ' m_oModel is in one of its "final" states - return to clean state
-                If arenaState = 6 Or arenaState = 7 Or arenaState = 8 Or arenaState = DISPID_RunBegin Or arenaState = 16 Or arenaState = 17 Or arenaState = 18 Or arenaState = 19 Then
+                If arenaState = Arena.smStateType.smStateWarning Or arenaState = Arena.smStateType.smStateError Or arenaState = Arena.smStateType.smStateUserInterrupt Or arenaState = Arena.smStateType.smStateStepComplete Or arenaState = Arena.smStateType.smStateBreakOnTime Or arenaState = Arena.smStateType.smStateBreakOnModule Or arenaState = Arena.smStateType.smStateBreakOnEntity Or arenaState = Arena.smStateType.smStateBreakOnWatch Then
                     Return
                 End If
 
