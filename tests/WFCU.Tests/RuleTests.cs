@@ -43,7 +43,7 @@ namespace WFCU.Tests
 				"ERR_OPTIONS_FILE", "ERR_OPTIONS_DIR" };
 			for (int i = 0; i < rejected.Length; i++)
 			{
-				Assert.True(options.BuildSwitches(rejected[i]));
+				Assert.Equal(i > 0, options.BuildSwitches(rejected[i]));
 				Assert.False(options.VerifySwitches());
 				Assert.Equal(reasons[i], LastEvent());
 			}
