@@ -248,7 +248,7 @@ namespace SolviTo.WFCU
 				if(icmpNodeList.Count != 0)
 				{
 					//Step thru the list of ICMP local node command
-					foreach(XmlNode xmlNode in icmpNodeList)
+					foreach(XmlNode xmlNode in icmpNodeList.Cast<XmlNode>().ToList())
 					{
 						//Obtain whats in the  icmpCommand attribute  of the IMCP node
 						icmpCommand = xmlNode.Attributes.GetNamedItem("command").Value;
