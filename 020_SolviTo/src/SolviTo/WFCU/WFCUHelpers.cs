@@ -1154,7 +1154,7 @@ namespace SolviTo.WFCU
 
                 StringBuilder markupString = new StringBuilder();
                 logOutput.AppendFormat("{0}: ", Identifier);
-                markupString.AppendFormat("<p>{0}</p>", logOutput.ToString());
+                markupString.AppendFormat("<p>{0}</p>", System.Security.SecurityElement.Escape(logOutput.ToString()));
 
                 // get the short warning message
                 string mainMessage = WFCUHelpers.GetStringFromResourceID("PATH_RESOLUTION_WARNING",
