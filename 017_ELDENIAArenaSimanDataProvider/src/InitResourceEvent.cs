@@ -71,6 +71,8 @@ namespace ELDENIA.Arena.SimanDataProvider
             if (rt.State.Resources.ContainsKey(Resource))
             {
                 Resource resource = rt.State.Resources[Resource];
+                if (resource.Filtered)
+                    return true;
                 resource.State = _oldState;
                 return true;
             }

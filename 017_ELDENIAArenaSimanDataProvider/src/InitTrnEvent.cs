@@ -144,6 +144,8 @@ namespace ELDENIA.Arena.SimanDataProvider
             if (rt.State.Transporters.ContainsKey(Transporter))
             {
                 Transporter trn = rt.State.Transporters[Transporter];
+                if (trn.Filtered)
+                    return true;
                 TransporterUnit unit = trn.Units[Unit];
 
                 if (rt.State.Stations.ContainsKey(Station))

@@ -101,6 +101,8 @@ namespace ELDENIA.Arena.SimanDataProvider
             // The storage is used through its Queue type, so RemoveContainer accepts it the same
             // way as a queue.
             Queue queue = rt.State.Storages[Storage];
+            if (queue.Filtered)
+                return true;
 
             entity.RemoveContainer(queue);
             entity.SetMoveInfo(_oldMoveInfo);

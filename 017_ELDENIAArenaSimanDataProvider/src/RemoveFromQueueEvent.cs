@@ -104,6 +104,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             Entity entity = rt.State.Entities[Entity];
             Queue queue = rt.State.Queues[Queue];
+            if (queue.Filtered)
+                return true;
 
             entity.AddContainer(_oldEntityContainer, _oldRank);
             entity.SetMoveInfo(_oldMoveInfo);

@@ -115,6 +115,8 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             // get the target entity and stations
             Resource e = rt.State.Resources[Resource];
+            if (e.Filtered)
+                return true;
             Entity a = rt.State.Entities[this.Entity];
             Station p0 = rt.State.Stations[OldPosition];
             Station p1 = rt.State.Stations[NewPosition];
