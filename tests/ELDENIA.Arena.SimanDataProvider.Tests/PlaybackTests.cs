@@ -200,6 +200,27 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             }
         }
 
+        [Fact]
+        public void UndoOfEventsOnObjectsTheAnimationHidesChangesNothing()
+        {
+            // Nothing is unfiltered: the events' Do changes nothing, and neither may their Undo.
+            using (SimanPBFInterpreter engine = new SimanPBFInterpreter(Save(BankPlayback.Write(true, 559))))
+            {
+                var done = new List<string>();
+                engine.State.History.SmEventDone += (s, e) => done.Add(Snapshot(engine.State));
+                engine.Properties.TimeUnitsPerFrame = 100;
+                engine.Start();
+                WaitFor(() => engine.State.TNOW == 15 && engine.State.History.AllDone);
+                engine.Pause();
+                for (int i = done.Count - 2; i >= 0; i--)
+                {
+                    Assert.True(engine.State.History.Undo(engine));
+                    Assert.Equal(done[i], Snapshot(engine.State));
+                }
+                engine.Stop();
+            }
+        }
+
         private class WindowRecorder : SimanPBFInterpreter
         {
             public readonly List<string> Windows = new List<string>();
