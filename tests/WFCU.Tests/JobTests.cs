@@ -57,6 +57,11 @@ namespace WFCU.Tests
 				Assert.Contains("<DisplayName>Mono-Laufzeit</DisplayName>", localized);
 				Assert.DoesNotContain("Mono runtime", localized);
 
+				// A program left out for a missing file: its path and the file's name go into the report as text.
+				string amp = wfcu.Write("R&D.wfcu", "<FirewallConfig xmlns='urn://www.solvito.net/schema/2004/WFCU'><ProcessExceptionList>" +
+					"<ProcessException pathName='/opt/R&amp;D/tool' treatAs='absFilePath'/></ProcessExceptionList></FirewallConfig>");
+				Assert.Equal((int)ErrorEnum.ERR_NOERROR, wfcu.Run("-S", "-I", amp));
+
 				Directory.CreateDirectory(Path.Combine(wfcu.Dir, "bad"));
 				File.Copy(Wfcu.Sample("invalid.wfcu"), Path.Combine(wfcu.Dir, "bad", "invalid.wfcu"));
 				Assert.Equal((int)ErrorEnum.ERR_DATA, wfcu.Run("-S", "-G", Path.Combine(wfcu.Dir, "bad")));
