@@ -33,7 +33,7 @@ namespace ELDENIA.Arena.SimanDataProvider
         private VisualizationObject m_visualization = null;
         private ArenaProperties m_properties = null;
         private Control m_mainWin = null;
-        private Thread m_aelt = null;
+        private Thread m_eventListenerThread = null;
 
         public event ArenaStatusEventHandler StatusChanged;
 
@@ -80,10 +80,10 @@ namespace ELDENIA.Arena.SimanDataProvider
                 m_visualization = null;
                 m_arena = null;
 
-                if (null != m_aelt)
+                if (null != m_eventListenerThread)
                 {
-                    m_aelt.Abort();
-                    m_aelt = null;
+                    m_eventListenerThread.Abort();
+                    m_eventListenerThread = null;
                 }
             }
             catch { }
@@ -155,18 +155,18 @@ namespace ELDENIA.Arena.SimanDataProvider
         {
             m_visualization.AttachSimulationHandle(CServiceManager.Instance.Parent.Handle.ToInt32());
 
-            m_aelt = new Thread(ArenaEventListenerThread);
-            m_aelt.Name = "ArenaEventListenerThread";
-            m_aelt.Start();
+            m_eventListenerThread = new Thread(ArenaEventListenerThread);
+            m_eventListenerThread.Name = "ArenaEventListenerThread";
+            m_eventListenerThread.Start();
         }
 
         protected void StopArenaEventListenerThread()
         {
             m_visualization.DetachSimulationHandle();
-            if (null != m_aelt)
+            if (null != m_eventListenerThread)
             {
-                m_aelt.Abort();
-                m_aelt = null;
+                m_eventListenerThread.Abort();
+                m_eventListenerThread = null;
             }
         }
 
