@@ -43,7 +43,7 @@ namespace ELDENIA.Arena.SimanDataProvider
             // Files older than version 559 carry no entity type, so it stays 0 and Do leaves the
             // type unchanged.
             _EntityType = 0;
-            if (docVersion >= 559) _EntityType = file.ReadInt();
+            if (docVersion >= PBFReader.PBF_VERSION_ADDEDENTITYTYPE) _EntityType = file.ReadInt();
         }
 
         public override String ToString()

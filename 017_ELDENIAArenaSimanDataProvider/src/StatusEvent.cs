@@ -67,7 +67,7 @@ namespace ELDENIA.Arena.SimanDataProvider
             // From document version 559 on, a type tag precedes the value: 0 means double and 1
             // means string. Any other tag leaves Value null and reads no value bytes. Older
             // documents always hold a double.
-            if (docVersion >= 559)
+            if (docVersion >= PBFReader.PBF_VERSION_ADDEDENTITYTYPE)
             {
                 int valueType = file.ReadInt();
                 switch (valueType)
