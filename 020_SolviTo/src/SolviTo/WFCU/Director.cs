@@ -703,19 +703,19 @@ namespace SolviTo.WFCU
 			bool verifiedOptions = true;
 
 			//Get the args array.
-			string[] fileOrPath = Environment.GetCommandLineArgs();
+			string[] commandLineArgs = Environment.GetCommandLineArgs();
 
 			//Shrink the array by 1, dropping the executable app name, Create a new array.
-			string[] shortenedArgArray = new string[fileOrPath.Length - 1]; 
+			string[] shortenedArgArray = new string[commandLineArgs.Length - 1]; 
 
 			//Copy the old array into the new one, but shift it by one so we don't get the exe name.
-			Array.Copy( fileOrPath, 1, shortenedArgArray, 0, fileOrPath.Length - 1 );
+			Array.Copy( commandLineArgs, 1, shortenedArgArray, 0, commandLineArgs.Length - 1 );
 
-			OptionsMgr ShMemOptMgrInstance  = OptionsMgr.GlobalInstance ;
+			OptionsMgr optionsMgr  = OptionsMgr.GlobalInstance ;
 
-			bSwitchesAndCommandLine = ShMemOptMgrInstance.BuildSwitches( shortenedArgArray );
+			bSwitchesAndCommandLine = optionsMgr.BuildSwitches( shortenedArgArray );
 
-			verifiedOptions = ShMemOptMgrInstance.VerifySwitches();
+			verifiedOptions = optionsMgr.VerifySwitches();
 
 			// Both building and verification must succeed; verification runs even when building
 			// fails.
