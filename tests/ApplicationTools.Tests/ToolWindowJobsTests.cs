@@ -176,6 +176,8 @@ namespace ELDENIA.ADK.UI.Tests
 				TaskListControl taskList = ShowTaskList();
 				taskList.LogManager.AddItem(new UserTaskListItem("Move the station", TaskListItemPriority.Normal, false));
 				ListView list = ShellFixture.Find<ListView>(taskList);
+				// Other test runs share the display: the shell goes on top before its screen is read.
+				list.TopLevelControl.BringToFront();
 				list.Refresh();
 				Application.DoEvents();
 				Rectangle row = list.RectangleToScreen(list.Items[1].Bounds);
