@@ -273,7 +273,7 @@ namespace ComCtrlsNet
             // longer fits.
             TabControlCoreItem activeItem = null;
 
-            if (index != this.ActiveTabItem)
+            if (index != this.ActiveTabItem && this.ActiveTabItem != -1)
             {
                 activeItem = (TabControlCoreItem)this.Controls[this.ActiveTabItem];
             }
@@ -321,7 +321,7 @@ namespace ComCtrlsNet
             }
         }
 
-        private struct myResult
+        private struct AbsCoordResult
         {
             public Point p;
             public bool OK;
@@ -329,10 +329,10 @@ namespace ComCtrlsNet
 
         /// <summary>
         /// Turns a point local to the dragged tab into strip coordinates by adding the widths of
-        /// the tabs before it to firstPadding. Example: padding 0, earlier widths 60 and 80, x 10
-        /// gives 154.
+        /// the tabs before it to leftOffset. Example: leftOffset 4, padding 0, earlier widths 60
+        /// and 80, x 10 gives 154.
         /// </summary>
-        private myResult getAbsCoord(
+        private AbsCoordResult getAbsCoord(
             TabControlCoreItem DADItem,
             int x,
             int y)
@@ -342,7 +342,7 @@ namespace ComCtrlsNet
             int draggedIndex = this.Controls.IndexOf(DADItem);
 
             TabControlCoreItem item = null;
-            int xOffset = this.firstPadding;
+            int xOffset = this.leftOffset;
             int i;
 
             for (i = 0; i < draggedIndex; i++)
@@ -350,7 +350,7 @@ namespace ComCtrlsNet
                 item = (TabControlCoreItem)this.Controls[i];
                 xOffset += item.Width + padding;
             }
-            myResult r = new myResult();
+            AbsCoordResult r = new AbsCoordResult();
             //Absoluter Punkt:
 
             r.p = new Point(xOffset + x, y);
@@ -372,7 +372,7 @@ namespace ComCtrlsNet
             Point p)
         {
             Rectangle r = (Rectangle)this.tabItemRectangles[rectIdx];
-            int xOffset = this.firstPadding;
+            int xOffset = this.leftOffset;
             int i;
             for (i = 0; i < rectIdx; i++)
             {
@@ -415,7 +415,7 @@ namespace ComCtrlsNet
         {
             if (this.dragDropItem != null)
             {
-                myResult P = this.getAbsCoord(dragDropItem, e.X, e.Y);
+                AbsCoordResult P = this.getAbsCoord(dragDropItem, e.X, e.Y);
                 if (P.OK)
                 {
 
@@ -622,7 +622,7 @@ namespace ComCtrlsNet
         /// <summary>
         /// Acts only when the strip is scrolled left and the last tab ends short of the right
         /// margin. diffleft is negative, so the tabs move right, and the clamp keeps leftOffset
-        /// from going above 0. Example: Width 200, firstPadding 4, leftOffset -50, last right edge
+        /// from going above firstPadding. Example: Width 200, firstPadding 4, leftOffset -50, last right edge
         /// 150 gives -46 and leftOffset -4.
         /// </summary>
         private void shift()
@@ -635,12 +635,12 @@ namespace ComCtrlsNet
                     this.Controls[this.Controls.Count - 1];
 
                 int rightBorderValue = last.Location.X + last.Width;
-                if (rightBorderValue < this.Width - firstPadding && leftOffset < 0)
+                if (rightBorderValue < this.Width - firstPadding && leftOffset < firstPadding)
                 {
                     diffleft = rightBorderValue - (this.Width - firstPadding);
-                    if (diffleft < leftOffset)
+                    if (diffleft < leftOffset - firstPadding)
                     {
-                        diffleft = leftOffset;
+                        diffleft = leftOffset - firstPadding;
                     }
                     this.shiftItemsLeft(diffleft);
                 }

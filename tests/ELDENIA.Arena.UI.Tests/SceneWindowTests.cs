@@ -25,7 +25,7 @@ namespace ELDENIA.Arena.UI.Tests
 			m_shell = shell;
 		}
 
-		/// <summary>Jobs 1.17 and 1.18: a new "3D" document gets a scene with its lights, and the scene window's object
+		/// <summary>A new "3D" document gets a scene with its lights, and the scene window's object
 		/// manager builds that scene on the engine control.</summary>
 		[Fact]
 		public void ANew3DDocumentsSceneIsBuiltOnTheEngine()
@@ -57,7 +57,7 @@ namespace ELDENIA.Arena.UI.Tests
 		    }
 		}
 
-		/// <summary>Jobs 1.17, 1.18 and 1.19: a new "3D" visualization opens its scene in the scene window, which builds the
+		/// <summary>A new "3D" visualization opens its scene in the scene window, which builds the
 		/// scene (lights, a station) on the engine control; an object added from the toolbox is built on the engine.</summary>
 		[Fact]
 		public void ANew3DVisualizationOpensItsSceneWindow()
@@ -77,7 +77,7 @@ namespace ELDENIA.Arena.UI.Tests
 				EngineLibraryControl engine = window.GetEngineLibraryControl();
 				Assert.True(engine.Scene.Nodes.Count >= 4, "nodes " + engine.Scene.Nodes.Count + ", batches " + engine.BatchCount + ", visible " + window.Visible);
 
-				// Job 1.19: a 3D image dropped from the toolbox is added to the scene, built on the engine, and kept
+				// A 3D image dropped from the toolbox is added to the scene, built on the engine, and kept
 				// as one undoable action.
 				string id = BCStaticGraphicsObject.ActionAdd(window, window.BCScene, "3D Image", ResourceType.Mesh,
 					Vector.Empty.Clone(), Vector.Empty, 1, null);
@@ -107,7 +107,7 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.True(window.History.Redo(), "redo of the move");
 				Assert.Equal(5, bc.Data.SceneDesign.StaticGraphicObjects[0].Position.X);
 
-				// Job 1.20: the current object shows its wrapper in the Properties window; a name typed there
+				// The current object shows its wrapper in the Properties window; a name typed there
 				// renames the object, as one more undoable action.
 				StaticGraphicsObject shown = bc.Data.SceneDesign.StaticGraphicObjects[0];
 				ToolWindowsServiceProvider.Instance.ShowToolWindow(typeof(ELDENIA.ADK.UI.ToolWindows.PropertyToolWindow));
@@ -127,7 +127,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.17 from the shell's menu: File/New/3D makes the document of the "3D" template the open document
+		/// <summary>From the shell's menu: File/New/3D makes the document of the "3D" template the open document
 		/// and opens its scene window; a second New closes the first document's window; File/Close closes both.</summary>
 		[Fact]
 		public void FileNew3DOpensTheSceneWindowAndFileCloseClosesIt()
@@ -161,7 +161,7 @@ namespace ELDENIA.Arena.UI.Tests
 			Assert.Empty(EditorWindowsServiceProvider.Instance.EditorWindows);
 		}
 
-		/// <summary>Job 1.19: the toolbox's Station dropped on the scene window adds a station, which the editor explorer
+		/// <summary>The toolbox's Station dropped on the scene window adds a station, which the editor explorer
 		/// shows in the Stations folder (the add notice refreshes the folder's node).</summary>
 		[Fact]
 		public void AStationDroppedFromTheToolboxShowsInTheEditorExplorer()
@@ -190,7 +190,7 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>Job 1.19: a resource selected in the Editor Explorer goes with Edit/Delete, and Edit/Undo brings it back.</summary>
+		/// <summary>A resource selected in the Editor Explorer goes with Edit/Delete, and Edit/Undo brings it back.</summary>
 		[Fact]
 		public void AResourceIsDeletedAndUndoBringsItBack()
 		{
@@ -210,6 +210,60 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Equal(0, bc.Data.SceneDesign.Resources.Count);
 				edit.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Undo").PerformClick();
 				Assert.Equal("Resource 1", bc.Data.SceneDesign.Resources[0].Name);
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		/// <summary>Undo of a delete brings back a storage with its line and a queue with its size.</summary>
+		[Fact]
+		public void UndoOfADeleteKeepsAStoragesLineAndAQueuesScale()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Undo.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+			try
+			{
+				Scene scene = bc.Data.SceneDesign;
+				string storage = BCStorage.ActionAdd(window, window.BCScene, "Storage", true, new Vector(9, 0, 0), Vector.Empty, 1);
+				string queue = BCQueue.ActionAdd(window, window.BCScene, "Queue", true, Vector.Empty.Clone(), Vector.Empty, 2);
+				double lineX = scene.Storages[0].Line.Position.X;
+				Assert.True(window.SceneObjectManager.GetBClass(storage).ActionRemove());
+				Assert.True(window.SceneObjectManager.GetBClass(queue).ActionRemove());
+				Assert.True(window.History.Undo());
+				Assert.True(window.History.Undo());
+				Assert.Equal(2, scene.Queues[0].Scale);
+				Assert.Equal(lineX, scene.Storages[0].Line.Position.X);
+			}
+			finally
+			{
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
+
+		/// <summary>The scene's background image, changed from one library bitmap to another, is undone.</summary>
+		[Fact]
+		public void AChangeOfTheBackgroundImageIsUndone()
+		{
+			BCVisualization2 bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/Back.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			SceneWindow window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+			try
+			{
+				ResourceFile sky = bc.Data.Library.GraphicResources.Add("sky.png", ResourceType.Bitmap);
+				ResourceFile floor = bc.Data.Library.GraphicResources.Add("floor.png", ResourceType.Bitmap);
+				PGWSceneRoot wrapper = (PGWSceneRoot)window.BCScene.PGWObject;
+				wrapper.BackImageFile = sky.Name;
+				wrapper.BackImageFile = floor.Name;
+				Assert.Same(floor, bc.Data.SceneDesign.BackTexture);
+				Assert.True(window.History.Undo());
+				Assert.Same(sky, bc.Data.SceneDesign.BackTexture);
 			}
 			finally
 			{

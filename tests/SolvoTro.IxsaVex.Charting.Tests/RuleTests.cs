@@ -1,7 +1,9 @@
 using System;
 using System.Collections;
 using System.Drawing;
+using System.Globalization;
 using System.IO;
+using System.Threading;
 using SolvoTro.IxsaVex.Engine3D;
 using SolvoTro.IxsaVex.SeriesData;
 using Xunit;
@@ -129,6 +131,20 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Same(chart.GetSeriesDrawing(0), hit.SeriesDrawing);
         }
 
+        // Hit testing: a click with the chart and marker click events enabled but no handler
+        // subscribed raises nothing and does not throw.
+        [Fact]
+        public void EnabledClickEventsWithoutHandlersDoNotThrow()
+        {
+            Chart chart = ChartHelper.NewChart(ChartType.Pie2D, ChartHelper.YSeries("S", 1, 1, 2));
+            chart.ChartEventsToEnable.EnableChartMouseClickEvent = true;
+            chart.ChartEventsToEnable.EnableMarkerMouseClickEvent = true;
+            using (Bitmap b = ChartHelper.Render(chart)) { }
+            Rectangle grid = chart.Grid.Rectangle;
+            Click(chart, new Point(grid.X + grid.Width / 2, grid.Y + grid.Height / 2 - 40));
+            Click(chart, new Point(grid.X + 2, grid.Y + 2));
+        }
+
         private static void Click(Chart chart, Point p)
         {
             typeof(Chart).GetMethod("ctrlEvent_MouseUp", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
@@ -149,6 +165,54 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(ChartType.Bar2D, chart.ChartType);
             Assert.Equal("kept", chart.ChartTitle.Text);
             Assert.Equal(new Size(600, 400), chart.Size);
+        }
+
+        // Templates: numbers saved under a culture with a decimal comma read back the same under
+        // one with a decimal point.
+        [Fact]
+        public void TemplateNumbersSurviveAChangeOfCulture()
+        {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
+            string file = Path.Combine(Path.GetTempPath(), "ixsavex-culture-template.xml");
+            Chart chart = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 1, 2));
+            try
+            {
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("de-DE");
+                Chart source = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 3, 5));
+                source.Grid.LimitLines.HighValue = 4.5;
+                source.ChartTitle.TextFormat.Font = new Font("Arial", 10.5f);
+                source.WriteTemplate(file, new TemplateFlags());
+                Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
+                chart.ReadTemplate(file, new TemplateFlags());
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+                File.Delete(file);
+            }
+            Assert.Equal(4.5, chart.Grid.LimitLines.HighValue);
+            Assert.Equal(10.5f, chart.ChartTitle.TextFormat.Font.Size);
+        }
+
+        // Templates: a template without a background image, read into a chart whose background
+        // has one, clears the image and reads on.
+        [Fact]
+        public void TemplateWithoutImageClearsTheBackgroundImage()
+        {
+            string file = Path.Combine(Path.GetTempPath(), "ixsavex-plain-template.xml");
+            string image = Path.Combine(Path.GetTempPath(), "ixsavex-background.png");
+            Chart source = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 1, 2));
+            source.ChartTitle.Text = "from template";
+            source.WriteTemplate(file, new TemplateFlags());
+            using (Bitmap b = new Bitmap(4, 4)) b.Save(image);
+
+            Chart chart = ChartHelper.NewChart(ChartType.Bar2D, ChartHelper.YSeries("S", 1, 2));
+            chart.Background.ImageFile = image;
+            chart.ReadTemplate(file, new TemplateFlags());
+            File.Delete(file);
+            File.Delete(image);
+            Assert.Equal("", chart.Background.ImageFile);
+            Assert.Equal("from template", chart.ChartTitle.Text);
         }
     }
 }

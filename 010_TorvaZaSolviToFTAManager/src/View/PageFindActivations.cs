@@ -132,6 +132,12 @@ namespace TorvaZa.SolviTo.FTAManager.View
 
 		private void OnFeatureListRefreshUpdate(object sender, NotificationEventArgs e)
 		{
+			if (this.InvokeRequired)
+			{
+				this.BeginInvoke(new MethodInvoker(delegate { this.OnFeatureListRefreshUpdate(sender, e); }));
+				return;
+			}
+
 			try
 			{
 				// A missing entry or a value that is not a boxed int throws, and the empty catch
@@ -148,6 +154,12 @@ namespace TorvaZa.SolviTo.FTAManager.View
 
 		private void OnFeatureListRefreshBegin(object sender, NotificationEventArgs e)
 		{
+			if (this.InvokeRequired)
+			{
+				this.BeginInvoke(new MethodInvoker(delegate { this.OnFeatureListRefreshBegin(sender, e); }));
+				return;
+			}
+
 			// The bar is reset before it is shown, so it does not briefly show where the last
 			// refresh ended.
 			this.progressBar.Value = 0;
@@ -156,6 +168,12 @@ namespace TorvaZa.SolviTo.FTAManager.View
 
 		private void OnFeatureListRefreshEnd(object sender, NotificationEventArgs e)
 		{
+			if (this.InvokeRequired)
+			{
+				this.BeginInvoke(new MethodInvoker(delegate { this.OnFeatureListRefreshEnd(sender, e); }));
+				return;
+			}
+
 			this.progressBar.Visible = false;
 		}
 

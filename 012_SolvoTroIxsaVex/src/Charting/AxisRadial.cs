@@ -349,7 +349,7 @@ namespace SolvoTro.IxsaVex.Charting
 						axisEnd.X = this.maxWorldExtent ;
 						break;
 				}
-				RectangleF titleBarRect = new RectangleF(axisStart.X, axisStart.Y - this.GetHitTestOffset() ,axisEnd.X , axisEnd.Y + this.GetHitTestOffset()) ;
+				RectangleF titleBarRect = new RectangleF(System.Math.Min(axisStart.X, axisEnd.X), System.Math.Min(axisStart.Y, axisEnd.Y) - this.GetHitTestOffset() ,System.Math.Abs(axisEnd.X - axisStart.X) , System.Math.Abs(axisEnd.Y - axisStart.Y) + 2 * this.GetHitTestOffset()) ;
 				AxisVisual2DRadial axisVisual = new AxisVisual2DRadial(this, axisStart,axisEnd, titleBarRect);
 				visualAxisList.Add(axisVisual);
 			}
@@ -474,6 +474,11 @@ namespace SolvoTro.IxsaVex.Charting
 
 				// Example: extents 200 and 300 with an active range of 0..50 give 100/50, which is
 				// 2 pixels per unit.
+				// An empty value range is widened to one data unit so the ratio stays finite.
+				if (activeMaxValue == activeMinValue)
+				{
+					activeMaxValue = activeMinValue + 1.0d ;
+				}
 				transformRatio = (this.maxWorldExtent - this.minWorldExtent) / (float)(activeMaxValue - activeMinValue) ;
 				
 				// This must run after transformRatio is set, because the span is measured through
@@ -618,9 +623,9 @@ namespace SolvoTro.IxsaVex.Charting
 				// Element order must match the reads in SerializeFromElement.
 				writer.WriteElementString("axisPosition", this.AxisPosition.ToString()) ;
 				writer.WriteElementString("axisScale", this.AxisScale.ToString()) ;
-				writer.WriteElementString("minAxisValueUser", this.MinAxisValueUser.ToString()) ;
-				writer.WriteElementString("maxAxisValueUser", this.MaxAxisValueUser.ToString()) ;
-				writer.WriteElementString("majorTickInterval", this.MajorTickInterval.ToString()) ;
+				writer.WriteElementString("minAxisValueUser", this.MinAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture)) ;
+				writer.WriteElementString("maxAxisValueUser", this.MaxAxisValueUser.ToString(System.Globalization.CultureInfo.InvariantCulture)) ;
+				writer.WriteElementString("majorTickInterval", this.MajorTickInterval.ToString(System.Globalization.CultureInfo.InvariantCulture)) ;
 				writer.WriteElementString("minorTicks", this.MinorTicks.ToString()) ;
 
 				writer.WriteElementString("tickDrawStyle", this.TickDrawStyle.ToString()) ;
@@ -646,9 +651,9 @@ namespace SolvoTro.IxsaVex.Charting
 
 				this.AxisPosition = (PolarAxisPositionType)Enum.Parse(typeof(PolarAxisPositionType), reader.ReadElementString("axisPosition"), true);
 				this.AxisScale = (AxisScaleType)Enum.Parse(typeof(AxisScaleType), reader.ReadElementString("axisScale"), true);
-				this.MinAxisValueUser = Convert.ToDouble(reader.ReadElementString("minAxisValueUser"));
-				this.MaxAxisValueUser = Convert.ToDouble(reader.ReadElementString("maxAxisValueUser"));
-				this.MajorTickInterval = Convert.ToDouble(reader.ReadElementString("majorTickInterval"));
+				this.MinAxisValueUser = ReadNumber(reader.ReadElementString("minAxisValueUser"));
+				this.MaxAxisValueUser = ReadNumber(reader.ReadElementString("maxAxisValueUser"));
+				this.MajorTickInterval = ReadNumber(reader.ReadElementString("majorTickInterval"));
 				this.MinorTicks = Convert.ToInt32(reader.ReadElementString("minorTicks"));
 
 				this.TickDrawStyle = (TickDrawStyle)Enum.Parse(typeof(TickDrawStyle), reader.ReadElementString("tickDrawStyle"), true);

@@ -234,10 +234,11 @@ namespace SolvoTro.IxsaVex.Charting
 			{ 
 				if ( propImageFile != value )
 				{
+					// Every new non-empty file name loads a bitmap immediately; an empty name
+					// clears it. An invalid name throws before propImageFile is changed.
+					Bitmap newImage = ( value == null || value.Length == 0 ) ? null : new Bitmap( value );
 					propImageFile = value;
-					// Every new file name loads a bitmap immediately. An empty or invalid name
-					// throws and leaves propImageFile already changed.
-					image = new Bitmap( propImageFile );
+					image = newImage;
 					FireChangedEvent();
 				}
 			}
@@ -458,9 +459,11 @@ namespace SolvoTro.IxsaVex.Charting
 			{ 
 				if ( propTextureImageFile != value )
 				{
+					// Same eager load as ImageFile: an empty name clears it, and a bad name throws
+					// before the field is updated.
+					Bitmap newTexture = ( value == null || value.Length == 0 ) ? null : new Bitmap( value );
 					propTextureImageFile = value;
-					// Same eager load as ImageFile: a bad name throws after the field is updated.
-					textureImage = new Bitmap( propTextureImageFile );
+					textureImage = newTexture;
 					FireChangedEvent();
 				}
 			}
@@ -765,10 +768,10 @@ namespace SolvoTro.IxsaVex.Charting
 				int alphaStart = ((100-Transparency)*255) / 100;
 				// Color.Transparent as an end colour forces alpha 0, so the gradient fades out
 				// rather than blending towards the transparent colour's RGB.
-				if ( propGradientStartColor == Color.Transparent )
+				if ( propGradientStartColor.ToArgb() == Color.Transparent.ToArgb() )
 					alphaStart = 0;
 				int alphaEnd = ((100-Transparency)*255) / 100;
-				if ( propGradientEndColor == Color.Transparent )
+				if ( propGradientEndColor.ToArgb() == Color.Transparent.ToArgb() )
 					alphaEnd = 0;
 				Color c1 = Color.FromArgb( alphaStart, GradientStartColor );
 				Color c2 = Color.FromArgb( alphaEnd, GradientEndColor );
@@ -1470,7 +1473,18 @@ namespace SolvoTro.IxsaVex.Charting
 				GradientStyle = (GradientType)System.Enum.Parse( typeof(GradientType), reader.ReadElementString("gradientStyle"), true );
 				GradientStartColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("gradientStartColor") ) );
 				GradientEndColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("gradientEndColor") ) );
-				TextureImageFile = reader.ReadElementString( "textureImageFile" );
+				// A missing or unreadable texture file leaves no texture image, and the load
+				// continues.
+				string textureFile = reader.ReadElementString( "textureImageFile" );
+				try
+				{
+					TextureImageFile = textureFile;
+				}
+				catch ( Exception )
+				{
+					propTextureImageFile = textureFile;
+					textureImage = null;
+				}
 				PatternStyle = (HatchStyle)System.Enum.Parse( typeof(HatchStyle), reader.ReadElementString("patternStyle"), true );
 				PatternForegroundColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("patternForegroundColor") ) );
 				PatternBackgroundColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("patternBackgroundColor") ) );

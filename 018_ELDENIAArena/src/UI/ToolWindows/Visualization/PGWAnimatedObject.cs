@@ -73,7 +73,7 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 		{
 			foreach (SceneNodeState sn in omTemplate.States)
 			{
-				if (sn.Mesh.Index == index)
+				if (sn.Mesh != null && sn.Mesh.Index == index)
 				{
 					return sn.Mesh;
 				}
@@ -130,7 +130,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                             if (id > -1)
                             {
                                 omElm = GetStateElementByIndex(data.Template, id);
-                                omElm.Scale = newScales[i];
+                                if (omElm != null)
+                                {
+                                    omElm.Scale = newScales[i];
+                                }
                             }
                         }
 
@@ -162,7 +165,10 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                         if (id > -1)
                         {
                             omElm = GetStateElementByIndex(data.Template, id);
-                            omElm.Scale = oldScales[i];
+                            if (omElm != null)
+                            {
+                                omElm.Scale = oldScales[i];
+                            }
                         }
                     }
 
