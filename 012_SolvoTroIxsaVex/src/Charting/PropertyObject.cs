@@ -141,10 +141,7 @@ namespace SolvoTro.IxsaVex.Charting
 				reader.ReadStartElement("font");
 
 				String fontFamilyName = reader.ReadElementString("fontFamilyName");
-				String sizeText = reader.ReadElementString("size");
-				float size;
-				if (!float.TryParse(sizeText, NumberStyles.Float, CultureInfo.InvariantCulture, out size))
-					size = System.Convert.ToSingle(sizeText);
+				float size = (float)ReadNumber(reader.ReadElementString("size"));
 				// The style and unit are parsed ignoring case, and a combined style such as "Bold,
 				// Italic" parses back into the same flags.
 				FontStyle fontStyle = (FontStyle)Enum.Parse(typeof(FontStyle), reader.ReadElementString("style"), true);
