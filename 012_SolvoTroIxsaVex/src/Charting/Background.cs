@@ -1473,18 +1473,7 @@ namespace SolvoTro.IxsaVex.Charting
 				GradientStyle = (GradientType)System.Enum.Parse( typeof(GradientType), reader.ReadElementString("gradientStyle"), true );
 				GradientStartColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("gradientStartColor") ) );
 				GradientEndColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("gradientEndColor") ) );
-				// A missing or unreadable texture file leaves no texture image, and the load
-				// continues.
-				string textureFile = reader.ReadElementString( "textureImageFile" );
-				try
-				{
-					TextureImageFile = textureFile;
-				}
-				catch ( Exception )
-				{
-					propTextureImageFile = textureFile;
-					textureImage = null;
-				}
+				TextureImageFile = reader.ReadElementString( "textureImageFile" );
 				PatternStyle = (HatchStyle)System.Enum.Parse( typeof(HatchStyle), reader.ReadElementString("patternStyle"), true );
 				PatternForegroundColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("patternForegroundColor") ) );
 				PatternBackgroundColor = System.Drawing.Color.FromArgb( System.Convert.ToInt32( reader.ReadElementString("patternBackgroundColor") ) );
