@@ -30,8 +30,8 @@ namespace ELDENIA.Arena.UI.Tests
 		}
 
 		/// <summary>A storage dropped from the toolbox, its name changed in the Properties window and
-		/// a view saved with View > Save View show in the Editor Explorer; Set Active View on the saved view's node
-		/// shows that view.</summary>
+		/// a view saved with View > Save View show in the Editor Explorer, whose Views are the saved views alone;
+		/// Set Active View on the saved view's node shows that view.</summary>
 		[Fact]
 		public void ADroppedStorageItsNewNameAndASavedViewShowInTheEditorExplorer()
 		{
@@ -64,7 +64,7 @@ namespace ELDENIA.Arena.UI.Tests
 				};
 				answer.Start();
 				ViewMenu("&Save View");
-				Assert.Contains("Door", Children("Views"));
+				Assert.Equal(new[] { "Door" }, Children("Views"));
 
 				Turn(engine, new Vector(100, 100, 100), new Vector(0, 0, 0));
 				EditorExplorerToolWindow.Instance.CurrentNodeID = window.OMScene.Cameras.Cast<Camera>().Single(c => c.Name == "Door").ID;

@@ -9,7 +9,7 @@ using ELDENIA.DataStore.Engine;
 namespace ELDENIA.Arena.Logic {
     /// <summary>
     /// A top folder of the scene's explorer tree. Animation and transfer objects are grouped in
-    /// second-level folders by kind; static images, views (cameras) and lights are listed directly.
+    /// second-level folders by kind; static images, views (the scene's saved cameras) and lights are listed directly.
     /// </summary>
     [BusinessClassAttribute("ELDENIA.Arena.Logic.VDCSceneFolderL1")]
     public class BCSceneFolderL1 : BCExplorerBase {
@@ -65,7 +65,8 @@ namespace ELDENIA.Arena.Logic {
                 case VDCSceneFolderL1Type.StaticObjects:
                     return bc is BCStaticGraphicsObject;
                 case VDCSceneFolderL1Type.Views:
-                    return bc is BCCamera;
+                    // The saved views only: the scene's active cameras are held apart from its Cameras.
+                    return bc is BCCamera && Data.RelatedDataObject.Cameras[((BCCamera)bc).Data.ID] != null;
                 case VDCSceneFolderL1Type.Lights:
                     return bc is BCLight;
                 default:
