@@ -190,7 +190,8 @@ namespace ELDENIA.Arena.UI.Tests
 			}
 		}
 
-		/// <summary>A resource selected in the Editor Explorer goes with Edit/Delete, and Edit/Undo brings it back.</summary>
+		/// <summary>A resource selected in the Editor Explorer goes with Edit/Delete, and Edit/Undo brings it back;
+		/// once the document is closed, a new one's explorer makes no object of it current.</summary>
 		[Fact]
 		public void AResourceIsDeletedAndUndoBringsItBack()
 		{
@@ -210,6 +211,14 @@ namespace ELDENIA.Arena.UI.Tests
 				Assert.Equal(0, bc.Data.SceneDesign.Resources.Count);
 				edit.MenuItems.Cast<MenuItem>().Single(m => m.Text == "&Undo").PerformClick();
 				Assert.Equal("Resource 1", bc.Data.SceneDesign.Resources[0].Name);
+				window.Close();
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+				bc = (BCVisualization2)BCVisualization2.CreateDocument("3D");
+				CDataAccessServiceProvider.Instance.DocumentPort.Load(bc, "/tmp/New.vis", "Application",
+					DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+				window = (SceneWindow)EditorWindowsServiceProvider.Instance.OpenEditor(bc.SceneDesign);
+				Assert.IsType<BCSceneRoot>(((ELDENIA.ADK.UI.States.Application_CurrentObject)CStateServiceProvider.Instance
+					.GetState(typeof(ELDENIA.ADK.UI.States.Application_CurrentObject))).Value);
 			}
 			finally
 			{

@@ -53,7 +53,13 @@ namespace ELDENIA.ADK.UI.Editors
 				EditorWindows_LastEditorChange change = state as EditorWindows_LastEditorChange;
 				if (change != null && (change.Action == EditorChangeAction.OpenDocument || change.Action == EditorChangeAction.ActivatedDocument
 					|| change.Action == EditorChangeAction.ClosedDocument))
+				{
+					// A tree built for another root starts with no selection: the tree keeps its selected node
+					// after the nodes are gone, and RefreshTree would make that object current again.
+					if (RootNode == null || RootNode.SCReference != GetExplorerRoot())
+						_ExplorerCtrl.NavTree.SelectedNode = null;
 					RefreshTree();
+				}
 			}
 			catch (Exception e)
 			{
