@@ -9,7 +9,8 @@ using ELDENIA.DataStore.Engine;
 namespace ELDENIA.Arena.Logic {
     /// <summary>
     /// A top folder of the scene's explorer tree. Animation and transfer objects are grouped in
-    /// second-level folders by kind; static images, views (the scene's saved cameras) and lights are listed directly.
+    /// second-level folders by kind; static images, views (the scene's saved cameras) and lights are
+    /// listed directly.
     /// </summary>
     [BusinessClassAttribute("ELDENIA.Arena.Logic.VDCSceneFolderL1")]
     public class BCSceneFolderL1 : BCExplorerBase {
