@@ -143,10 +143,10 @@ Public Class AdvancedOptimizationForm
                 CType(Me.MdiParent, ExplorerForm).RunMoreReplications(NumMaxReps.Text, NumRepSolutions.Text)
 
             ElseIf RadioRankSelect.Checked Then
-                Dim indifZone As Double = IZone.Text
+                Dim indifZone As Double = Double.Parse(IZone.Text.Replace(","c, "."c), System.Globalization.CultureInfo.InvariantCulture)
                 ' Keeps the text before "%", so "99.9%" becomes 0.999.
                 Dim probStr As String = ComboProb.Text.Substring(0, ComboProb.Text.IndexOf("%"))
-                Dim p As Double = CDbl(probStr) / 100
+                Dim p As Double = Double.Parse(probStr, System.Globalization.CultureInfo.InvariantCulture) / 100
                 Me.Enabled = False
                 CType(Me.MdiParent, ExplorerForm).RunRankAndSelect(indifZone, p, NumRSReps.Text, NumRSSolCount.Text)
 
@@ -165,29 +165,29 @@ Public Class AdvancedOptimizationForm
     ''' Only digits can be typed here; the control's Minimum and Maximum still bound the value.
     ''' </summary>
     Private Sub NumMaxReps_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NumMaxReps.KeyPress
-        If Not Char.IsDigit(e.KeyChar) Then
+        If Not (Char.IsDigit(e.KeyChar) OrElse e.KeyChar = ControlChars.Back) Then
             e.Handled = True
         End If
     End Sub
     Private Sub NumRepSolutions_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NumRepSolutions.KeyPress
-        If Not Char.IsDigit(e.KeyChar) Then
+        If Not (Char.IsDigit(e.KeyChar) OrElse e.KeyChar = ControlChars.Back) Then
             e.Handled = True
         End If
     End Sub
     Private Sub NumRSReps_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NumRSReps.KeyPress
-        If Not Char.IsDigit(e.KeyChar) Then
+        If Not (Char.IsDigit(e.KeyChar) OrElse e.KeyChar = ControlChars.Back) Then
             e.Handled = True
         End If
     End Sub
     Private Sub NumRSSolCount_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NumRSSolCount.KeyPress
-        If Not Char.IsDigit(e.KeyChar) Then
+        If Not (Char.IsDigit(e.KeyChar) OrElse e.KeyChar = ControlChars.Back) Then
             e.Handled = True
         End If
     End Sub
 
     Private Sub IZone_KeyPress(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles IZone.KeyPress
         ' Both '.' and ',' are accepted as the decimal mark, but a minus sign cannot be typed.
-        If Not (Char.IsDigit(e.KeyChar) OrElse e.KeyChar = "."c OrElse e.KeyChar = ","c) Then
+        If Not (Char.IsDigit(e.KeyChar) OrElse e.KeyChar = "."c OrElse e.KeyChar = ","c OrElse e.KeyChar = ControlChars.Back) Then
             e.Handled = True
         End If
     End Sub
