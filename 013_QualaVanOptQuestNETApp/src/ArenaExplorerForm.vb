@@ -255,9 +255,9 @@ Public Class ArenaExplorerForm
             'Verify that the new variable that was added was not already present
             For Each tmpVar In m_ProblemDefn.OutputVars
                 If tmpVar IsNot newVar Then
-                    ' Only existing outputs whose ResponseType is OUTPUT are compared with the
+                    ' Only other array elements are compared with the
                     ' copy.
-                    If tmpVar.SimulationOutput.ResponseType = SimulationOutput.SimulationOutputType.OUTPUT Then
+                    If tmpVar.SimulationOutput.ArrayType = SimulationOutput.ArenaOutElementType.ARRAYELEMENT Then
                         If tmpVar.SimulationOutput.Equals(newVar.SimulationOutput) Then
                             'If already present, delete the new element
                             m_ProblemDefn.DeleteOutputVariable(newVar)
@@ -268,6 +268,10 @@ Public Class ArenaExplorerForm
                     End If
                 End If
             Next
+            'If not present, add it to the tree view
+            If isNew Then
+                AddObjectToTree(newVar)
+            End If
             AddObjectToListView(newVar)
         Catch exc As System.Exception
             OptQuestEx.ShowException(exc)
