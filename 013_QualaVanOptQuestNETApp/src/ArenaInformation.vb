@@ -1,4 +1,5 @@
 Imports System.Xml
+Imports System.Globalization
 
 ''' <summary>
 ''' Holds the controls and responses read from an XML model description. ReadXML only appends to
@@ -78,12 +79,12 @@ Public Class ArenaInformation
                             tmpVar.SymbolNumber = Integer.Parse(reader.GetAttribute(ATTR_NUMBER))
                             value = reader.GetAttribute(ATTR_INITCAP)
                             ' Only the exact text "Infinite" maps to positive infinity; any other
-                            ' value goes through Double.Parse, which follows the number format of
-                            ' the current culture.
+                            ' value goes through Double.Parse, which uses the invariant culture's
+                            ' number format.
                             If String.Compare(value, "Infinite") = 0 Then
                                 tmpVar.CurrentValue = Double.PositiveInfinity
                             Else
-                                tmpVar.CurrentValue = Double.Parse(value)
+                                tmpVar.CurrentValue = Double.Parse(value, CultureInfo.InvariantCulture)
                             End If
                             Me.SimulationVariables.Add(tmpVar)
                         End If
@@ -107,7 +108,7 @@ Public Class ArenaInformation
                             If String.Compare(value, "Infinite") = 0 Then
                                 tmpVar.CurrentValue = Double.PositiveInfinity
                             Else
-                                tmpVar.CurrentValue = Double.Parse(value)
+                                tmpVar.CurrentValue = Double.Parse(value, CultureInfo.InvariantCulture)
                             End If
                             ' All seven index and limit attributes are required; a missing or
                             ' empty one makes Integer.Parse throw.
