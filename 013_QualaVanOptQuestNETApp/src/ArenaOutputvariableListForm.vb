@@ -277,7 +277,7 @@ Public Class ArenaOutputVariableListForm
     Protected Overrides Sub AddArrayElement()
         Dim outvar As OutputVariable
         Try
-            If OutputListGrid.SelectedRows.Count > 1 Then
+            If OutputListGrid.SelectedRows.Count <> 1 Then
                 BtnAddArray.Enabled = False
                 Exit Sub
             Else
@@ -287,14 +287,15 @@ Public Class ArenaOutputVariableListForm
                     Exit Sub
                 End If
             End If
-            Dim sv As New ArenaSelectArrayElementForm(outvar)
-            If sv.ShowDialog = DialogResult.OK Then
-                ' MdiParent has to be an ArenaExplorerForm; any other parent makes the cast throw,
-                ' and the exception is shown.
-                Dim ed As ArenaExplorerForm = CType(Me.MdiParent, ArenaExplorerForm)
-                ed.AddArrayElementOutputVariable(outvar, sv.Dimension1, sv.Dimension2)
-            End If
-            sv.Close()
+            Using sv As New ArenaSelectArrayElementForm(outvar)
+                If sv.ShowDialog = DialogResult.OK Then
+                    ' MdiParent has to be an ArenaExplorerForm; any other parent makes the cast throw,
+                    ' and the exception is shown.
+                    Dim ed As ArenaExplorerForm = CType(Me.MdiParent, ArenaExplorerForm)
+                    ed.AddArrayElementOutputVariable(outvar, sv.Dimension1, sv.Dimension2)
+                End If
+                sv.Close()
+            End Using
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
         End Try
