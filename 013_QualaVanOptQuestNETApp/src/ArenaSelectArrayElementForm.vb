@@ -74,7 +74,7 @@ Partial Public Class ArenaSelectArrayElementForm
                     If _var.SimulationVar.ArrayType = SimulationVariable.ArenaVarElementType.ARRAY Then
                         NumDim2.Value = 1
                     Else
-                        NumDim2.Value = CDec(_var.SimulationVar.Dim1)
+                        NumDim2.Value = CDec(_var.SimulationVar.Dim2)
                     End If
                 End If
             Else
@@ -97,7 +97,7 @@ Partial Public Class ArenaSelectArrayElementForm
                     If _outvar.SimulationOutput.ArrayType = SimulationOutput.ArenaOutElementType.ARRAY Then
                         NumDim2.Value = 1
                     Else
-                        NumDim2.Value = CDec(_outvar.SimulationOutput.Dim1)
+                        NumDim2.Value = CDec(_outvar.SimulationOutput.Dim2)
                     End If
                 End If
             End If
@@ -176,16 +176,16 @@ Partial Public Class ArenaSelectArrayElementForm
     End Sub
 
     ''' <summary>
-    ''' Only digits get through, so a minus sign or decimal point cannot be typed.
+    ''' Only digits and Backspace get through, so a minus sign or decimal point cannot be typed.
     ''' </summary>
     Private Sub NumDim1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NumDim1.KeyPress
-        If Char.IsDigit(e.KeyChar) = False Then
+        If Char.IsDigit(e.KeyChar) = False AndAlso e.KeyChar <> ControlChars.Back Then
             e.Handled = True
         End If
     End Sub
 
     Private Sub NumDim2_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles NumDim2.KeyPress
-        If Char.IsDigit(e.KeyChar) = False Then
+        If Char.IsDigit(e.KeyChar) = False AndAlso e.KeyChar <> ControlChars.Back Then
             e.Handled = True
         End If
     End Sub
