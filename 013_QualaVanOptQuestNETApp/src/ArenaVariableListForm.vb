@@ -379,7 +379,7 @@ Public Class ArenaVariableListForm
         Dim parent As ArenaExplorerForm
 
         Try
-            If (VarListGrid.SelectedRows.Count > 1) Then
+            If (VarListGrid.SelectedRows.Count <> 1) Then
                 BtnAddArray.Enabled = False
                 Exit Sub
             End If
@@ -391,14 +391,18 @@ Public Class ArenaVariableListForm
                 Exit Sub
             End If
             selectDlg = New ArenaSelectArrayElementForm(arrayVar)
-            If selectDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
-                ' MdiParent is expected to be an ArenaExplorerForm, which creates the element
-                ' variable from the chosen indices.
-                parent = MdiParent
-                parent.AddArrayElementVariable(arrayVar, selectDlg.Dimension1, selectDlg.Dimension2)
-            End If
-            ' The dialog is closed whether or not the user confirmed.
-            selectDlg.Close()
+            Try
+                If selectDlg.ShowDialog() = System.Windows.Forms.DialogResult.OK Then
+                    ' MdiParent is expected to be an ArenaExplorerForm, which creates the element
+                    ' variable from the chosen indices.
+                    parent = MdiParent
+                    parent.AddArrayElementVariable(arrayVar, selectDlg.Dimension1, selectDlg.Dimension2)
+                End If
+                ' The dialog is closed whether or not the user confirmed.
+                selectDlg.Close()
+            Finally
+                selectDlg.Dispose()
+            End Try
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
         End Try
