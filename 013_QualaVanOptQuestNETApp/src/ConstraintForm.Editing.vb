@@ -276,10 +276,12 @@ Partial Public Class ConstraintForm
             Me.ActiveControl = Me.ExprTxt
 
             'Restore contents of clipboard
-            Clipboard.SetDataObject(undoData)
+            If undoData IsNot Nothing Then
+                Clipboard.SetDataObject(undoData)
+            End If
 
         Catch ex As Exception
-            Dim s As String = undoData.ToString()
+            OptQuestEx.ShowException(ex)
         End Try
 
     End Sub
@@ -345,7 +347,8 @@ Partial Public Class ConstraintForm
                 constraint.ValidExpression = False
                 constraint.LinearExpression = False
                 ' An empty expression returns here without calling the validator, and the error
-                ' shown on ExprTxt is left unchanged.
+                ' shown on ExprTxt is cleared.
+                Me.ErrProvider.SetError(Me.ExprTxt, "")
                 Return
             End If
 
