@@ -382,9 +382,8 @@ Public Class ConstraintListForm
             For I As Integer = 0 To m_GridData.Rows.Count - 1
                 Dim row As DataRow = m_GridData.Rows(I)
                 Dim con As Constraint = CType(row.Item(TagColumn), Constraint)
-                ' The include flag is read at the grid's current row and used for every row in the
-                ' loop.
-                Dim included As Boolean = CBool(ConstraintListGrid.Item(ConstraintListGrid.Row, IncludeColumn))
+                ' The include flag is read from each row in the loop.
+                Dim included As Boolean = Convert.ToBoolean(row.Item(IncludeColumn))
                 If (included AndAlso Not con.ValidExpression) Then
                     Dim myResources As ResourceManager
                     myResources = New ResourceManager(Me.MyStrings, Reflection.Assembly.GetAssembly(Me.GetType))
