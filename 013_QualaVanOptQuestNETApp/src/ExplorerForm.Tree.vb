@@ -191,6 +191,7 @@ Partial Public Class ExplorerForm
                     node.Node.Tag = Nothing
                     node.Node.Remove()
                     m_Explorer.RemoveAt(i)
+                    If m_EFNodeIndex > i Then m_EFNodeIndex -= 1
                 End If
             Next
 
@@ -203,6 +204,7 @@ Partial Public Class ExplorerForm
                         node.Node.Tag = Nothing
                         node.Node.Remove()
                         m_Explorer.RemoveAt(i)
+                        If m_EFNodeIndex > i Then m_EFNodeIndex -= 1
                     End If
                 Next
 
@@ -217,6 +219,7 @@ Partial Public Class ExplorerForm
                         node.Node.Tag = Nothing
                         node.Node.Remove()
                         m_Explorer.RemoveAt(i)
+                        If m_EFNodeIndex > i Then m_EFNodeIndex -= 1
                     End If
                 Next
 
@@ -678,7 +681,7 @@ Partial Public Class ExplorerForm
                 node.Tag = Nothing
                 node.Remove()
             Else
-                Dim ss As String = "Node " & s & " not found under node " & node.Text
+                Dim ss As String = "Node " & s & " not found"
             End If
 
         Catch ex As Exception
