@@ -195,6 +195,7 @@ Partial Public Class ExplorerForm
                     m_currentEditor = m_VariableEditor
                 Else
                     m_currentEditor = Nothing
+                    Exit Sub
                 End If
             ElseIf TypeOf m_currentEditorObject Is OutputVariable Then
                 ' Output variables have no editor. The method exits with m_currentEditor left
@@ -663,6 +664,9 @@ Partial Public Class ExplorerForm
                 Exit Sub
             End If
             ' The previous optimization is dropped before the save prompt.
+            If m_opt IsNot Nothing Then
+                m_opt.CloseLogFile()
+            End If
             m_opt = Nothing
             If SaveEditorChanges() = DialogResult.Cancel Then Exit Sub
             ' Editor changes are saved first, so any save of the problem file includes them.
@@ -708,6 +712,8 @@ Partial Public Class ExplorerForm
                     EnableMenusAndToolbar(ExplorerState.EXP_EDIT)
                     OptQuestEx.ShowDebug = False
                 Else
+                    m_LoadFileForm.Close()
+                    m_LoadFileForm = Nothing
                     EnableMenusAndToolbar(ExplorerState.EXP_INITIALIZING)
                     ' Only a failure in LoadModelData clears the modified status before the
                     ' start-up form returns. A failure in Init does not clear it.
@@ -716,6 +722,8 @@ Partial Public Class ExplorerForm
                     m_StartUpForm.Show()
                 End If
             Else
+                m_LoadFileForm.Close()
+                m_LoadFileForm = Nothing
                 EnableMenusAndToolbar(ExplorerState.EXP_INITIALIZING)
                 m_StartUpForm = New StartUpForm(Me)
                 m_StartUpForm.Show()
@@ -769,6 +777,9 @@ Partial Public Class ExplorerForm
         Dim rm As ResourceManager
 
         Try
+            If m_opt IsNot Nothing Then
+                m_opt.CloseLogFile()
+            End If
             m_opt = Nothing
             ' The start-up form is closed, and messages are pumped so it disappears before loading
             ' begins.
@@ -811,6 +822,8 @@ Partial Public Class ExplorerForm
                 TreeView1.Visible = True
                 EnableMenusAndToolbar(ExplorerState.EXP_EDIT)
             Else
+                m_LoadFileForm.Close()
+                m_LoadFileForm = Nothing
                 EnableMenusAndToolbar(ExplorerState.EXP_INITIALIZING)
                 m_StartUpForm = New StartUpForm(Me)
                 m_StartUpForm.Show()
