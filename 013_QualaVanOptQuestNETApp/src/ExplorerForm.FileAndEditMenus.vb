@@ -55,7 +55,7 @@ Partial Public Class ExplorerForm
 
       ' Anything that is not recognised as XML is handed to the VB6 reader.
       If OptFile.IsXMLFormat(filePath) Then
-        statusDisplay(rm.GetString("STR_READING"))
+        If Not statusDisplay Is Nothing Then statusDisplay(rm.GetString("STR_READING"))
         Try
           OptFile.ReadOptFile(filePath, m_ProblemDefn)
         Catch ex As Exception
@@ -64,7 +64,7 @@ Partial Public Class ExplorerForm
         End Try
       Else
         Dim vb6OptFile As New VB6File
-        statusDisplay(rm.GetString("STR_READINGVB6"))
+        If Not statusDisplay Is Nothing Then statusDisplay(rm.GetString("STR_READINGVB6"))
         ' Lets the status text paint and lets pending input, such as a stop request, be handled
         ' before the long read.
         System.Windows.Forms.Application.DoEvents()
@@ -72,7 +72,7 @@ Partial Public Class ExplorerForm
       End If
 
       If Not m_ProblemDefn.LoadFailed Then
-        statusDisplay(rm.GetString("STR_CHECKINGMODEL"))
+        If Not statusDisplay Is Nothing Then statusDisplay(rm.GetString("STR_CHECKINGMODEL"))
         System.Windows.Forms.Application.DoEvents()
         m_simIF.ProblemDefn = m_ProblemDefn
         m_simIF.Init()
@@ -158,6 +158,7 @@ Partial Public Class ExplorerForm
     Try
       For Each outputVar As OutputVariable In m_ProblemDefn.OutputVars
         Dim parentNode As TreeNode = GetParentNode(outputVar)
+        AddObjectToTree(outputVar)
       Next
       ' Redraw the variable grid
       For Each explorerNode As ExplorerNode In m_Explorer
