@@ -295,6 +295,7 @@ Public Class Optimization
                 LogSolutions(GetCSVPath(_problem.Options.SolutionLogFilePath))
 
             Catch ex As System.Exception
+                If (_logWriter IsNot Nothing) Then _logWriter.Close()
                 _logWriter = Nothing
             End Try
         Catch oqe As COptQuestException
@@ -314,7 +315,7 @@ Public Class Optimization
 
         If (ext.Length = 0) Then Return fullPath + ".csv"
 
-        Return fullPath.Replace(ext, ".csv")
+        Return Path.ChangeExtension(fullPath, ".csv")
     End Function
 
     ''' <summary>
