@@ -119,9 +119,9 @@ Public Class Options
 			Return _SolutionsLogFile
 		End Get
 		Set(ByVal Value As String)
-			' The constructor always sets a non-Nothing path, so this call has a target.
+			' The shared comparison accepts a Nothing path on either side.
 			' Assigning Nothing counts as a change.
-			If Not _SolutionsLogFile.Equals(Value) Then
+			If Not String.Equals(_SolutionsLogFile, Value) Then
 				_SolutionsLogFile = Value
 				_Modified = True
 			End If
@@ -216,11 +216,11 @@ Public Class Options
 	Private _ConfidenceLevelPct As ConfidenceLevelType
 	Public Property ConfidenceLevelPercent() As ConfidenceLevelType
 		Get
-			Return ConfidenceLevelType.PCT95
+			Return _ConfidenceLevelPct
 		End Get
 		Set(ByVal Value As ConfidenceLevelType)
 			If _ConfidenceLevelPct <> Value Then
-				_ConfidenceLevelPct = ConfidenceLevelType.PCT95
+				_ConfidenceLevelPct = Value
 				_Modified = True
 			End If
 		End Set
