@@ -150,6 +150,7 @@ Partial Public Class OptionsForm
             End If
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
+            If _options IsNot Nothing Then _options.Valid = False
         End Try
     End Sub
 
@@ -215,6 +216,8 @@ Partial Public Class OptionsForm
             End If
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
+        Finally
+            fDlg.Dispose()
         End Try
     End Sub
 
@@ -229,7 +232,6 @@ Partial Public Class OptionsForm
             expParent.RunOptimization()
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
-            Throw (ex)
         Finally
             EnableControls(True)
         End Try
@@ -262,7 +264,7 @@ Partial Public Class OptionsForm
         ChkAutomaticStop.Enabled = Not ChkSuggestedSols.Checked
         ChkManualStop.Enabled = Not ChkSuggestedSols.Checked
         ChkNumIterations.Enabled = Not ChkSuggestedSols.Checked
-        NumIterations.Enabled = ChkNumIterations.Enabled
+        NumIterations.Enabled = ChkNumIterations.Enabled AndAlso ChkNumIterations.Checked
         If (ChkSuggestedSols.Checked) Then
             ErrProvider.SetError(ChkManualStop, "")
         End If
