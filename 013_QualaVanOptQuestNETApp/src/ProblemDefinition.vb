@@ -500,6 +500,7 @@ Imports com.qualavan.optquest
                     Exit For
                 End If
             Next i
+            If i = OutputVars.Count Then OutputVars.Add(outVarToAdd)
             Return outVarToAdd
         Catch e As Exception
             OptQuestEx.ShowException(e)
@@ -1250,12 +1251,13 @@ Imports com.qualavan.optquest
 
         ' Running suggested solutions is switched off in Options when none is included. This
         ' change stays in Options after the call and may then be reported by Options.Modified.
+        ' With no other stop rule left, the options are not valid.
         If Options.RunSuggestedSolutions AndAlso NumUserSolutions = 0 Then
             Options.RunSuggestedSolutions = False
             If Not Options.AutoStop AndAlso _
                Not Options.ManualStop AndAlso _
                Not Options.IterationCountStop Then
-                Return Not Options.Valid
+                Return False
             End If
         End If
 
