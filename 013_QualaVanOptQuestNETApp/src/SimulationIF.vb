@@ -279,6 +279,7 @@ Public Class SimulationIF
 
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
+            _problem.LoadFailed = True
         End Try
     End Sub
 
@@ -858,8 +859,8 @@ Public Class SimulationIF
                 Dim matchingOutput As OutputVariable = model.FindOutput(output.SimulationOutput)
 
                 If matchingOutput Is Nothing Then
-                    ' Only missing array-element outputs can be removed. A missing output that is
-                    ' not an array element stays in the problem and is not listed.
+                    ' A missing array-element output is kept when the new model still catalogues
+                    ' its array. Any other missing output is removed.
                     If output.SimulationOutput.ArrayType = SimulationOutput.ArenaOutElementType.ARRAYELEMENT Then
                         'may have already asked the user about this array
                         'see if the array has been cataloged
@@ -868,6 +869,10 @@ Public Class SimulationIF
                             nonMatchingOutputVars.Add(output)
                             If output.Included Then variablesNotFound.Add(output.Name)
                         End If
+                    Else
+                        'mark the output for removal
+                        nonMatchingOutputVars.Add(output)
+                        If output.Included Then variablesNotFound.Add(output.Name)
                     End If
                 Else
                     'problem has output found in model - copy data from the model to the problem
@@ -1053,6 +1058,7 @@ Public Class SimulationIF
 
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
+            Throw ex
         End Try
     End Sub
 
