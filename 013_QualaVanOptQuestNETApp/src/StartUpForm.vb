@@ -84,6 +84,8 @@ Public Class StartUpForm
                 FI = New FileInfo(s)
                 If FI.Exists Then
                     LinkFile1.Text = s
+                Else
+                    LinkFile1.Hide()
                 End If
             Else
                 GroupRecent.Hide()
@@ -93,6 +95,8 @@ Public Class StartUpForm
                 FI = New FileInfo(s)
                 If FI.Exists Then
                     LinkFile2.Text = s
+                Else
+                    LinkFile2.Hide()
                 End If
             Else
                 LinkFile2.Hide()
@@ -102,6 +106,8 @@ Public Class StartUpForm
                 FI = New FileInfo(s)
                 If FI.Exists Then
                     LinkFile3.Text = s
+                Else
+                    LinkFile3.Hide()
                 End If
             Else
                 LinkFile3.Hide()
@@ -111,6 +117,8 @@ Public Class StartUpForm
                 FI = New FileInfo(s)
                 If FI.Exists Then
                     LinkFile4.Text = s
+                Else
+                    LinkFile4.Hide()
                 End If
             Else
                 LinkFile4.Hide()
@@ -122,7 +130,7 @@ Public Class StartUpForm
 
     Private Sub BtnBrowse_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnBrowse.Click
         Dim result As DialogResult
-        Dim f As OpenFileDialog
+        Dim f As OpenFileDialog = Nothing
         Dim parentForm As ExplorerForm
         Try
             f = New OpenFileDialog
@@ -138,6 +146,10 @@ Public Class StartUpForm
             End If
         Catch ex As Exception
             OptQuestEx.ShowException(ex)
+        Finally
+            If f IsNot Nothing Then
+                f.Dispose()
+            End If
         End Try
     End Sub
 
