@@ -337,8 +337,8 @@ Public Property DecVars() As DecisionVariableCollection
                     If theVar.Type = DecisionVariable.VariableType.VARDISCRETE OrElse theVar.Type = DecisionVariable.VariableType.VARINTEGER Then
                         ' The value must be a whole number of steps above the lower bound.
                         ' With lower bound 1 and step 0.5, a value of 2.5 leaves remainder 0
-                        ' and passes, while 2.3 leaves 0.3 and fails.
-                        Dim D1 As New OQDouble((theVal.Value - theVar.LowerBound) Mod theVar.DiscreteStepSize)
+                        ' and passes, while 2.3 leaves a nonzero remainder and fails.
+                        Dim D1 As New OQDouble(Math.IEEERemainder(theVal.Value - theVar.LowerBound, theVar.DiscreteStepSize))
                         If Not D1.EQ(0) Then
                             Valid = False
                             Return False
