@@ -52,9 +52,10 @@ Public Class VB6File
         ByVal filePath As String, _
         ByVal problem As ProblemDefinition)
 
+        Dim srVB6 As StreamReader = Nothing
         Try
             Dim line As String
-            Dim srVB6 As New StreamReader(filePath)
+            srVB6 = New StreamReader(filePath)
             line = srVB6.ReadLine
 
             ' The first line must contain PRODUCTNAME. An empty file gives Nothing here, which
@@ -86,6 +87,8 @@ Public Class VB6File
             ' The readers catch and show their own errors, so mostly open and header failures
             ' reach this point. The caller still gets the exception after the user has seen it.
             Throw ex
+        Finally
+            If srVB6 IsNot Nothing Then srVB6.Close()
         End Try
     End Sub
 
