@@ -85,9 +85,11 @@ Partial Public Class VariableForm
 			' var list (common case), hide the variable name and let the textbox
 			' for variable names stretch from start of dialog to OK button
 			NameLbl.Visible = False
-			' The name list is widened by the label's width and moved to the label's position.
-			NameListText.Width += NameLbl.Width
-			NameListText.Location = New Point(NameLbl.Location.X, NameLbl.Location.Y)
+			' The name list is widened by the label's width and moved to the label's position, once.
+			If Not NameListText.Location.Equals(NameLbl.Location) Then
+				NameListText.Width += NameLbl.Width
+				NameListText.Location = New Point(NameLbl.Location.X, NameLbl.Location.Y)
+			End If
 		End If
 	End Sub
 
