@@ -78,6 +78,29 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub NewStudyListsItsResponsesInTheTree()
+        Dim explorer As StudyExplorer = NewStudy()
+        Try
+            ' Each response of the model is a node of the tree, under its category and data type.
+            Dim tree As TreeView = explorer.Controls.OfType(Of Panel)().SelectMany(Function(p) p.Controls.OfType(Of TreeView)()).Single()
+            Dim labels As New List(Of String)
+            Dim nodes As New Stack(Of TreeNode)(tree.Nodes.Cast(Of TreeNode)())
+            While nodes.Count > 0
+                Dim node As TreeNode = nodes.Pop()
+                labels.Add(node.Text)
+                For Each child As TreeNode In node.Nodes
+                    nodes.Push(child)
+                Next
+            End While
+            For Each o As OutputVariable In explorer.Problem.OutputVars
+                Assert.Contains(o.NodeLabel, labels)
+            Next
+        Finally
+            Close(explorer)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SuggestedSolutionOfANewStudyHasTheIncludedControls()
         Dim explorer As StudyExplorer = NewStudy()
         Try

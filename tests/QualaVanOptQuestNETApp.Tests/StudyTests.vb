@@ -198,6 +198,11 @@ Public Class StudyTests
         clerk.Name = "Clerk"
         clerk.SimulationVar.ControlName = "Clerk"
         clerk.Included = True
+        ' So is one of its included responses.
+        Dim oldCost As OutputVariable = Output(problem, "Total Cost")
+        oldCost.SimulationOutput.ResponseName = "Old Cost"
+        oldCost.Name = "Old Cost"
+        oldCost.Included = True
 
         Dim prompts As List(Of String) = Answering(System.Windows.Forms.DialogResult.No, Sub() simIF.UpdateProblemFromModel())
         Assert.Equal(1, prompts.Count)
@@ -206,12 +211,29 @@ Public Class StudyTests
 
         problem.LoadFailed = False
         prompts = Answering(System.Windows.Forms.DialogResult.Yes, Sub() simIF.UpdateProblemFromModel())
-        Assert.Equal(New String() {"Warning", "Error"}, prompts.ToArray())
+        Assert.Equal(New String() {"Warning", "Error", "Error"}, prompts.ToArray())
         Assert.False(problem.LoadFailed)
         Assert.Equal(simIF.ModelName, problem.ModelName)
         Assert.Null(problem.FindVariableByName("Clerk"))
         Assert.False(problem.FindVariableByName("Teller").Included)
+        Assert.Null(Output(problem, "Old Cost"))
+        Assert.False(Output(problem, "Total Cost").Included)
         simIF.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub OptionsWithNoStopRuleLeftAreNotValid()
+        ' Suggested solutions are the only stop rule, but the study has none.
+        Dim problem As New ProblemDefinition()
+        problem.Options.AutoStop = False
+        problem.Options.ManualStop = False
+        problem.Options.IterationCountStop = False
+        problem.Options.RunSuggestedSolutions = True
+        Assert.False(problem.ValidOptions())
+        ' The same with options that the options form found wrong (e.g. the log file's folder).
+        problem.Options.RunSuggestedSolutions = True
+        problem.Options.Valid = False
+        Assert.False(problem.ValidOptions())
     End Sub
 
     <Fact>
