@@ -662,8 +662,6 @@ Partial Public Class ExplorerForm
         End Try
     End Sub
     Protected Sub DeleteObjectFromTree(ByVal obj As Object)
-        Dim s As String = ""
-
         Try
             m_deletingTreeNode = True
 
@@ -680,8 +678,6 @@ Partial Public Class ExplorerForm
                 ' object.
                 node.Tag = Nothing
                 node.Remove()
-            Else
-                Dim ss As String = "Node " & s & " not found"
             End If
 
         Catch ex As Exception
