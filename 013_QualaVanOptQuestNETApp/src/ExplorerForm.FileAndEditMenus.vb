@@ -157,7 +157,6 @@ Partial Public Class ExplorerForm
   Protected Sub LoadOutputVariables()
     Try
       For Each outputVar As OutputVariable In m_ProblemDefn.OutputVars
-        Dim parentNode As TreeNode = GetParentNode(outputVar)
         AddObjectToTree(outputVar)
       Next
       ' Redraw the variable grid
