@@ -137,6 +137,13 @@ namespace WFCU.Tests
 			Assert.Equal(2, master.MasterFile.SelectNodes("//w:ProcessException", ns).Count);
 			Assert.Equal(2, master.MasterFile.SelectNodes("//w:PortException", ns).Count);
 			Assert.Equal(2, master.MasterFile.SelectNodes("//w:ICMPException", ns).Count);
+
+			// A step that fails on an earlier file fails the merge, though the last file merges.
+			docs = new ArrayList {
+				Doc("<ProcessExceptionList><ProcessException pathName='/a' treatAs='absFilePath'/></ProcessExceptionList>"),
+				Doc("<ProcessExceptionList><ProcessException pathName=\"/opt/O'Neil/b\" treatAs='absFilePath'/></ProcessExceptionList>"),
+				Doc("<ProcessExceptionList><ProcessException pathName='/c' treatAs='absFilePath'/></ProcessExceptionList>") };
+			Assert.False(new FormMasterControlFile(docs).FormFile());
 		}
 
 		[Fact]

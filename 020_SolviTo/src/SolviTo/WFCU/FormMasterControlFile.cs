@@ -142,7 +142,7 @@ namespace SolviTo.WFCU
 
 
 						// Only keep bOK = true, if no step failed
-						bOK = (bOKNADA == false || bOKCompare == false || bOKICMP == false || bKeepDcom == false || bOKNADA1 == false) ? false : true;
+						bOK = (bOK == false || bOKNADA == false || bOKCompare == false || bOKICMP == false || bKeepDcom == false || bOKNADA1 == false) ? false : true;
 
 
                     }// End for - Goes through all of the available config files
