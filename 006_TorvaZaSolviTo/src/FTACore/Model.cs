@@ -223,8 +223,10 @@ namespace TorvaZa.SolviTo.FTACore
         /// <returns>A PathList that is a copy of the Default PathList.</returns>
         public PathList GetSearchPathCopy()
         {
-            // Every read and every rebuild of the cache happens under searchPathCacheLock. Callers
-            // always get a clone, never the cached list itself.
+            // Every read and every rebuild of the cache happens under searchPathCacheLock, taken
+            // after searchPathToWriteLock as the writer takes them. Callers always get a clone,
+            // never the cached list itself.
+            lock (this.searchPathToWriteLock)
             lock (this.searchPathCacheLock)
             {
                 if (this.searchPathCache == null)
