@@ -261,15 +261,15 @@ namespace ELDENIA.ADK.UI
                 {
                     IServiceWrapper rwrap = m_servicewrappers[(string)removalList[i]];
 
-                    // Preserved default services stay in the dictionary and on the pending list.
-                    // If the first pending wrapper is preserved, this loop never ends.
+                    // Preserved default services stay in the dictionary; every wrapper leaves the
+                    // pending list.
                     if ((PreserveDefaultServices == false) || (rwrap.PackageId != m_defaultPackage))
                     {
                         m_servicewrappers.Remove(rwrap);
-
-                        // remove wrapper from pending
-                        pendingList.Remove(rwrap);
                     }
+
+                    // remove wrapper from pending
+                    pendingList.Remove(rwrap);
                 }
             }
         }

@@ -64,6 +64,10 @@ namespace ELDENIA.ADK.UI.Tests
 				shell.MainMenu.MenuItems[1].MenuItems[0].PerformClick();
 				Assert.Equal(manager.ServiceWrappers.Count, listed);
 				Assert.Equal("&Services...", clicked.Text);
+
+				// Unloading the default package returns and keeps its services.
+				manager.UnloadPackageServices("Application");
+				Assert.True(menuService.IsStarted);
 			}
 			finally
 			{
