@@ -49,11 +49,9 @@ namespace ComCtrlsNet.GridControlInternals
 			_effects = effects;
 			_cellX = 0;
 			_cellY = 0;
-			// Elements (1,1,1,1) give a singular matrix with determinant zero, so
-			// ControlToCellMatrix cannot be inverted until real matrices are supplied; X and Y
-			// both return cellX + cellY.
-			_cellToControlMatrix = new Matrix(1,1,1,1,0,0);
-			_cellToDocumentMatrix = new Matrix(1,1,1,1,0,0);
+			// Identity matrices until real ones are supplied; X and Y return cellX and cellY.
+			_cellToControlMatrix = new Matrix();
+			_cellToDocumentMatrix = new Matrix();
 		}
 		#endregion
 
