@@ -735,7 +735,7 @@ internal static unsafe irr.core.cb *cew(irr.core.cb *a, irr.core.bz *rotation) {
     v7 = v17 * v18;
     v5 = v17 * v19;
     v3 = v11 * v14;
-    *(float*)a = v15 * v17 + v3;
+    *(float*)a = v15 * v17;
     *(float*)((byte*)a + 4) = v14;
     *(float*)((byte*)a + 8) = -(v15 * v16);
     *(float*)((byte*)a + 16) = v11 - v5 * v14;
