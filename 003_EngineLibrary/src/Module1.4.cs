@@ -84,8 +84,8 @@ internal unsafe partial class Module1
 	}
 
 	/// <summary>
-	/// Maps a unit code to a scale factor: code 0 gives 1.0, 2 gives 25.4, 3 gives 2.54 and 4 gives
-	/// 0.0254. Codes outside 0 to 4 keep the default of 1.0.
+	/// Maps a unit code to a scale factor: code 0 gives 1.0, 1 gives 1/12, 2 gives 25.4, 3 gives 2.54
+	/// and 4 gives 0.0254. Codes outside 0 to 4 keep the default of 1.0.
 	/// </summary>
 	internal unsafe static double dyx(SkpMeshFileLoader* self, int unit)
 	{
@@ -115,7 +115,7 @@ internal unsafe partial class Module1
 			}
 			else
 			{
-				result = 0.0;
+				result = 1.0 / 12.0;
 			}
 		}
 		else
