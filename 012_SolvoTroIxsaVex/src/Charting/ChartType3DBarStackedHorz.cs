@@ -16,7 +16,7 @@ namespace SolvoTro.IxsaVex.Charting
 
 		public override ChartType GetChartType()
 		{
-			return ChartType.BarStacked3D;
+			return ChartType.BarStacked3DHorizontal;
 		}
 
 		protected override void GenerateGridDrawingObjects3D(ref ChartGenerationContext ctx, out Marker3DSingleFile marker3DSingleFileCage)
