@@ -32,6 +32,16 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.True(y.TransformPoint(12.0) < y.TransformPoint(3.0), "larger values are higher on screen");
         }
 
+        // Chart types: the helper made for every chart type, the horizontal 3D bars among them,
+        // reports that type.
+        [Fact]
+        public void EveryChartTypeHelperReportsItsOwnType()
+        {
+            foreach (ChartType type in Enum.GetValues(typeof(ChartType)))
+                if (ChartType.Unset != type)
+                    Assert.Equal(type, ChartTypeBase.CreateChartType(type).GetChartType());
+        }
+
         // Trend regressions: the polynomial fit, the power fit through logarithms and the
         // inverse fit through the product form recover the curves the data were made from.
         [Fact]

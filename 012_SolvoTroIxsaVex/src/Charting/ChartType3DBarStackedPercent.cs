@@ -136,7 +136,7 @@ namespace SolvoTro.IxsaVex.Charting
 
 		public override ChartType GetChartType()
 		{
-			return ChartType.BarStackedPercent3D;
+			return ChartType.BarStackedPercent3DHorizontal;
 		}
 
 		protected override void GenerateGridDrawingObjects3D(ref ChartGenerationContext ctx, out Marker3DSingleFile marker3DSingleFileCage)

@@ -130,7 +130,7 @@ namespace SolvoTro.IxsaVex.Charting
 
 		public override ChartType GetChartType()
 		{
-			return ChartType.BarSimple3DHorizontal;
+			return ChartType.BarZCluster3DHorizontal;
 		}
 
 		protected override void GenerateGridDrawingObjects3D(ref ChartGenerationContext ctx, out Marker3DSingleFile marker3DSingleFileCage)
