@@ -79,7 +79,19 @@ namespace ELDENIA.Arena.SimanDataProvider
                 return true;
             Entity entity = rt.State.Entities[Entity];
 
-            if (Transporter == 0)
+            if (Transporter > 0)
+            {
+                // The transporter's unit moves from where it is into the station's parking.
+                TransporterUnit unit = rt.State.Transporters[Transporter].Units[Unit];
+                _oldMoveInfo = unit.CloneMoveInfo();
+                unit.ResetMoveInfo();
+                _oldPath = unit.Path;
+                AssignAnimationPath(unit, null);
+                _oldEntityContainer = unit.LastContainer;
+                unit.RemoveContainer(_oldEntityContainer);
+                unit.AddContainer(station.Parking, -1);
+            }
+            else
             {
                 // Move info and path are saved before they are reset so that Undo can restore
                 // both.
@@ -87,11 +99,12 @@ namespace ELDENIA.Arena.SimanDataProvider
                 entity.ResetMoveInfo();
                 _oldPath = entity.Path;
                 AssignAnimationPath(entity, null);
-                // The previous station container is kept so that Undo can put the entity back
-                // where it was.
-                _oldEntityContainer = entity.GetContainer<Station>();
+                // The previous station container (on a conveyor, the link the entity is on) is
+                // kept so that Undo can put the entity back where it was; a conveyor arrival puts
+                // it on the conveyor's link Unit.
+                _oldEntityContainer = (Transporter == 0) ? entity.GetContainer<Station>() : entity.LastContainer;
                 entity.RemoveContainer(_oldEntityContainer);
-                entity.AddContainer(station, -1);
+                entity.AddContainer((Transporter == 0) ? station : (IAnimationContainer)rt.State.Conveyors[-Transporter].Segment.Links[Unit], -1);
             }
             return true;
         }

@@ -221,6 +221,44 @@ namespace ELDENIA.Arena.SimanDataProvider.Tests
             }
         }
 
+        [Fact]
+        public void CarriedArrivalMovesTheCarrierAndUndoMovesItBack()
+        {
+            // Cart unit 1, parked at the entrance, brings customer 1 to the exit; customer 2 arrives there on the belt.
+            PlaybackFile f = BankPlayback.Tables(true, 559);
+            f.Event(12, "Marker", e => e.Int(0));
+            f.Event(1, "SetAttribute", e => e.Int(1).Int(1).Int(1));
+            f.Event(1, "SetAttribute", e => e.Int(2).Int(1).Int(1));
+            f.Event(9, "Station", e => e.Int(1).Int(2).Int(1).Int(1));
+            f.Event(9, "Station", e => e.Int(2).Int(2).Int(-1).Int(1));
+            f.Event(0, "TimeAdvance", e => e.Dbl(5).Dbl(5));
+            f.Event(12, "Marker", e => e.Int(0));
+            using (SimanPBFInterpreter engine = new SimanPBFInterpreter(Save(f)))
+            {
+                ShowAll(engine);
+                // The cart is parked as an InitTransporter event (not in playback files) parks it.
+                engine.State.ReplicationChanged += (s, e) => engine.State.Transporters[1].Units[1].AddContainer(engine.State.Stations[1].Parking, -1);
+                engine.Properties.TimeUnitsPerFrame = 100;
+                engine.Start();
+                WaitFor(() => engine.State.TNOW == 5 && engine.State.History.AllDone);
+                engine.Pause();
+                TransporterUnit cart = engine.State.Transporters[1].Units[1];
+                Station entrance = engine.State.Stations[1], exit = engine.State.Stations[2];
+                SegmentLink belt = engine.State.Conveyors[1].Segment.Links[1];
+                Assert.Same(exit.Parking, cart.LastContainer);
+                Assert.Equal(-1, entrance.Parking.IndexOf(cart));
+                Assert.Same(belt, engine.State.Entities[2].LastContainer);
+
+                // Back over the time advance and the belt arrival, then over the cart's arrival.
+                Assert.True(engine.State.History.Undo(engine) && engine.State.History.Undo(engine));
+                Assert.Null(engine.State.Entities[2].LastContainer);
+                Assert.True(engine.State.History.Undo(engine));
+                Assert.Same(entrance.Parking, cart.LastContainer);
+                Assert.Equal(-1, exit.Parking.IndexOf(cart));
+                engine.Stop();
+            }
+        }
+
         private class WindowRecorder : SimanPBFInterpreter
         {
             public readonly List<string> Windows = new List<string>();
