@@ -128,5 +128,13 @@ namespace ELDENIA.Arena.UI.Tests
             Assert.Equal("Idle", key);
             Assert.Equal("", level2);
         }
+
+        /// <summary>A state's text reads back only with its ten fields.</summary>
+        [Fact]
+        public void StateTextReadsBackOnlyWithItsTenFields()
+        {
+            Assert.Equal("1|2|3;0|0|90;1;box.obj;False;0;0;1;False;False", new StateParams("1|2|3;0|0|90;1;box.obj;False;0;0;1;False;False").ToString());
+            Assert.Throws<Exception>(() => new StateParams("1|2|3;0|0|90;1;box.obj"));
+        }
     }
 }

@@ -54,7 +54,8 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
 
       /// <summary>
       /// Reads text written by ToString: ten fields split on ';', in the same order. Null or empty
-      /// input, or any conversion exception, ends in the single Exception thrown below.
+      /// input, another number of fields, or any conversion exception, ends in the single Exception
+      /// thrown below.
       /// </summary>
       public StateParams(string stateInfo)
       {
@@ -80,8 +81,8 @@ namespace ELDENIA.Arena.UI.ToolWindows.Visualization
                   Speed = Convert.ToInt32(stateParts[7]);
                   Loop = Convert.ToBoolean(stateParts[8]);
                   Sync = Convert.ToBoolean(stateParts[9]);
+                  successfulParse = true;
                }
-               successfulParse = true;
             }
             catch { }
          }
