@@ -242,5 +242,27 @@ namespace ELDENIA.Arena.UI.Tests
 				Directory.Delete(folder, true);
 			}
 		}
+
+		/// <summary>A file of a kind the library does not take is refused, and left closed.</summary>
+		[Fact]
+		public void AFileOfAnotherKindIsRefusedAndLeftClosed()
+		{
+			CDataAccessServiceProvider.Instance.DocumentPort.Load(BCVisualization2.CreateDocument("3D"), "/tmp/Style.vis", "Application",
+				DocumentExtensionCategory.Project, EditMode.ReadWrite, null);
+			string path = Path.Combine(Path.GetTempPath(), "style-notes-" + Guid.NewGuid().ToString("N") + ".txt");
+			File.WriteAllText(path, "not a graphic");
+			try
+			{
+				Assert.Throws<Exception>(() => GraphicResourceProvider.Instance.AddFileToLibrary(path));
+				using (new FileStream(path, FileMode.Open, FileAccess.ReadWrite, FileShare.None))
+				{
+				}
+			}
+			finally
+			{
+				File.Delete(path);
+				CDataAccessServiceProvider.Instance.DocumentPort.Close();
+			}
+		}
 	}
 }

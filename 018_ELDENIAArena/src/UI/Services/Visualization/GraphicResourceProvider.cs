@@ -302,9 +302,18 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                     string[] newFiles = null;
                     if (resFile == null)
                     {
-                        // Throws for an extension that is neither a mesh nor a bitmap, after the
-                        // input stream has already been opened.
-                        ResourceType resType = GetResourceTypeByFileExtension(filePath);
+                        // Throws for an extension that is neither a mesh nor a bitmap; the input
+                        // stream opened above is closed before the exception goes on.
+                        ResourceType resType;
+                        try
+                        {
+                            resType = GetResourceTypeByFileExtension(filePath);
+                        }
+                        catch
+                        {
+                            inputStream.Close();
+                            throw;
+                        }
                         resFile = libResources.Add(fileName, resType);
 						// snapshot for thumbnail and size info
 						if (resType == ResourceType.Mesh)
@@ -370,6 +379,11 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                                 }
                             }
                         }
+                    }
+                    else
+                    {
+                        // The file's data is not kept, so the stream opened above is closed.
+                        inputStream.Close();
                     }
                 }
                 else
