@@ -459,7 +459,8 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                 if (resFile != null && resFile.ResourceStream == null)
                 {
                     // Data is copied into a new MemoryStream, so the library entry does not depend
-                    // on the library document's stream after the caller disposes the document.
+                    // on the library document's stream after the caller disposes the document; the
+                    // copy is rewound, so its readers start at its beginning.
                     resFile.ResourceStream = new MemoryStream();
 					// Rewinds seekable sources first. A stream that was read earlier would
 					// otherwise copy nothing.
@@ -468,6 +469,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 						libResource.Data.Position = 0;
 					}
                     libResource.Data.CopyTo(resFile.ResourceStream);
+                    resFile.ResourceStream.Position = 0;
                     if (libResource.Dependencies.Count > 0)
                     {
                         foreach (ResourceDependency dep in libResource.Dependencies)
@@ -483,6 +485,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 								dep.Data.Position = 0;
 							}
                             dep.Data.CopyTo(depRes.ResourceStream);
+                            depRes.ResourceStream.Position = 0;
 							}
 							catch {}
                         }
