@@ -302,9 +302,18 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                     string[] newFiles = null;
                     if (resFile == null)
                     {
-                        // Throws for an extension that is neither a mesh nor a bitmap, after the
-                        // input stream has already been opened.
-                        ResourceType resType = GetResourceTypeByFileExtension(filePath);
+                        // Throws for an extension that is neither a mesh nor a bitmap; the input
+                        // stream opened above is closed before the exception goes on.
+                        ResourceType resType;
+                        try
+                        {
+                            resType = GetResourceTypeByFileExtension(filePath);
+                        }
+                        catch
+                        {
+                            inputStream.Close();
+                            throw;
+                        }
                         resFile = libResources.Add(fileName, resType);
 						// snapshot for thumbnail and size info
 						if (resType == ResourceType.Mesh)
@@ -370,6 +379,11 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                                 }
                             }
                         }
+                    }
+                    else
+                    {
+                        // The file's data is not kept, so the stream opened above is closed.
+                        inputStream.Close();
                     }
                 }
                 else
@@ -445,7 +459,8 @@ namespace ELDENIA.Arena.UI.Services.Visualization
                 if (resFile != null && resFile.ResourceStream == null)
                 {
                     // Data is copied into a new MemoryStream, so the library entry does not depend
-                    // on the library document's stream after the caller disposes the document.
+                    // on the library document's stream after the caller disposes the document; the
+                    // copy is rewound, so its readers start at its beginning.
                     resFile.ResourceStream = new MemoryStream();
 					// Rewinds seekable sources first. A stream that was read earlier would
 					// otherwise copy nothing.
@@ -454,6 +469,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 						libResource.Data.Position = 0;
 					}
                     libResource.Data.CopyTo(resFile.ResourceStream);
+                    resFile.ResourceStream.Position = 0;
                     if (libResource.Dependencies.Count > 0)
                     {
                         foreach (ResourceDependency dep in libResource.Dependencies)
@@ -469,6 +485,7 @@ namespace ELDENIA.Arena.UI.Services.Visualization
 								dep.Data.Position = 0;
 							}
                             dep.Data.CopyTo(depRes.ResourceStream);
+                            depRes.ResourceStream.Position = 0;
 							}
 							catch {}
                         }
