@@ -79,6 +79,10 @@ namespace ComCtrlsNet.Tests
                 Assert.Equal("[0,2:6,3],[4,0:4,4]", grid.Selections.ToString(false, false));
                 Assert.True(grid.Selections.Contains(new Position(6, 3)));
                 Assert.False(grid.Selections.Contains(new Position(5, 4)));
+
+                // Removing a column that the selections span narrows each of them, the first too.
+                grid.Cells.Columns.RemoveAt(3, 1);
+                Assert.Equal("[0,2:6,2],[4,0:4,3]", grid.Selections.ToString(false, false));
             }
         }
 

@@ -154,9 +154,7 @@ namespace ComCtrlsNet.GridControlInternals
 
 			Selections selections = _cells.GridControl.Selections;
 			Range aSelection;
-			// The loop stops at index 1, so the selection at index 0 is never shrunk or removed by
-			// this step.
-			for (int i = selections.Count - 1; i > 0; i--)
+			for (int i = selections.Count - 1; i >= 0; i--)
 			{
 				aSelection = selections[i];
 				// A selection touching the removed span is narrowed by one column, whatever length
