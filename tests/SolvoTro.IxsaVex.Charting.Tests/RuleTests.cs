@@ -1,9 +1,12 @@
 using System;
 using System.Collections;
+using System.ComponentModel;
 using System.Drawing;
 using System.Globalization;
 using System.IO;
 using System.Threading;
+using System.Windows.Forms;
+using System.Windows.Forms.Design;
 using SolvoTro.IxsaVex.Engine3D;
 using SolvoTro.IxsaVex.SeriesData;
 using Xunit;
@@ -223,6 +226,57 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             File.Delete(image);
             Assert.Equal("", chart.Background.ImageFile);
             Assert.Equal("from template", chart.ChartTitle.Text);
+        }
+
+        // Designer editors: the chart's property dialog edits the chart in place, so closing it
+        // with the window's close box still tells the designer that the chart changed.
+        [Fact]
+        public void ChartEditorTellsTheDesignerWhenClosedByTheCloseBox()
+        {
+            IxsaVexWebChart web = new IxsaVexWebChart();
+            EditorContext context = new EditorContext(web, TypeDescriptor.GetProperties(web)["Chart"]);
+            System.Drawing.Design.UITypeEditor editor = (System.Drawing.Design.UITypeEditor)context.PropertyDescriptor.GetEditor(typeof(System.Drawing.Design.UITypeEditor));
+            System.Windows.Forms.Timer closer = new System.Windows.Forms.Timer();
+            closer.Interval = 200;
+            closer.Tick += delegate
+            {
+                foreach (Form f in Application.OpenForms)
+                    if (f is PropertyGridForm)
+                    {
+                        closer.Stop();
+                        web.Chart.ChartTitle.Text = "edited";
+                        f.Close();
+                        return;
+                    }
+            };
+            closer.Start();
+            editor.EditValue(context, context, web.Chart);
+            closer.Dispose();
+            Assert.Equal("edited", web.Chart.ChartTitle.Text);
+            Assert.Equal(1, context.Changed);
+        }
+
+        private class EditorContext : ITypeDescriptorContext, IWindowsFormsEditorService
+        {
+            private readonly object instance;
+            private readonly PropertyDescriptor property;
+            public int Changed;
+
+            public EditorContext(object instance, PropertyDescriptor property)
+            {
+                this.instance = instance;
+                this.property = property;
+            }
+
+            public IContainer Container { get { return null; } }
+            public object Instance { get { return instance; } }
+            public PropertyDescriptor PropertyDescriptor { get { return property; } }
+            public bool OnComponentChanging() { return true; }
+            public void OnComponentChanged() { Changed++; }
+            public object GetService(Type serviceType) { return serviceType == typeof(IWindowsFormsEditorService) ? this : null; }
+            public void CloseDropDown() { }
+            public void DropDownControl(Control control) { }
+            public DialogResult ShowDialog(Form dialog) { return dialog.ShowDialog(); }
         }
     }
 }

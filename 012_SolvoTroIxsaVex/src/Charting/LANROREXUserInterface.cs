@@ -208,15 +208,13 @@ namespace SolvoTro.IxsaVex.Charting
 						// tell the component we are editing it, and we are about to change values
 						pContext.OnComponentChanging();
 
-						// Only the Close button sets DialogResult.OK. Closing the window any other
-						// way returns pValue as passed in and sends no changed notice.
-						if (wdlg.ShowDialog() == DialogResult.OK)
-						{
-							// reset our variable
-							pValue = wdlg.propertyGrid1.SelectedObject;
+						// The grid edits pValue in place, so the changed notice is sent however
+						// the dialog is closed, by the Close button or the window's close box.
+						wdlg.ShowDialog();
+						// reset our variable
+						pValue = wdlg.propertyGrid1.SelectedObject;
 
-							pContext.OnComponentChanged();
-						}
+						pContext.OnComponentChanged();
 					}
 				}
 				finally
@@ -225,7 +223,7 @@ namespace SolvoTro.IxsaVex.Charting
 					fEdSvc = null;
 				}
 			}
-			// After OK this is the grid's selected object; otherwise it is the value passed in.
+			// After the dialog this is the grid's selected object; otherwise it is the value passed in.
 			return pValue;
 
 		}

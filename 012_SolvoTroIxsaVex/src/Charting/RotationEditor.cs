@@ -26,7 +26,11 @@ namespace SolvoTro.IxsaVex.Charting
 				PropertyGridForm wdlg = new PropertyGridForm();
 				wdlg.context = pContext;
 				wdlg.propertyGrid1.SelectedObject = pValue;
+				// The grid edits pValue in place, so the designer is told of the change however
+				// the dialog is closed.
+				pContext.OnComponentChanging();
 				edSvc.ShowDialog(wdlg);
+				pContext.OnComponentChanged();
 			}
 			return pValue;
 		}
