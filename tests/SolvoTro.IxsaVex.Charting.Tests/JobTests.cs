@@ -189,7 +189,7 @@ namespace SolvoTro.IxsaVex.Charting.Tests
         }
 
         // A template written by one chart and read by another carries the chart type, the
-        // title, the legend and the series' look.
+        // title, the legend, the series' look and the surface colours.
         [Fact]
         public void TemplateWrittenIsReadBack()
         {
@@ -199,6 +199,9 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             source.GetSeriesDrawing(0).MarkerLine.Color = Color.Green;
             source.GetSeriesDrawing(0).SymbolsOn = true;
             source.Grid.LimitLines.HighValue = 4.5;
+            source.Grid.SurfaceChart.ScaledColor = true;
+            source.Grid.SurfaceChart.MinColor = Color.Yellow;
+            source.Grid.SurfaceChart.MaxColor = Color.Navy;
             string file = Path.Combine(Path.GetTempPath(), "ixsavex-template-test.xml");
             source.WriteTemplate(file, new TemplateFlags());
 
@@ -212,6 +215,9 @@ namespace SolvoTro.IxsaVex.Charting.Tests
             Assert.Equal(Color.Green.ToArgb(), target.GetSeriesDrawing(0).MarkerLine.Color.ToArgb());
             Assert.True(target.GetSeriesDrawing(0).SymbolsOn);
             Assert.Equal(4.5, target.Grid.LimitLines.HighValue);
+            Assert.True(target.Grid.SurfaceChart.ScaledColor);
+            Assert.Equal(Color.Yellow.ToArgb(), target.Grid.SurfaceChart.MinColor.ToArgb());
+            Assert.Equal(Color.Navy.ToArgb(), target.Grid.SurfaceChart.MaxColor.ToArgb());
         }
 
         // Series bind to memory, DataSet, DataView and random data; an OleDB provider that is

@@ -134,8 +134,8 @@ namespace SolvoTro.IxsaVex.Charting
 
 		/// <summary>
 		/// Writes sideWalls, boundaryLines and filledPanels in a fixed order, then the side-wall
-		/// fill; SerializeFromElement reads them back in the same order, so both must change
-		/// together.
+		/// fill, then scaledColor, minColor and maxColor; SerializeFromElement reads them back in
+		/// the same order, so both must change together.
 		/// </summary>
 		protected override void SerializeToElement(XmlTextWriter writer, TemplateFlags flags)
 		{
@@ -145,6 +145,9 @@ namespace SolvoTro.IxsaVex.Charting
 				writer.WriteElementString("boundaryLines", this.BoundaryLines.ToString());
 				writer.WriteElementString("filledPanels", this.FilledPanels.ToString());
 				this.SideWallsFill.SerializeToTemplate(writer, flags, "sideWallsFill");
+				writer.WriteElementString("scaledColor", this.ScaledColor.ToString());
+				writer.WriteElementString("minColor", this.MinColor.ToArgb().ToString());
+				writer.WriteElementString("maxColor", this.MaxColor.ToArgb().ToString());
 			}
 			catch(Exception){}
 		}
@@ -164,6 +167,9 @@ namespace SolvoTro.IxsaVex.Charting
 				this.BoundaryLines = Convert.ToBoolean(reader.ReadElementString("boundaryLines"));
 				this.FilledPanels = Convert.ToBoolean(reader.ReadElementString("filledPanels"));
 				this.SideWallsFill.SerializeFromTemplate(reader, flags, "sideWallsFill");
+				this.ScaledColor = Convert.ToBoolean(reader.ReadElementString("scaledColor"));
+				this.MinColor = Color.FromArgb(Convert.ToInt32(reader.ReadElementString("minColor")));
+				this.MaxColor = Color.FromArgb(Convert.ToInt32(reader.ReadElementString("maxColor")));
 			}
 			catch(Exception){}
 		}
