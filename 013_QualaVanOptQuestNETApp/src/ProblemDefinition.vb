@@ -1079,9 +1079,8 @@ Imports com.qualavan.optquest
     End Function
 
     ''' <summary>
-    ''' Stops at the first included solution whose Valid is False. A solution failing ValidBounds is
-    ''' only marked invalid here, without failing this call. That mark persists, so the next call
-    ''' returns False for it.
+    ''' Stops at the first included solution whose Valid is False or that fails ValidBounds; the
+    ''' latter is also marked invalid, and that mark persists.
     ''' </summary>
     Public Function ValidUserSolutions() As Boolean
         Dim sol As SuggestedSolution
@@ -1090,7 +1089,10 @@ Imports com.qualavan.optquest
             For Each sol In SuggestedSolutions
                 If sol.Included Then
                     If Not sol.Valid Then Return False
-                    If Not sol.ValidBounds Then sol.Valid = False
+                    If Not sol.ValidBounds Then
+                        sol.Valid = False
+                        Return False
+                    End If
                 End If
             Next sol
 

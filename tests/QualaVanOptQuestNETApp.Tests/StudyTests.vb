@@ -150,6 +150,12 @@ Public Class StudyTests
         teller.LowerBound = 1
         problem.ValidateObjective(problem.Objectives(0))
         Assert.True(problem.Objectives(0).ValidExpression)
+        ' A checked solution left outside a bound that was narrowed after it fails the run's check.
+        Dim sol As SuggestedSolution = problem.AddSuggestedSolution()
+        sol.SetValue(teller, teller.UpperBound)
+        Assert.True(sol.ValidBounds())
+        teller.UpperBound = teller.UpperBound - 1
+        Assert.False(problem.ValidUserSolutions())
         simIF.Dispose()
     End Sub
 
